@@ -1,0 +1,49 @@
+Partial Class frmArbol
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents cmd_Salir As System.Windows.Forms.Button
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents fr_SeparacionH1 As System.Windows.Forms.Panel
+    Friend WithEvents ImagenTitulo As System.Windows.Forms.Button
+    Friend WithEvents lblTitulo As System.Windows.Forms.Label
+    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Friend WithEvents lblPregunta As System.Windows.Forms.Label
+    Friend WithEvents txtRespuestaTexto As System.Windows.Forms.TextBox
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents trvEnlaces As System.Windows.Forms.TreeView
+    Friend WithEvents cmdBuscar As System.Windows.Forms.Button
+    Friend WithEvents txtBuscar As System.Windows.Forms.TextBox
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents Button2 As System.Windows.Forms.Button
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents txtRespuestaCliente As System.Windows.Forms.TextBox
+    Friend WithEvents lblNoEncontrado As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Button3 As System.Windows.Forms.Button
+    Friend WithEvents LocucionVozMiniTexto1 As LocucionVoz.LocucionVozMiniTexto
+    Friend WithEvents pgBuscar As System.Windows.Forms.ProgressBar
+    Friend WithEvents tmrBarra As System.Windows.Forms.Timer
+    Friend WithEvents tmrLectura As System.Windows.Forms.Timer
+    Friend WithEvents LocucionVozTextoLectura As LocucionVoz.LocucionVozTexto
+    Friend WithEvents Button4 As System.Windows.Forms.Button
+    Friend WithEvents tmrResalto As System.Windows.Forms.Timer
+    Friend WithEvents lblNumVelocidad As Label
+    Friend WithEvents Label2 As Label
+    Friend WithEvents TrackBar1 As TrackBar
+    Friend WithEvents PanelTeclado As Panel
+    Friend WithEvents Button24 As Button
+    Friend WithEvents Button25 As Button
+    Friend WithEvents Button26 As Button
+    Friend WithEvents Button27 As Button
+    Friend WithEvents Button28 As Button
+    Friend WithEvents Button32 As Button
+    Friend WithEvents Button33 As Button
+    Friend WithEvents Button11 As Button
+    Friend WithEvents Button13 As Button
+    Friend WithEvents Button10 As Button
+    Friend WithEvents Button14 As Button
+    Friend WithEvents Button9 As Button
+    Friend WithEvents Button15 As Button
+    Friend WithEvents Button16 As Button
+End Class

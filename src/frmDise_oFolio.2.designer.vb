@@ -1,0 +1,53 @@
+Partial Class frmDiseñoFolio
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txt_a As System.Windows.Forms.TextBox
+    Friend WithEvents check_talla_cen As System.Windows.Forms.CheckBox
+    Friend WithEvents Group_datos As System.Windows.Forms.GroupBox
+    Friend WithEvents check_color_cen As System.Windows.Forms.CheckBox
+    Friend WithEvents check_codigo_cen As System.Windows.Forms.CheckBox
+    Friend WithEvents check_pvp_cen As System.Windows.Forms.CheckBox
+    Friend WithEvents check_nombre_cen As System.Windows.Forms.CheckBox
+    Friend WithEvents check_talla_neg As System.Windows.Forms.CheckBox
+    Friend WithEvents check_color_neg As System.Windows.Forms.CheckBox
+    Friend WithEvents check_codigo_neg As System.Windows.Forms.CheckBox
+    Friend WithEvents check_pvp_neg As System.Windows.Forms.CheckBox
+    Friend WithEvents check_nombre_neg As System.Windows.Forms.CheckBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents txtLinea_pvp As System.Windows.Forms.TextBox
+    Friend WithEvents txtCodBarras As System.Windows.Forms.TextBox
+    Friend WithEvents txt_f As System.Windows.Forms.TextBox
+    Friend WithEvents txt_e As System.Windows.Forms.TextBox
+    Friend WithEvents txtLinea_color As System.Windows.Forms.TextBox
+    Friend WithEvents txtLinea_talla As System.Windows.Forms.TextBox
+    Friend WithEvents txtLinea_nombre As System.Windows.Forms.TextBox
+    Friend WithEvents txt_d As System.Windows.Forms.TextBox
+    Friend WithEvents txt_c As System.Windows.Forms.TextBox
+    Friend WithEvents txt_b As System.Windows.Forms.TextBox
+    Friend WithEvents Group_diseno As System.Windows.Forms.GroupBox
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents fr_horizontal As System.Windows.Forms.Panel
+    Friend WithEvents cmd_Salir As System.Windows.Forms.Button
+    Friend WithEvents cmdGuardarDiseño As System.Windows.Forms.Button
+    Friend WithEvents bt_imprimir As System.Windows.Forms.Button
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents tmrIdiomas As System.Windows.Forms.Timer
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents txt_anchoetiqueta As System.Windows.Forms.TextBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents txt_etixcol As System.Windows.Forms.TextBox
+    Friend WithEvents txt_altoetiqueta As System.Windows.Forms.TextBox
+    Friend WithEvents lb_impresora As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents lb_codigoetiqueta As System.Windows.Forms.Label
+    Friend WithEvents cmd_modificar As System.Windows.Forms.Button
+    Friend WithEvents txt_nombreetiqueta As System.Windows.Forms.TextBox
+    Friend WithEvents lblTitulo As System.Windows.Forms.Label
+End Class
