@@ -500,8 +500,8 @@ Public Class Colorear
         If formularioLlamador.Contains("-") Then
             sProcesoPadre = formularioLlamador.Split("-"c)(0)
         End If
-        Dim Sql As String = "Select usuario from usu_no_modificar where nombreform=" & sProcesoPadre & " and " & _
-        "proceso=" & formulario & " and disco=" & Me.disco & Me.proc & " order by usuario"
+        Dim Sql As String = "Select usuario from usu_no_modificar where nombreform='" & sProcesoPadre & "' and " & _
+        "proceso='" & formulario & "' and disco='" & Me.disco & Me.proc & "' order by usuario"
 
         Dim Conex As New ConexionBD(Me.Conexion)
 
@@ -527,8 +527,8 @@ Public Class Colorear
         If formularioLlamador.Contains("-") Then
             sProcesoPadre = formularioLlamador.Split("-"c)(0)
         End If
-        Dim Sql As String = "Select controlform from colores_formularios_nula WHERE codigoform=" & sProcesoPadre & " and " & _
-        "proceso=" & formulario & " and disco=" & Me.disco & Me.proc & " order by controlform"
+        Dim Sql As String = "Select controlform from colores_formularios_nula WHERE codigoform='" & sProcesoPadre & "' and " & _
+        "proceso='" & formulario & "' and disco='" & Me.disco & Me.proc & "' order by controlform"
 
         Dim Conex As New ConexionBD(Me.Conexion)
 

@@ -261,11 +261,11 @@ Public Class ConexionBD
 
             If condicion = "" Then
                 Dim senTabla As String
-                senTabla = " SET " & Tabla & " "
+                senTabla = Tabla
                 consulta = "UPDATE " & senTabla & " SET " & valores_general
             Else
                 Dim senTabla As String
-                senTabla = " SET " & Tabla & " "
+                senTabla = Tabla
                 consulta = "UPDATE " & senTabla & " SET " & valores_general
 
                 If LCase(condicion).Contains("[select ") Then
@@ -429,7 +429,6 @@ Public Class ConexionBD
     End Function
 
     Private Function UpdateRegistro_sintienda(Tabla As String, columnas() As String, valores() As String) As String
-        Dim cadena As String = " SET "
         Dim indice As Integer
         Dim Result As String = "", Result2 As String = ""
         Dim Ds As New DataSet
@@ -445,13 +444,13 @@ Public Class ConexionBD
                 Select Case Ds.Tables("Tabla").Columns(Trim(columnas(indice))).DataType.ToString
 
                     Case "System.Int16"
-                        Result2 = Result2 & cadena & "." & Trim(columnas(indice)) & "=" & Trim(valores(indice)) & ", "
+                        Result2 = Result2 & Trim(columnas(indice)) & "=" & Trim(valores(indice)) & ", "
                     Case "System.Int32"
-                        Result2 = Result2 & cadena & "." & Trim(columnas(indice)) & "=" & Trim(valores(indice)) & ", "
+                        Result2 = Result2 & Trim(columnas(indice)) & "=" & Trim(valores(indice)) & ", "
                     Case "System.Int64"
-                        Result2 = Result2 & cadena & "." & Trim(columnas(indice)) & "=" & Trim(valores(indice)) & ", "
+                        Result2 = Result2 & Trim(columnas(indice)) & "=" & Trim(valores(indice)) & ", "
                     Case "System.Boolean"
-                        Result2 = Result2 & cadena & "." & Trim(columnas(indice)) & "=" & Trim(valores(indice)) & ", "
+                        Result2 = Result2 & Trim(columnas(indice)) & "=" & Trim(valores(indice)) & ", "
                     Case "System.Double"
                         Dim elemento As String = Trim(valores(indice))
                         If separadorDecimal = "," Then
@@ -460,19 +459,19 @@ Public Class ConexionBD
                         Else
                             elemento = elemento.Replace(",", "")
                         End If
-                        Result2 = Result2 & cadena & "." & Trim(columnas(indice)) & "=" & elemento & ", "
+                        Result2 = Result2 & Trim(columnas(indice)) & "=" & elemento & ", "
 
                     Case "System.Decimal"
-                        Result2 = Result2 & cadena & "." & Trim(columnas(indice)) & "=" & IIf(valores(indice).Length = 0, 0, Trim(valores(indice))) & ", "
+                        Result2 = Result2 & Trim(columnas(indice)) & "=" & IIf(valores(indice).Length = 0, 0, Trim(valores(indice))) & ", "
 
                     Case "System.DateTime"
-                        Result2 = Result2 & cadena & "." & Trim(columnas(indice)) & "='" & Trim(valores(indice)) & "', "
+                        Result2 = Result2 & Trim(columnas(indice)) & "='" & Trim(valores(indice)) & "', "
                     Case "System.Char"
-                        Result2 = Result2 & cadena & "." & Trim(columnas(indice)) & "='" & Trim(valores(indice)) & "', "
+                        Result2 = Result2 & Trim(columnas(indice)) & "='" & Trim(valores(indice)) & "', "
                     Case "System.Single"
-                        Result2 = Result2 & cadena & "." & Trim(columnas(indice)) & "='" & Trim(valores(indice)) & "', "
+                        Result2 = Result2 & Trim(columnas(indice)) & "='" & Trim(valores(indice)) & "', "
                     Case Else
-                        Result2 = Result2 & cadena & "." & Trim(columnas(indice)) & "='" & Trim(valores(indice)) & "', "
+                        Result2 = Result2 & Trim(columnas(indice)) & "='" & Trim(valores(indice)) & "', "
                 End Select
             End If
         Next indice
