@@ -29,7 +29,6 @@ Partial Public Class frmDiseñoFolio
     ''' Being Shared, this is one slot for the whole class, so every open copy of the form reads and
     ''' overwrites the same reference.
     ''' </summary>
-    Private Shared instance As frmDiseñoFolio
 
     'Required by the Windows Form Designer
 

@@ -51,9 +51,9 @@ Partial Class frmDiseñoEtiqueta
         Me.cmdDosColumnas = New System.Windows.Forms.Button()
         Me.cmdUnaColumna = New System.Windows.Forms.Button()
         Me.Label1 = New System.Windows.Forms.Label()
-        Me.bt_on_color = New BotonAyuda.btnOnOff()
-        Me.bt_on_talla = New BotonAyuda.btnOnOff()
-        Me.bt_on_pvp = New BotonAyuda.btnOnOff()
+        Me.bt_on_color = New CodigoBarras.btnOnOff()
+        Me.bt_on_talla = New CodigoBarras.btnOnOff()
+        Me.bt_on_pvp = New CodigoBarras.btnOnOff()
         Me.check_talla_cen = New System.Windows.Forms.CheckBox()
         Me.check_color_cen = New System.Windows.Forms.CheckBox()
         Me.check_pvp_cen = New System.Windows.Forms.CheckBox()
@@ -63,9 +63,9 @@ Partial Class frmDiseñoEtiqueta
         Me.Label13 = New System.Windows.Forms.Label()
         Me.Label11 = New System.Windows.Forms.Label()
         Me.Label5 = New System.Windows.Forms.Label()
-        Me.bt_on_corte = New BotonAyuda.btnOnOff()
-        Me.bt_on_codigobarras = New BotonAyuda.btnOnOff()
-        Me.bt_on_nombre = New BotonAyuda.btnOnOff()
+        Me.bt_on_corte = New CodigoBarras.btnOnOff()
+        Me.bt_on_codigobarras = New CodigoBarras.btnOnOff()
+        Me.bt_on_nombre = New CodigoBarras.btnOnOff()
         Me.lb_codigoetiqueta = New System.Windows.Forms.Label()
         Me.Panel1 = New System.Windows.Forms.Panel()
         Me.LocucionVoz1 = New LocucionVoz.LocucionVoz()
@@ -772,9 +772,9 @@ Partial Class frmDiseñoEtiqueta
     Friend WithEvents txt_nombreetiqueta As System.Windows.Forms.TextBox
     Friend WithEvents lb_nombreetiqueta As System.Windows.Forms.Label
     Friend WithEvents Group_datos As System.Windows.Forms.GroupBox
-    Friend WithEvents bt_on_corte As BotonAyuda.btnOnOff
-    Friend WithEvents bt_on_codigobarras As BotonAyuda.btnOnOff
-    Friend WithEvents bt_on_nombre As BotonAyuda.btnOnOff
+    Friend WithEvents bt_on_corte As CodigoBarras.btnOnOff
+    Friend WithEvents bt_on_codigobarras As CodigoBarras.btnOnOff
+    Friend WithEvents bt_on_nombre As CodigoBarras.btnOnOff
     Friend WithEvents lb_codigoetiqueta As System.Windows.Forms.Label
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
     Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
@@ -783,9 +783,9 @@ Partial Class frmDiseñoEtiqueta
     Friend WithEvents txtLinea_pvp As System.Windows.Forms.TextBox
     Friend WithEvents txtLinea_color As System.Windows.Forms.TextBox
     Friend WithEvents txtLinea_talla As System.Windows.Forms.TextBox
-    Friend WithEvents bt_on_color As BotonAyuda.btnOnOff
-    Friend WithEvents bt_on_talla As BotonAyuda.btnOnOff
-    Friend WithEvents bt_on_pvp As BotonAyuda.btnOnOff
+    Friend WithEvents bt_on_color As CodigoBarras.btnOnOff
+    Friend WithEvents bt_on_talla As CodigoBarras.btnOnOff
+    Friend WithEvents bt_on_pvp As CodigoBarras.btnOnOff
     Friend WithEvents check_talla_cen As System.Windows.Forms.CheckBox
     Friend WithEvents check_color_cen As System.Windows.Forms.CheckBox
     Friend WithEvents check_pvp_cen As System.Windows.Forms.CheckBox
