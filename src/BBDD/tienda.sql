@@ -13,3 +13,7 @@ CREATE TABLE colores_formularios_nula (controlform VARCHAR(255), codigoform VARC
 CREATE TABLE usu_no_modificar (usuario VARCHAR(255), nombreform VARCHAR(255), proceso VARCHAR(255), disco VARCHAR(255));
 -- Translations (Idiomas): a control's text Buscar becomes Nuevo while activo.
 CREATE TABLE Idioma (Buscar VARCHAR(255), Nuevo VARCHAR(255), activo BOOLEAN);
+-- The designs that the main window lists; tipo_etiqueta_HIJO names the editor that opens each one:
+-- "0" normal label, "2" gondola 50, "3" gondola 40, "4" folio sheet.
+CREATE TABLE codigos_barras (ID_CODIGO_BARRAS INT PRIMARY KEY, NOMBRE_CODIGO_BARRAS VARCHAR(255),
+  FECHA_CREACION_ETIQUETA DATETIME NOT NULL, tipo_etiqueta_HIJO VARCHAR(10), tamano_etiqueta VARCHAR(10));
