@@ -545,9 +545,9 @@ Public Class frmDiseñoGondola
             MsgBox("El nombre de la Etiqueta no puede estar vacio.")
             txt_nombreetiqueta.Focus()
         Else
-            ' DialogResult is set before saving, so the caller sees OK even if the form stays
-            ' open.
+            ' DialogResult OK ends the dialog, so the next Instance call builds a fresh form.
             Me.DialogResult = DialogResult.OK
+            _instance = Nothing
 
             'Guardamos los datos en la BD
             AñadirDatosAlaBD()
@@ -738,6 +738,15 @@ Public Class frmDiseñoGondola
 
             registrosAfectados = ConexionBD_Detalle.GrabacionBD("SET DATEFORMAT DMY  ")
 
+            ' The main window lists the design from codigos_barras; "2" and "3" open this editor.
+            Dim cmdLista As New OleDbCommand("INSERT INTO codigos_barras (ID_CODIGO_BARRAS, NOMBRE_CODIGO_BARRAS, FECHA_CREACION_ETIQUETA, tipo_etiqueta_HIJO) VALUES (?, ?, ?, ?)", ConexionBD_Detalle._conexion)
+            cmdLista.Parameters.AddWithValue("id", CInt(orden))
+            cmdLista.Parameters.AddWithValue("nombre", txt_nombreetiqueta.Text)
+            cmdLista.Parameters.AddWithValue("fecha", Now)
+            cmdLista.Parameters.AddWithValue("tipo", IIf(bGondola_40, "3", "2"))
+            cmdLista.ExecuteNonQuery()
+            lb_codigoetiqueta.Text = orden
+
             cmdGuardarDiseño.Visible = False
 
         ElseIf vModificar = "MODIFICAR" Then
@@ -803,34 +812,38 @@ Public Class frmDiseñoGondola
                 s_bundadora = "SI"
             End If
 
-            sCadena = " NOMBREETIQUETA='" & Replace(txt_nombreetiqueta.Text, "'", "''") & ","
-            sCadena = sCadena & " NOMBRELARGO=" & check_nombre & ","
-            sCadena = sCadena & " NOMBRELARGONEGRITA=" & check_nombre_negrita & ","
-            sCadena = sCadena & " NOMBRELARGOCENTRADO=" & check_nombre_centrado & ","
-            sCadena = sCadena & " NOMBRECORTO=" & check_nombre_corto & ","
-            sCadena = sCadena & " NOMBRECORTONEGRITA=" & check_nombre_corto_neg & ","
-            sCadena = sCadena & " NOMBRECORTOCENTRADO=" & check_nombre_corto_cen & ","
-            sCadena = sCadena & " PVP=" & check_pvp & ","
-            sCadena = sCadena & " PVPNEGRITA=" & check_pvp_neg_bd & ","
-            sCadena = sCadena & " CODIGOBARRAS=" & check_cod_barras & ","
-            sCadena = sCadena & " CODIGOALEMBALAJENEGRITA=" & check_cod_barras_neg & ","
-            sCadena = sCadena & " CODIGOALEMBALAJECENTRADO=" & codigoCentrado & ","
-            sCadena = sCadena & " MODULARALTURACOD=" & modularAlturaCod & ","
-            sCadena = sCadena & " TIPOMODULARALTURACOD=" & tipoModularAlturaCod & ","
-            sCadena = sCadena & " CODIGOCUSTOM=" & codigoCustom & ","
-            sCadena = sCadena & " DispositivoPorDefecto=" & dispositivoPorDefecto & ","
-            sCadena = sCadena & " POSICIONCOD=" & posicionCod & ","
-            sCadena = sCadena & " NumeridasXLinea=" & numeridasXLinea & ","
-            sCadena = sCadena & " NUMEROCOPIAS=" & NumeorCopias & ","
-            sCadena = sCadena & " ALTURAL=" & altural & ","
-            sCadena = sCadena & " ALTURAN=" & alturan & ","
-            sCadena = sCadena & " ALTURAL2=" & altural2 & ","
-            sCadena = sCadena & " ALTURAN2=" & alturan2 & ","
-            sCadena = sCadena & " BUNDADORA='" & s_bundadora & ","
-            sCadena = sCadena & " CortaLinea=" & check_corta_linea & ","
+            sCadena = " NOMBREETIQUETA=" & txt_nombreetiqueta.Text & ";"
+            sCadena = sCadena & " NOMBRELARGO=" & check_nombre & ";"
+            sCadena = sCadena & " NOMBRELARGONEGRITA=" & check_nombre_negrita & ";"
+            sCadena = sCadena & " NOMBRELARGOCENTRADO=" & check_nombre_centrado & ";"
+            sCadena = sCadena & " NOMBRECORTO=" & check_nombre_corto & ";"
+            sCadena = sCadena & " NOMBRECORTONEGRITA=" & check_nombre_corto_neg & ";"
+            sCadena = sCadena & " NOMBRECORTOCENTRADO=" & check_nombre_corto_cen & ";"
+            sCadena = sCadena & " PVP=" & check_pvp & ";"
+            sCadena = sCadena & " PVPNEGRITA=" & check_pvp_neg_bd & ";"
+            sCadena = sCadena & " CODIGOBARRAS=" & check_cod_barras & ";"
+            sCadena = sCadena & " CODIGOALEMBALAJENEGRITA=" & check_cod_barras_neg & ";"
+            sCadena = sCadena & " CODIGOALEMBALAJECENTRADO=" & codigoCentrado & ";"
+            sCadena = sCadena & " MODULARALTURACOD=" & modularAlturaCod & ";"
+            sCadena = sCadena & " TIPOMODULARALTURACOD=" & tipoModularAlturaCod & ";"
+            sCadena = sCadena & " CODIGOCUSTOM=" & codigoCustom & ";"
+            sCadena = sCadena & " DispositivoPorDefecto=" & dispositivoPorDefecto & ";"
+            sCadena = sCadena & " POSICIONCOD=" & posicionCod & ";"
+            sCadena = sCadena & " NumeridasXLinea=" & numeridasXLinea & ";"
+            sCadena = sCadena & " NUMEROCOPIAS=" & NumeorCopias & ";"
+            sCadena = sCadena & " ALTURAL=" & altural & ";"
+            sCadena = sCadena & " ALTURAN=" & alturan & ";"
+            sCadena = sCadena & " ALTURAL2=" & altural2 & ";"
+            sCadena = sCadena & " ALTURAN2=" & alturan2 & ";"
+            sCadena = sCadena & " BUNDADORA=" & s_bundadora & ";"
+            sCadena = sCadena & " CortaLinea=" & check_corta_linea & ";"
             ' The row is located by the id shown in lb_codigoetiqueta, which
             ' CargarDatosDiseñoGondola filled from iCodigoLista.
-            ConexionBD_Detalle.Update_BD_Local("CODIGOS_ETIQUETAS", sCadena, "", False, "WHERE IDETIQUETA=" & Val(lb_codigoetiqueta.Text) & " ", False, "", "", "", -1)
+            ConexionBD_Detalle.Update_BD_Local("CODIGOS_ETIQUETAS", sCadena, "", False, "IDETIQUETA=" & Val(lb_codigoetiqueta.Text) & " ", False, "", "", "", -1)
+            Dim cmdLista As New OleDbCommand("UPDATE codigos_barras SET NOMBRE_CODIGO_BARRAS = ? WHERE ID_CODIGO_BARRAS = ?", ConexionBD_Detalle._conexion)
+            cmdLista.Parameters.AddWithValue("nombre", txt_nombreetiqueta.Text)
+            cmdLista.Parameters.AddWithValue("id", CInt(Val(lb_codigoetiqueta.Text)))
+            cmdLista.ExecuteNonQuery()
         End If
         cmdGuardarDiseño.Visible = False
         cmd_modificar.Visible = True

@@ -216,25 +216,13 @@ Public Class frm_principal
 
             Dim tamano_etiqueta = CStr(IIf(IsDBNull(REGISTRO.Item("tamano_etiqueta")) = True, "", REGISTRO.Item("tamano_etiqueta")))
             Dim descripcion_capa = ""
-            ' Unknown type codes show an empty type column. For type "4" the size picks the
-            ' suffix: type "4" with size "2" shows " Gondola 40 B". Any other size leaves plain "
-            ' Gondola".
+            ' Unknown type codes show an empty type column. Each code names the editor that a
+            ' click on the row opens (grid_etiquetas_CellClick).
             If tipo_etiqueta.Length > 0 Then
                 If tipo_etiqueta = "0" Then descripcion_capa = " Normal"
-                If tipo_etiqueta = "2" Then descripcion_capa = " Folio "
-                If tipo_etiqueta = "3" Then descripcion_capa = " Gondola "
-                If tipo_etiqueta = "4" Then
-                    'Antes etiquetas estaban separadas por Capa, Ahora se guardan todas en el DISEÑO
-                    descripcion_capa = " Gondola"
-                    Select Case tamano_etiqueta
-                        Case "1"
-                            descripcion_capa &= " 50"
-                        Case "2"
-                            descripcion_capa &= " 40 B"
-                        Case "3"
-                            descripcion_capa &= " 40 A"
-                    End Select
-                End If
+                If tipo_etiqueta = "2" Then descripcion_capa = " Gondola 50"
+                If tipo_etiqueta = "3" Then descripcion_capa = " Gondola 40"
+                If tipo_etiqueta = "4" Then descripcion_capa = " Folio"
             End If
 
 

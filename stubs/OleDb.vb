@@ -92,6 +92,8 @@ Namespace Global.System.Data.OleDb
             Sqlite = command
         End Sub
 
+        Public ReadOnly Property Parameters As New OleDbParameterCollection(Me)
+
         Public Function ExecuteReader() As OleDbDataReader
             Try
                 Return New OleDbDataReader(Sqlite.ExecuteReader())
@@ -107,6 +109,19 @@ Namespace Global.System.Data.OleDb
                 Throw OleDbException.Desde(ex)
             End Try
         End Function
+    End Class
+
+    Public Class OleDbParameterCollection
+        Private ReadOnly comando As OleDbCommand
+
+        Friend Sub New(comando As OleDbCommand)
+            Me.comando = comando
+        End Sub
+
+        ' As with OleDb, the parameters fill the "?" marks in the order they are added.
+        Public Sub AddWithValue(nombre As String, valor As Object)
+            comando.Sqlite.Parameters.Add(New SqliteParameter With {.Value = valor})
+        End Sub
     End Class
 
     Public Class OleDbDataReader

@@ -1,0 +1,71 @@
+Public Class GondolaTests
+    Private Shared Function Abrir(conexion As Object, id As Integer, de40 As Boolean) As frmDiseñoGondola
+        Dim form As frmDiseñoGondola = frmDiseñoGondola.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español", id, de40)
+        form.Show()
+        Return form
+    End Function
+
+    Private Shared Function Leer(conexion As Object, sql As String) As DataRow
+        Return New ConexionBD(conexion).ConsultaBD_DataTable(sql).Rows(0)
+    End Function
+
+    <Fact>
+    Public Sub NuevaGondolaSeGuardaYSeLista()
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim form As frmDiseñoGondola = Abrir(conexion, 0, True)
+        form.txt_nombreetiqueta.Text = "Gondola A"
+        form.bt_on_nombre.cmdOn.PerformClick()
+        Dim tile As ObjetoPanel = form.panelImpresoras.Controls(0).Controls.OfType(Of ObjetoPanel).First()
+        tile.cmdBoton.PerformClick()
+        form.cmdGuardarDiseño.PerformClick()
+        Dim fila As DataRow = Leer(conexion, "SELECT * FROM CODIGOS_ETIQUETAS")
+        Assert.Equal("Gondola A", fila("NOMBREETIQUETA"))
+        Assert.Equal("1", fila("NOMBRELARGO"))
+        Assert.Equal("0", fila("PVP"))
+        Assert.Equal("SI", fila("BUNDADORA"))
+        Assert.Equal(tile.TextoBoton, fila("IMPRESORADOS"))
+        Dim lista As DataRow = Leer(conexion, "SELECT * FROM codigos_barras")
+        Assert.Equal(CInt(fila("IDETIQUETA")), CInt(lista("ID_CODIGO_BARRAS")))
+        Assert.Equal("3", lista("tipo_etiqueta_HIJO"))
+        Assert.Equal(Today, CDate(lista("FECHA_CREACION_ETIQUETA")).Date)
+        ' After the save the next call builds a fresh window.
+        Assert.NotSame(form, Abrir(conexion, 0, False))
+    End Sub
+
+    <Fact>
+    Public Sub SinNombreNoSeGuarda()
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim form As frmDiseñoGondola = Abrir(conexion, 0, False)
+        form.bt_on_pvp.cmdOn.PerformClick()
+        AddHandler Application.Idle, AddressOf CerrarMensaje
+        form.cmdGuardarDiseño.PerformClick()
+        RemoveHandler Application.Idle, AddressOf CerrarMensaje
+        Assert.Equal(0, New ConexionBD(conexion).ConsultaBD_DataTable("SELECT * FROM CODIGOS_ETIQUETAS").Rows.Count)
+        form.cmd_Salir.PerformClick()
+    End Sub
+
+    Private Shared Sub CerrarMensaje(sender As Object, e As EventArgs)
+        SendKeys.Send("{ENTER}")
+    End Sub
+
+    <Fact>
+    Public Sub AbreBloqueadaYModificaLaFila()
+        Dim conexion As Object = BaseDatos.Crear(
+            "INSERT INTO CODIGOS_ETIQUETAS (IDETIQUETA, NOMBREETIQUETA, NOMBRELARGO, NOMBRELARGONEGRITA, CortaLinea, PVP, PVPNEGRITA, CODIGOBARRAS, CODIGOALEMBALAJENEGRITA, IMPRESORADOS, DistanciaEtiquetas, BUNDADORA) VALUES (7, 'Vieja', '0', '0', '1', '1', '0', '1', '0', 'PDF', 0, 'NO')",
+            "INSERT INTO codigos_barras VALUES (7, 'Vieja', '2026-01-01', '2', NULL)")
+        Dim form As frmDiseñoGondola = Abrir(conexion, 7, False)
+        Assert.Equal("Vieja", form.txt_nombreetiqueta.Text)
+        Assert.True(form.bt_on_pvp.Valor)
+        Assert.False(form.bt_on_nombre.Valor)
+        Assert.Equal("Impresora Seleccionada:PDF", form.lb_impresora.Text)
+        Assert.False(form.bt_on_pvp.Enabled)
+        form.cmd_modificar.PerformClick()
+        form.txt_nombreetiqueta.Text = "Nueva"
+        form.bt_on_nombre.cmdOn.PerformClick()
+        form.cmdGuardarDiseño.PerformClick()
+        Dim fila As DataRow = Leer(conexion, "SELECT * FROM CODIGOS_ETIQUETAS WHERE IDETIQUETA=7")
+        Assert.Equal("Nueva", fila("NOMBREETIQUETA"))
+        Assert.Equal("1", fila("NOMBRELARGO"))
+        Assert.Equal("Nueva", Leer(conexion, "SELECT * FROM codigos_barras")("NOMBRE_CODIGO_BARRAS"))
+    End Sub
+End Class
