@@ -25,11 +25,6 @@ Partial Public Class frmDiseñoFolio
     Dim ImpresoraPredeterminada As Integer
     Dim nombre_impresora As String
     Dim Es_la_ultima_impresora As Boolean
-    ''' <summary>
-    ''' Being Shared, this is one slot for the whole class, so every open copy of the form reads and
-    ''' overwrites the same reference.
-    ''' </summary>
-
     'Required by the Windows Form Designer
 
     Friend WithEvents Group_impresora As GroupBox
@@ -130,4 +125,14 @@ Partial Public Class frmDiseñoFolio
     Dim codigo_respuesta As String
     Dim codigo_cabecera_respuesta As String
     Private codigo_laetiqueta As String
+
+    ' Printer settings of the migration (CargarDatosMigracion).
+    Dim DatosMigra As String
+    Dim Reglamentada As Boolean
+    Dim Formulariobusquedapadre As Form
+    ' The printer column of the design's row, handed to each printer tile.
+    Dim ContCarac As String
+    Dim IDProgramadorImpresoraLibre As String
+    Dim SelControl As String
+    Dim objDiseño As Object
 End Class

@@ -73,7 +73,8 @@ Partial Public Class frmDiseñoFolio
         procesadorEmpresa = proc
         Me.Redim = tamaño
         Me.fuentetexto = idiomaTrad
-        IdEmpresa = codigolista
+        gNumEtiq = codigolista
+        gNumEtiqTexto = CStr(codigolista)
         ' Joined with no separator added, e.g. "D:\" and "P1" give "D:\P1".
         discoProcesador = discoEmpresa & procesadorEmpresa
 
@@ -85,9 +86,10 @@ Partial Public Class frmDiseñoFolio
         Traducir()
         ' Only this constructor sets -1; the parameterless one leaves IdModulo at 0.
         IdModulo = -1
-        ' The lowercased connection string is checked against both central users; on a match the
-        ' database counts as open and the company label becomes "Recipient Company".
-        If (LCase(ConexionBDAux._conexion.ConnectionString).Contains(f_Oracle_Centrales_Electricas.usuario_central) Or LCase(ConexionBDAux._conexion.ConnectionString).Contains(f_Oracle_Centrales_Electricas.usuario_replica_central)) Then
+        ' The lowercased connection string is checked against both central users (the workgroup
+        ' files that ConexionBD also checks); on a match the database counts as open and the company
+        ' label becomes "Recipient Company".
+        If (LCase(ConexionBDAux._conexion.ConnectionString).Contains("sscf.mdw") Or LCase(ConexionBDAux._conexion.ConnectionString).Contains("sgtbt.mdw")) Then
             BDAbierta = True
             mensajeIntEmp = "Recipient Company"
         End If
@@ -114,7 +116,7 @@ Partial Public Class frmDiseñoFolio
 
         Traducir()
 
-        If (LCase(ConexionBDAux._conexion.ConnectionString).Contains(f_Oracle_Centrales_Electricas.usuario_central) Or LCase(ConexionBDAux._conexion.ConnectionString).Contains(f_Oracle_Centrales_Electricas.usuario_replica_central)) Then
+        If (LCase(ConexionBDAux._conexion.ConnectionString).Contains("sscf.mdw") Or LCase(ConexionBDAux._conexion.ConnectionString).Contains("sgtbt.mdw")) Then
             BDAbierta = True
             mensajeIntEmp = "Recipient Company"
         End If
@@ -123,7 +125,7 @@ Partial Public Class frmDiseñoFolio
 
     ''' <summary>
     ''' Only the first call uses these arguments to build the form; later calls ignore them and just
-    ''' activate the existing instance.
+    ''' activate the existing instance, until Salir or a save clears Instancia.
     ''' </summary>
     Public Shared ReadOnly Property Instance(ByVal conexion As OleDb.OleDbConnection, ByVal disco As String, ByVal proc As String, ByVal tamaño As Redimensionar, ByVal idiomaTrad As String, ByVal codigolista As Int32) As frmDiseñoFolio
         Get
@@ -137,10 +139,10 @@ Partial Public Class frmDiseñoFolio
     End Property
 
     Public Sub lanzarPrincipal()
-        ' The base 320x68 layout runs with resdimensionar off, and CambiarTamaño then scales from
+        ' The designed layout is built with resdimensionar off, and CambiarTamaño then scales from
         ' the resulting Width and Height to the primary screen's working area.
         resdimensionar = False
-        dimensionarControles_320x68()
+        InitializeComponent()
 
         'Componentes involucrados en la redimension y colorear del formulario
         ColorearForm = New Colorear(Me.conectadoExterno, discoEmpresa, procesadorEmpresa, System.Reflection.Assembly.GetExecutingAssembly.GetName.Name & "." & Me.GetType.ToString)
@@ -214,7 +216,7 @@ Partial Public Class frmDiseñoFolio
         nombre = Split(IO.Path.GetFileName(conectadoExterno.DataSource), ".")(0)
         ' For the central users the name comes from the connection's Database instead of the data
         ' source file name.
-        If (LCase(conectadoExterno.ConnectionString).Contains(f_Oracle_Centrales_Electricas.usuario_central) Or LCase(conectadoExterno.ConnectionString).Contains(f_Oracle_Centrales_Electricas.usuario_replica_central)) Then
+        If (LCase(conectadoExterno.ConnectionString).Contains("sscf.mdw") Or LCase(conectadoExterno.ConnectionString).Contains("sgtbt.mdw")) Then
             nombre = conectadoExterno.Database
         End If
         Return UCase(nombre)

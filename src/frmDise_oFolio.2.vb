@@ -9,7 +9,7 @@ Partial Public Class frmDiseñoFolio
         DatosMigra = ""
         Reglamentada = False
 
-        TablaDatos = ConexionEnvio.ConsultaBD_DataTableReader(" SELECT * FROM ajustes_etiquetadora")
+        TablaDatos = ConexionBDAux.ConsultaBD_DataTableReader(" SELECT * FROM ajustes_etiquetadora")
         ' Only the first row of ajustes_etiquetadora is read; any further rows are ignored.
         If TablaDatos.Read = True Then
             ' The null check comes first so the text comparisons below only ever see a non-null
@@ -40,6 +40,8 @@ Partial Public Class frmDiseñoFolio
     Private Sub cmd_Salir_Click(sender As System.Object, e As System.EventArgs) Handles cmd_Salir.Click
         ' The reference to the parent search window is dropped before the window closes.
         Formulariobusquedapadre = Nothing
+        ' Clearing the shared instance lets Instance build a fresh window on the next call.
+        Instancia = Nothing
         ' The result is set before Close, so a caller using ShowDialog gets OK.
         Me.DialogResult = DialogResult.OK
         Me.txt_nombreetiqueta.Text = ""
@@ -47,8 +49,8 @@ Partial Public Class frmDiseñoFolio
     End Sub
     Private Sub frmDiseñoFolio_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         ' A new connection is made on every load, ahead of CargarDatosIniciales, which runs last.
-        ConexionEnvio = New ConexionBD(CadenaServer)
-        fr_horizontal.BackColor = ObtenerColor_Barras
+        ConexionBDAux = New ConexionBD(conectadoExterno)
+        fr_horizontal.BackColor = ColorearForm.ObtenerColor_Barras
         CargarDatosIniciales()
     End Sub
 

@@ -17,7 +17,7 @@ Partial Public Class frmDiseñoFolio
 
     Public Sub CargarDatosIniciales()
         Dim TblEtiq As DataTableReader
-        TblEtiq = ConsultaBD_DataTableReader(My.Resources.Msg_LoadinTblEtiqXNumEtiq & gNumEtiqTexto & My.Resources.Msg_Tabla_tblEtiquetas)
+        TblEtiq = ConexionBDAux.ConsultaBD_DataTableReader(My.Resources.Msg_LoadinTblEtiqXNumEtiq & gNumEtiqTexto & My.Resources.Msg_Tabla_tblEtiquetas)
         ' With no matching row, gEtiqcodigo and ContCarac keep their previous values. A null code
         ' becomes -1, and a null in the printer column gives ContCarac 1.
         If TblEtiq.Read Then
@@ -63,7 +63,7 @@ Partial Public Class frmDiseñoFolio
             Group_margenes.Visible = False
             Group_diseno.Visible = False
             cmdGuardarDiseño.Visible = False
-            txt_nombreetiqueta.BackColor = SetColorLayout_Object.ObtenerColor_Foco
+            txt_nombreetiqueta.BackColor = ColorearForm.ObtenerColor_Foco
             txt_nombreetiqueta.Focus()
 
         Else
@@ -167,7 +167,7 @@ Partial Public Class frmDiseñoFolio
 
         SqlEt = My.Resources.Msg_loadDatos & gNumEtiq & ""
 
-        DtReader = ConsultaBD_DataTableReader(SqlEt)
+        DtReader = ConexionBDAux.ConsultaBD_DataTableReader(SqlEt)
         lb_codigoetiqueta.Text = CStr(gNumEtiq)
 
         ' If several rows come back, each one overwrites the controls, so the last row wins.
@@ -308,7 +308,7 @@ Partial Public Class frmDiseñoFolio
             objpanel_Imp.TextoBoton = NombreImpresora.ToString
             objpanel_Imp.FuenteTextoBoton = New Font("Arial", 9, FontStyle.Bold)
             objpanel_Imp.Anchor = AnchorStyles.Top + AnchorStyles.Bottom + AnchorStyles.Left + AnchorStyles.Right
-            objpanel_Imp.ColorMarcoBoton = SetColorLayout_Object.ObtenerColor_MarcoBoton
+            objpanel_Imp.ColorMarcoBoton = ColorearForm.ObtenerColor_MarcoBoton
             objpanel_Imp.MostrarImagen = False
             objpanel_Imp.VisibleLabel = False
 
@@ -356,13 +356,13 @@ Partial Public Class frmDiseñoFolio
         Dim Color_Etiq As Color
         Select Case TipoEtiqueta
             Case 0
-                Color_Etiq = SetColorLayout_Object.ObtenerColor_Foco
+                Color_Etiq = ColorearForm.ObtenerColor_Foco
             Case 1
-                Color_Etiq = SetColorLayout_Object.ObtenerColor_Foco
+                Color_Etiq = ColorearForm.ObtenerColor_Foco
             Case 2
-                Color_Etiq = SetColorLayout_Object.ObtenerColor_Foco
+                Color_Etiq = ColorearForm.ObtenerColor_Foco
             Case 3
-                Color_Etiq = SetColorLayout_Object.ObtenerColor_Foco
+                Color_Etiq = ColorearForm.ObtenerColor_Foco
             ' Any value outside 0 to 3 returns the default Color, which is Color.Empty.
             Case Else
 
@@ -400,7 +400,7 @@ Partial Public Class frmDiseñoFolio
         Dim GuardarEtiq_CMD As String = My.Resources.Msg_UltimoCod_etiqXNumEtiq & nNumetiq & My.Resources.Msg_LoadultimoCod_etiq
         Dim DtReader As DataTableReader
 
-        DtReader = ConsultaBD_DataTableReader(GuardarEtiq_CMD)
+        DtReader = ConexionBDAux.ConsultaBD_DataTableReader(GuardarEtiq_CMD)
         If DtReader.Read Then
             etiq_Cod = DtReader.Item(My.Resources.Msg_etiqcodigo)
         End If

@@ -2,7 +2,7 @@ Partial Public Class frmDiseñoFolio
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Set to Nothing once a design has been saved.
+    ''' Never set; the save clears the window's slot Instancia (dise_oFolio.vb).
     ''' </summary>
     Shared _form As frmDiseñoFolio
 
@@ -253,10 +253,10 @@ Partial Public Class frmDiseñoFolio
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         ' The dialog result is already OK before the save runs. If saving throws, the remaining
         ' steps are skipped.
-        GuardarBBDD_addfolio()
+        GuardarDiseño()
         ' The modify button becomes visible only after a successful save call.
         cmd_modificar.Visible = True
-        _form = Nothing
+        Instancia = Nothing
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
         txt_nombreetiqueta.Text = ""
         Me.Close()

@@ -5,6 +5,11 @@ Partial Public Class frmDiseñoFolio
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
+    ''' sGrabandoReg for a new design, sModReg once cmd_modificar is used.
+    ''' </summary>
+    Dim sEstadoRegistro As String = sGrabandoReg
+
+    ''' <summary>
     ''' Saves the layout as a new record when sEstadoRegistro equals sGrabandoReg, or updates the
     ''' record numbered in lb_codigoetiqueta when it equals sModReg. In any other state nothing is
     ''' written, but the form still closes with DialogResult.OK.
@@ -22,7 +27,7 @@ Partial Public Class frmDiseñoFolio
         Dim pos_nombre_a, pos_nombre_b, pos_nombre_c, pos_nombre_d, pos_nombre_e, pos_nombre_f As Integer
 
         Dim sSql As String = sSelectFolioPosiciones03
-        Dim dt_marca As DataTableReader = ConsultaBD_DataTableReader(sSql)
+        Dim dt_marca As DataTableReader = ConexionBDAux.ConsultaBD_DataTableReader(sSql)
         Dim id_posicion_etiqueta As Integer
         ' The new id is the value read from the first row plus one. For example, a stored 7 gives
         ' 8. With no rows or a null value it starts at 1. The id is computed before either branch,
@@ -41,7 +46,7 @@ Partial Public Class frmDiseñoFolio
             Dim ds_e As DataTable = New DataTable()
             ' The command builder derives the INSERT from this select, so the select must return
             ' every column the new row sets.
-            Dim da_e = New OleDb.OleDbDataAdapter(sSelectFolioPosiciones03New, _conexion)
+            Dim da_e = New OleDb.OleDbDataAdapter(sSelectFolioPosiciones03New, ConexionBDAux._conexion)
             Dim cb_e = New OleDb.OleDbCommandBuilder(da_e)
             ' Passing True makes the builder name its parameters after the columns rather than by
             ' position.
@@ -166,6 +171,7 @@ Partial Public Class frmDiseñoFolio
             nueva_fila_ae("col_n_ancho_etiq_mm") = IIf(IsDBNull(Val(txt_anchoetiqueta.Text)), sAnchoImage24, Val(txt_anchoetiqueta.Text))
             nueva_fila_ae("col_n_alto_papel_mm") = IIf(IsDBNull(Val(txt_altopapel.Text)), sAlgoImage24, Val(txt_altopapel.Text))
             nueva_fila_ae("col_n_ancho_papel_mm") = IIf(IsDBNull(Val(txt_anchopapel.Text)), sAnchoImage24, Val(txt_anchopapel.Text))
+            nueva_fila_ae("col_s_impresora") = gEtiqImpres
             nueva_fila_ae("col_s_plantilla") = IIf(IsDBNull(sPath), "", sPath)
             ' ToShortDateString follows the current culture, so the stored text format depends on
             ' the machine's regional settings.
@@ -183,7 +189,13 @@ Partial Public Class frmDiseñoFolio
             cb_e.Dispose()
             da_e.Dispose()
             'GRABACION DE NUEVO REGISTRO
-            Dim cant_GRABAPosicion_Articulo As Integer = GrabacionBD(sGrabaNuevaImpEtiqueta)
+            ' The design's row in codigos_barras, which the main window lists, with kind "4".
+            Dim cmd_cb As New OleDb.OleDbCommand(sGrabaNuevaImpEtiqueta, ConexionBDAux._conexion)
+            cmd_cb.Parameters.AddWithValue("ID_CODIGO_BARRAS", CInt(id_posicion_nueva))
+            cmd_cb.Parameters.AddWithValue("NOMBRE_CODIGO_BARRAS", txt_nombreetiqueta.Text)
+            cmd_cb.Parameters.AddWithValue("FECHA_CREACION_ETIQUETA", Now)
+            cmd_cb.Parameters.AddWithValue("tipo_etiqueta_HIJO", "4")
+            Dim cant_GRABAPosicion_Articulo As Integer = cmd_cb.ExecuteNonQuery()
             cmdGuardarDiseño.Visible = False
 
         Else
@@ -267,36 +279,36 @@ Partial Public Class frmDiseñoFolio
                 pos_nombre_f = txt_f.Text
 
 
-                ' Doubling single quotes keeps a quote inside the text from ending the SQL
-                ' literal. The flags and sizes are concatenated as they stand, so each must
-                ' already be in a form the database accepts.
-                sentencia = "UPDATE Tbl_Posiciones_Impresion_Etiqueta  SET  col_n_numero_etiq_x_fila = '" & Replace(txt_nombreetiqueta.Text, "'", "''") & "', " &
-                    "col_s_visible_nombre = " & Cen_nombre & ", " &
-                    "col_s_negrita_nombre = " & neg_nombre & ", " &
-                    "col_s_visible_talla = " & cen_talla & ", " &
-                    "col_s_negrita_talla  = " & neg_talla & ", " &
-                    "col_s_visible_color = " & cen_color & ", " &
-                    "col_s_negrita_color = " & neg_color & ", " &
-                    "col_s_visible_pvp = " & cen_pvp & ", " &
-                    "col_s_negrita_pvp = " & neg_pvp & ", " &
-                    "col_s_visible_codigo_barras = " & cen_codigoBarra & ", " &
-                    "col_s_negrita_codigobarras = " & neg_codigoBarra & ", " &
-                    "col_n_posicion_nombre_a = " & pos_nombre_a & ", " &
-                    "col_n_posicion_nombre_b  = " & pos_nombre_b & ", " &
-                    "col_n_posicion_nombre_c = " & pos_nombre_c & ", " &
-                    "col_n_posicion_nombre_d = " & pos_nombre_d & ", " &
-                    "col_n_posicion_nombre_e = " & pos_nombre_e & ", " &
-                    "col_n_posicion_nombre_f = " & pos_nombre_f & ", " &
-                    "col_n_numero_etiq_x_fila = " & etiqxfila & ", " &
-                    "col_n_numero_etiq_x_columna = " & etixcol & ", " &
-                    "col_n_alto_etiq_mm = " & altoetiqueta & ", " &
-                    "col_n_ancho_etiq_mm = " & anchoetiqueta & ", " &
-                    "col_n_alto_papel_mm = " & altopapel & ", " &
-                    "col_n_ancho_papel_mm = " & anchopapel & ", " &
-                    "col_s_plantilla = '" & Replace(sPath, "'", "''") & ", "
+                ' Update_BD_Local takes "campo = valor;" pairs and writes each value as its
+                ' column's type asks (text quoted, numbers bare).
+                sentencia = "col_s_nombre = " & txt_nombreetiqueta.Text & ";" &
+                    "col_s_visible_nombre = " & Cen_nombre & ";" &
+                    "col_s_negrita_nombre = " & neg_nombre & ";" &
+                    "col_s_visible_talla = " & cen_talla & ";" &
+                    "col_s_negrita_talla  = " & neg_talla & ";" &
+                    "col_s_visible_color = " & cen_color & ";" &
+                    "col_s_negrita_color = " & neg_color & ";" &
+                    "col_s_visible_pvp = " & cen_pvp & ";" &
+                    "col_s_negrita_pvp = " & neg_pvp & ";" &
+                    "col_s_visible_codigo_barras = " & cen_codigoBarra & ";" &
+                    "col_s_negrita_codigobarras = " & neg_codigoBarra & ";" &
+                    "col_n_posicion_nombre_a = " & pos_nombre_a & ";" &
+                    "col_n_posicion_nombre_b  = " & pos_nombre_b & ";" &
+                    "col_n_posicion_nombre_c = " & pos_nombre_c & ";" &
+                    "col_n_posicion_nombre_d = " & pos_nombre_d & ";" &
+                    "col_n_posicion_nombre_e = " & pos_nombre_e & ";" &
+                    "col_n_posicion_nombre_f = " & pos_nombre_f & ";" &
+                    "col_n_numero_etiq_x_fila = " & etiqxfila & ";" &
+                    "col_n_numero_etiq_x_columna = " & etixcol & ";" &
+                    "col_n_alto_etiq_mm = " & altoetiqueta & ";" &
+                    "col_n_ancho_etiq_mm = " & anchoetiqueta & ";" &
+                    "col_n_alto_papel_mm = " & altopapel & ";" &
+                    "col_n_ancho_papel_mm = " & anchopapel & ";" &
+                    "col_s_impresora = " & gEtiqImpres & ";" &
+                    "col_s_plantilla = " & sPath & ";"
                 ' Val of the label text picks the record. A label without a leading number gives 0
                 ' in the WHERE clause.
-                Update_BD_Local(STABLAPosicon_Impresion_Etiqueta, sentencia, "", False, "where col_n_id_posicion_etiqueta=" & Val(lb_codigoetiqueta.Text) & sNulabtest, False, "", "", "", -1L)
+                ConexionBDAux.Update_BD_Local(STABLAPosicon_Impresion_Etiqueta, sentencia, "", False, "col_n_id_posicion_etiqueta=" & Val(lb_codigoetiqueta.Text) & sNulabtest, False, "", "", "", -1L)
 
             End If
 

@@ -3,7 +3,7 @@ Partial Public Class frmDiseñoFolio
     Inherits System.Windows.Forms.Form
 
     Private _ColoreadorFondos As Colorear
-    Dim ope_dato As String
+    Dim ope_dato As String = "Diseño Etiquetas"
     Dim columna1 As Long
     Dim impresora As String
     Dim accion As String
@@ -12,7 +12,7 @@ Partial Public Class frmDiseñoFolio
 
 
     ''' <summary>
-    ''' ope_dato must be set before the first name change, since Contains on an unset string throws.
+    ''' ope_dato names the window's operation; a design operation shows the size and colour lines.
     ''' Or evaluates all four tests every time.
     ''' </summary>
     Private Sub CargaControles(sender As Object, e As EventArgs) Handles txt_nombreetiqueta.TextChanged
@@ -322,7 +322,8 @@ Partial Public Class frmDiseñoFolio
 
     Private Sub cmd_modificar_Click(sender As Object, e As EventArgs) Handles cmd_modificar.Click
 
-        HabilitarEdicion()
+        Desbloq_Datos_Etiq()
+        sEstadoRegistro = sModReg
         cmd_modificar.Visible = False
         cmdGuardarDiseño.Visible = True
         ' Later name changes read this value and keep the save button visible.
@@ -406,16 +407,15 @@ Partial Public Class frmDiseñoFolio
     End Sub
 
     ''' <summary>
-    ''' Resets all six preset buttons so only the one just picked stays green; _ColoreadorFondos
-    ''' must be assigned before any preset is clicked.
+    ''' Resets all six preset buttons so only the one just picked stays green.
     ''' </summary>
     Public Sub limpiarColor()
-        cmd40.BackColor = _ColoreadorFondos.ObtenercolorFondoBoton
-        cmd60.BackColor = _ColoreadorFondos.ObtenercolorFondoBoton
-        cmd80.BackColor = _ColoreadorFondos.ObtenercolorFondoBoton
-        cmd27.BackColor = _ColoreadorFondos.ObtenercolorFondoBoton
-        cmd33.BackColor = _ColoreadorFondos.ObtenercolorFondoBoton
-        cmd44.BackColor = _ColoreadorFondos.ObtenercolorFondoBoton
+        cmd40.BackColor = ColorearForm.ObtenercolorFondoBoton
+        cmd60.BackColor = ColorearForm.ObtenercolorFondoBoton
+        cmd80.BackColor = ColorearForm.ObtenercolorFondoBoton
+        cmd27.BackColor = ColorearForm.ObtenercolorFondoBoton
+        cmd33.BackColor = ColorearForm.ObtenercolorFondoBoton
+        cmd44.BackColor = ColorearForm.ObtenercolorFondoBoton
 
     End Sub
 
@@ -487,6 +487,17 @@ Partial Public Class frmDiseñoFolio
 
 #End Region
 
+
+    ''' <summary>
+    ''' What a printer tile carries: the printer's name.
+    ''' </summary>
+    Private Class Objpanel_nombreImpresora
+        Public ReadOnly Property NombreImpresora As String
+
+        Public Sub New(ByVal ContCarac As String, ByVal NombreImpresora As String)
+            Me.NombreImpresora = NombreImpresora
+        End Sub
+    End Class
 
     ''' <summary>
     ''' Holds two width values as text, fixed at construction.

@@ -17,3 +17,16 @@ CREATE TABLE Idioma (Buscar VARCHAR(255), Nuevo VARCHAR(255), activo BOOLEAN);
 -- "0" normal label, "2" gondola 50, "3" gondola 40, "4" folio sheet.
 CREATE TABLE codigos_barras (ID_CODIGO_BARRAS INT PRIMARY KEY, NOMBRE_CODIGO_BARRAS VARCHAR(255),
   FECHA_CREACION_ETIQUETA DATETIME NOT NULL, tipo_etiqueta_HIJO VARCHAR(10), tamano_etiqueta VARCHAR(10));
+-- Folio sheet designs (frmDiseñoFolio), one row each; its id is also the design's ID_CODIGO_BARRAS.
+-- The col_s_ on/off columns hold '1' (on) or '0'; sizes and margins a-f are in mm.
+CREATE TABLE Tbl_Posiciones_Impresion_Etiqueta (col_n_id_posicion_etiqueta INT PRIMARY KEY, col_s_nombre VARCHAR(255),
+  col_s_visible_nombre VARCHAR(10), col_s_negrita_nombre VARCHAR(10), col_s_centrado_nombre VARCHAR(10),
+  col_s_visible_talla VARCHAR(10), col_s_negrita_talla VARCHAR(10), col_s_centrado_talla VARCHAR(10),
+  col_s_visible_color VARCHAR(10), col_s_negrita_color VARCHAR(10), col_s_centrado_color VARCHAR(10),
+  col_s_visible_pvp VARCHAR(10), col_s_negrita_pvp VARCHAR(10), col_s_centrado_pvp VARCHAR(10),
+  col_s_visible_codigo_barras VARCHAR(10), col_s_negrita_codigobarras VARCHAR(10), col_s_centrado_codigobarras VARCHAR(10),
+  col_n_posicion_nombre_a INT, col_n_posicion_nombre_b INT, col_n_posicion_nombre_c INT, col_n_posicion_nombre_d INT,
+  col_n_posicion_nombre_e INT, col_n_posicion_nombre_f INT, col_n_numero_etiq_x_fila INT, col_n_numero_etiq_x_columna INT,
+  col_n_alto_etiq_mm INT, col_n_ancho_etiq_mm INT, col_n_alto_papel_mm INT, col_n_ancho_papel_mm INT,
+  col_s_impresora VARCHAR(255), col_s_plantilla VARCHAR(255), col_d_fecha_validacion DATETIME,
+  col_alta_baja_incluye_etiqueta INT, col_n_pred INT);
