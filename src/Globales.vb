@@ -10,7 +10,7 @@ Public Module Globales
     Public gNumEtiqTexto As String
     Public gEtiqcodigo As Long
     Public gAncho As Integer
-    Public gEtiqImpres As String
+    Public gEtiqImpres As String = ""
 
     ' Saving a folio sheet design: table Tbl_Posiciones_Impresion_Etiqueta and its row in codigos_barras.
     Public Const STABLAPosicon_Impresion_Etiqueta As String = "Tbl_Posiciones_Impresion_Etiqueta"
