@@ -115,12 +115,11 @@ Partial Public Class frm_imprimiretiquetas
         idiomaTraduccion = idiomaTrad
         ' Concatenated as given, with no separator: disk "A1" and processor "B2" give "A1B2".
         discoProcesador = discoActivo & procesadorActivo
-        ' These three calls run before InitializeComponent, so the designer controls have not yet
-        ' been created by it when they execute.
+        ' The designer controls are created first, so that lanzarPrincipal colours and sizes them.
+        InitializeComponent()
         AbroConexionInformes()
         nombreBD = obtenerNombreBD()
         lanzarPrincipal()
-        InitializeComponent()
         ' Only this constructor sets -1. The parameterless one leaves idIdioma at its Long default
         ' of 0.
         idIdioma = -1
@@ -149,8 +148,8 @@ Partial Public Class frm_imprimiretiquetas
         ' Unlike the other constructor, the resize helper is created here from this form's own
         ' connection.
         reDimension = New Redimensionar(conexBD_LeerDatos, discoActivo, procesadorActivo)
-        lanzarPrincipal()
         InitializeComponent()
+        lanzarPrincipal()
         If LCase(C_ConexionBD._conexion.ConnectionString).Contains(UtilidadesMultilenguaje.obtenerTextoIdioma(7465)) Or LCase(C_ConexionBD._conexion.ConnectionString).Contains(UtilidadesMultilenguaje.obtenerTextoIdioma(7474)) Then
             MysqlEsActivo = True
             mostrarPrecios = UtilidadesMultilenguaje.obtenerTextoIdioma(23496)

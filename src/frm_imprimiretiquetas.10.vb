@@ -54,17 +54,17 @@ Partial Public Class frm_imprimiretiquetas
 			name_bold = nombre_negrita
 			name_center = nombre_centrado
 			_talla = talla
-			talla_bold = talla_negrita
-			talla_center = talla_centrado
+			_Talla_negrita = talla_negrita
+			_Talla_centrado = talla_centrado
 			_color = color
-			color_bold = color_negrita
-			color_center = color_centrado
+			_Color_negrita = color_negrita
+			_Color_centrado = color_centrado
 			_pvp = pvp
-			pvp_bold = pvp_negrita
-			pvp_center = pvp_centrado
-			codigo_barras = codigobarras
-			codigo_barras_bold = codigobarras_negrita
-			codigo_barras_center = codigobarras_centrado
+			_Pvp_negrita = pvp_negrita
+			_Pvp_centrado = pvp_centrado
+			_Codigobarras = codigobarras
+			_Codigobarras_negrita = codigobarras_negrita
+			_Codigobarras_centrado = codigobarras_centrado
 			_orden = orden
 			Me.tamaño_fuente_nombre = tamaño_fuente_nombre
 			Me.tamaño_fuente_talla = tamaño_fuente_talla
@@ -73,10 +73,10 @@ Partial Public Class frm_imprimiretiquetas
 			Me.tamaño_fuente_codigobarras = tamaño_fuente_codigo_barras
 			_filas = filas
 			_columnas = columnas
-			alto_etiqueta = altoetiqueta
-			ancho_etiqueta = anchoetiqueta
-			alto_papel = altopapel
-			ancho_papel = anchopapel
+			_Altoetiqueta = altoetiqueta
+			_Anchoetiqueta = anchoetiqueta
+			_Altopapel = altopapel
+			_Anchopapel = anchopapel
 			_impresora = impresora
 			_fecha = fecha
 		End Sub
@@ -130,7 +130,7 @@ Partial Public Class frm_imprimiretiquetas
 	Private Function rellenar(ByVal codigo As String) As String
 		Dim auxcod As String
 		auxcod = codigo
-		For i = Len(codigo) To 6
+		For i As Integer = Len(codigo) To 6
 			auxcod = "0" & auxcod
 		Next
 		Return auxcod
@@ -152,11 +152,11 @@ Partial Public Class frm_imprimiretiquetas
 		Dim separacion_y_izquierda As Single = 5
 		While (i <= total)
 			Dim impresas As Integer = 0
-			' Column 7 holds how many copies each row wants. The first row whose running total
+			' Column 5 holds how many copies each row wants. The first row whose running total
 			' exceeds paso owns the current label. For example, with counts 2 and 3, paso 0–1
 			' picks row 0 and paso 2–4 picks row 1.
 			For c As Integer = 0 To grid_seleccion.Rows.Count - 1
-				impresas += grid_seleccion.Rows(c).Cells(7).Value ' Obtenemos la suma de las etiquetas que vamos a imprimir
+				impresas += grid_seleccion.Rows(c).Cells(5).Value ' Obtenemos la suma de las etiquetas que vamos a imprimir
 				If impresas > paso Then
 					j = c
 					Exit For
@@ -284,7 +284,7 @@ Partial Public Class frm_imprimiretiquetas
 		While (i <= total)
 			Dim impresas As Integer = 0
 			For c As Integer = 0 To grid_seleccion.Rows.Count - 1
-				impresas += grid_seleccion.Rows(c).Cells(7).Value ' Obtenemos la suma de las etiquetas que vamos a imprimir
+				impresas += grid_seleccion.Rows(c).Cells(5).Value ' Obtenemos la suma de las etiquetas que vamos a imprimir
 				If impresas > paso Then
 					j = c
 					Exit For
@@ -357,9 +357,9 @@ Partial Public Class frm_imprimiretiquetas
 	Private Sub print(sender As Object, e As EventArgs)
 		' Calcular el numero de etiquetas totales a imprimir
 		Dim objetoPrint As New PrintDocument
-		' Adds up the copies requested in column 7 over all selected rows.
+		' Adds up the copies requested in column 5 over all selected rows.
 		For Each fila As DataGridViewRow In grid_seleccion.Rows
-			Dim impresas As Integer = fila.Cells(7).Value ' Obtenemos la suma de las etiquetas que vamos a imprimir
+			Dim impresas As Integer = fila.Cells(5).Value ' Obtenemos la suma de las etiquetas que vamos a imprimir
 			total += impresas
 		Next
 		etiquetasimprimir = total
@@ -369,7 +369,7 @@ Partial Public Class frm_imprimiretiquetas
 			' Every page is drawn by ImprimirNombre, the two-column layout.
 			AddHandler objetoPrint.PrintPage, AddressOf ImprimirNombre
 			objetoPrint.Print()
-			instancia = Nothing
+			_Instance = Nothing
 			columna = 0
 			Me.Close()
 			contador = contador + 1
@@ -388,7 +388,7 @@ Partial Public Class frm_imprimiretiquetas
 
 		' Header clicks report RowIndex -1 and are ignored.
 		If (e.RowIndex > -1) Then
-			If e.ColumnIndex = grid_seleccion_2.Columns("delete").Index Then
+			If e.ColumnIndex = grid_seleccion_2.Columns("Borrar").Index Then
 				grid_seleccion_2.Rows.RemoveAt(e.RowIndex)
 			End If
 		End If
@@ -396,7 +396,7 @@ Partial Public Class frm_imprimiretiquetas
 
 	Private Sub Quitar_Fila2(sender As Object, e As DataGridViewCellEventArgs) Handles grid_seleccion.CellClick
 		If e.RowIndex > -1 Then
-			If e.ColumnIndex = grid_seleccion.Columns("borrar").Index Then
+			If e.ColumnIndex = grid_seleccion.Columns("Borrar2").Index Then
 				' Both grids are removed at the same index, which relies on their rows being
 				' paired one-to-one in order.
 				grid_seleccion.Rows.RemoveAt(e.RowIndex)

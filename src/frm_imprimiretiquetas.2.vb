@@ -35,6 +35,17 @@ Partial Public Class frm_imprimiretiquetas
         restriccionModificar = C.ObtenerRestriccionModificar(Me.Name)
     End Sub
 
+    ''' <summary>
+    ''' Takes the connection, the disk and processor ids and the resize helper that the constructor
+    ''' was given, for lanzarPrincipal.
+    ''' </summary>
+    Private Sub InicializarDatos()
+        conexion = conexBD_LeerDatos
+        NOMBRETABLAPUNTEROBBDD = discoActivo
+        NOMBREELEMENTOBBDD = procesadorActivo
+        R = reDimension
+    End Sub
+
     Private Sub Traducir()
         If NOMBRETABLA <> "" Then
             ' _Loaded stays False while the form is translated and is set back afterwards.
@@ -53,9 +64,9 @@ Partial Public Class frm_imprimiretiquetas
 
     Public Function obtenerNombreBD() As String
         Dim nombre As String = ""
-        nombre = Split(Path.GetFileName(conexion.DataSource), "")(0)
+        nombre = Split(Path.GetFileName(conexBD_LeerDatos.DataSource), "")(0)
         ' For some connection strings the Database property replaces the file-derived name.
-        If LCase(conexion.ConnectionString).Contains("") Or LCase(conexion.ConnectionString).Contains("") Then nombre = conexion.Database
+        If LCase(conexBD_LeerDatos.ConnectionString).Contains("") Or LCase(conexBD_LeerDatos.ConnectionString).Contains("") Then nombre = conexBD_LeerDatos.Database
         Return UCase(nombre)
     End Function
 

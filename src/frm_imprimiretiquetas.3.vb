@@ -4,7 +4,7 @@ Partial Public Class frm_imprimiretiquetas
     Inherits System.Windows.Forms.Form
 
     Dim conn As OleDbConnection
-    Dim vcargo As String
+    Dim vcargo As String = ""
     Dim _cantidadetiquetas As Integer
 
     Private Shared _frm_imprimiretiquetas As frm_imprimiretiquetas
@@ -18,7 +18,7 @@ Partial Public Class frm_imprimiretiquetas
 
     Private Sub frm_imprimiretiquetas_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        _conexionBD = New ConexionBD(conn)
+        _conexionBD = New ConexionBD(conexBD_LeerDatos)
 
         ' Widths are percentages of the grid width and add up to 99.9%; with a 1000 px grid the
         ' columns get 200, 399, 100, 100 and 200.
@@ -39,7 +39,7 @@ Partial Public Class frm_imprimiretiquetas
         grid_seleccion.Columns(6).Width = grid_seleccion.Width * 0.01 / 100 'titulo stock
 
         ' Contains is a case-sensitive substring test, so any role that includes one of these
-        ' words counts; vcargo must be set before the form loads or this line throws.
+        ' words counts; with no role set (vcargo empty) none does.
         If vcargo.Contains("instructor") Or
             vcargo.Contains("conductor") Or
             vcargo.Contains("evaluador") Or
@@ -218,7 +218,7 @@ Partial Public Class frm_imprimiretiquetas
 
         ' The label shows the button text built from the type and model, not imp_nombre.
         lblNomEtiqueta.Text = obj_panel.TextoBoton
-        SELECCIONARETIQUETA(id_imp)
+        cargaretiqueta(id_imp)
 
 
     End Sub
@@ -246,7 +246,7 @@ Partial Public Class frm_imprimiretiquetas
 
     Private Sub bt_salir_imprimir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bt_salir_imprimir.Click
         ' Clears the shared reference and the label count before closing.
-        _frm_imprimiretiquetas = Nothing
+        _Instance = Nothing
         _cantidadetiquetas = 0
         Me.Close()
     End Sub
@@ -390,7 +390,7 @@ Partial Public Class frm_imprimiretiquetas
         ' instead.
         If (txt_codigoproducto.Text <> "") Then
 
-            codigo = txt_codigoproducto.Text
+            codigoProduct = txt_codigoproducto.Text
             While (grid_productos.Rows.Count > 0)
                 grid_productos.Rows.RemoveAt(0)
             End While

@@ -1,8 +1,32 @@
 Partial Public Class frm_imprimiretiquetas
     Inherits Form
 
+    Dim ID As Long
     ''' <summary>
-    ''' Looks up codigo_consulta in up to three passes and adds one grid row per match. The first
+    ''' How the shop keeps its codes: "SKU" searches the size/colour variants first, and the
+    ''' presentation markers or IND-4 to IND-6 narrow the product pass. Empty: no marker.
+    ''' </summary>
+    Dim web_sku As String = ""
+    ' Names of the code columns of Talla_color_productos and Producto.
+    Dim SKU As String = "SKU"
+    Dim CodigoBarra As String = "CodigoBarra"
+    Dim CodigoBarra_Presentacion As String = "CodigoBarra_Presentacion"
+    Dim Indicador_Presentaciones_manual1 As String = "IND-1"
+    Dim Indicador_Presentaciones_manual2 As String = "IND-2"
+    Dim Indicador_Presentaciones_manual3 As String = "IND-3"
+
+    ''' <summary>
+    ''' True when some product hangs on the size/colour variant (or is the product) with this id.
+    ''' </summary>
+    Private Function existerow(ByVal ID As Long) As Boolean
+        Dim consulta As New OleDb.OleDbCommand("SELECT IDProducto FROM Producto WHERE IDTallaColor = ? OR IDProducto = ?", conexBD_LeerDatos)
+        consulta.Parameters.AddWithValue("@IDTallaColor", ID)
+        consulta.Parameters.AddWithValue("@IDProducto", ID)
+        Return consulta.ExecuteReader().Read()
+    End Function
+
+    ''' <summary>
+    ''' Looks up codigoProduct in up to three passes and adds one grid row per match. The first
     ''' two passes search size/colour variants and run only when web_sku holds an SKU marker. The
     ''' third searches products and runs only when neither variant pass found a row. ID ends up
     ''' holding the id of the last row read, or 0 when no query returned a row.
@@ -21,8 +45,8 @@ Partial Public Class frm_imprimiretiquetas
                 ' Quotes in the code are doubled so the value stays inside the SQL literal. SKU,
                 ' CodigoBarra and CodigoBarra_Presentacion are column names and are inserted as
                 ' they are. A match on any of the three columns counts.
-                Dim Consulta_sql As String = "SELECT* FROM Talla_color_productos WHERE " & SKU & "='" & Replace(codigo_consulta, "'", "''") & "' OR " & CodigoBarra & "='" & Replace(codigo_consulta, "'", "''") & "' OR " & CodigoBarra_Presentacion & "='" & Replace(codigo_consulta, "'", "''") & "'"
-                Dim lector1 As DataTableReader = ConsultaBD_DataTableReader(Consulta_sql)
+                Dim Consulta_sql As String = "SELECT* FROM Talla_color_productos WHERE " & SKU & "='" & Replace(codigoProduct, "'", "''") & "' OR " & CodigoBarra & "='" & Replace(codigoProduct, "'", "''") & "' OR " & CodigoBarra_Presentacion & "='" & Replace(codigoProduct, "'", "''") & "'"
+                Dim lector1 As DataTableReader = C_ConexionBD.ConsultaBD_DataTableReader(Consulta_sql)
                 ' Only the first matching variant is used, even when several rows match.
                 If lector1.Read Then
                     ID = lector1("IDTallaColor")
@@ -34,7 +58,7 @@ Partial Public Class frm_imprimiretiquetas
                             ' IDTallaColor and the IDProducto match. Every active product tied to
                             ' the variant adds its own row.
                             Dim Consultaproducto_con_tallacolor As String = "SELECT* FROM Producto WHERE IDTallaColor=" & ID & " AND Activo=1 OR IDProducto=" & ID & " AND Activo=1 "
-                            Dim lector2 As DataTableReader = ConsultaBD_DataTableReader(Consultaproducto_con_tallacolor)
+                            Dim lector2 As DataTableReader = C_ConexionBD.ConsultaBD_DataTableReader(Consultaproducto_con_tallacolor)
                             Do While lector2.Read
 
                                 ' These columns are read without a DBNull check, so a null in any
@@ -125,8 +149,8 @@ Partial Public Class frm_imprimiretiquetas
             If web_sku.Contains("SKU") Or web_sku.Contains("sku") Or web_sku.Contains("Sku") Or web_sku.Contains("sKU") Then
                 ' Second pass: the same variant table, matched only on barcode and presentation
                 ' barcode.
-                Dim Consulta_sql As String = "SELECT* FROM Talla_color_productos WHERE " & CodigoBarra & "='" & Replace(codigo_consulta, "'", "''") & "' OR " & CodigoBarra_Presentacion & "='" & Replace(codigo_consulta, "'", "''") & "'"
-                Dim lector As DataTableReader = ConsultaBD_DataTableReader(Consulta_sql)
+                Dim Consulta_sql As String = "SELECT* FROM Talla_color_productos WHERE " & CodigoBarra & "='" & Replace(codigoProduct, "'", "''") & "' OR " & CodigoBarra_Presentacion & "='" & Replace(codigoProduct, "'", "''") & "'"
+                Dim lector As DataTableReader = C_ConexionBD.ConsultaBD_DataTableReader(Consulta_sql)
 
                 If lector.Read Then
                     ID = lector("IDTallaColor")
@@ -135,7 +159,7 @@ Partial Public Class frm_imprimiretiquetas
                     If web_sku.Contains("SKU") Or web_sku.Contains("sku") Or web_sku.Contains("Sku") Or web_sku.Contains("sKU") Then
                         If existerow(ID) Then
                             Dim Consultaproducto_con_tallacolor As String = "SELECT* FROM Producto WHERE IDTallaColor=" & ID & " AND Activo=1 OR IDProducto=" & ID & " AND Activo=1 "
-                            Dim lector2 As DataTableReader = ConsultaBD_DataTableReader(Consultaproducto_con_tallacolor)
+                            Dim lector2 As DataTableReader = C_ConexionBD.ConsultaBD_DataTableReader(Consultaproducto_con_tallacolor)
                             Do While lector2.Read
 
                                 descripcioncategoria = lector2("Descripcioncategoria")
@@ -215,7 +239,7 @@ Partial Public Class frm_imprimiretiquetas
         If encontrado = False And encontrado2 = False Then
             Dim Consultasql As String
             If web_sku.Contains("SKU") Or web_sku.Contains("sku") Or web_sku.Contains("Sku") Or web_sku.Contains("sKU") Then
-                Consultasql = "SELECT* FROM Producto WHERE Activo=1 AND (" & SKU & "='" & Replace(codigo_consulta, "'", "''") & "' OR " & CodigoBarra & "='" & Replace(codigo_consulta, "'", "''") & "' OR " & CodigoBarra_Presentacion & "='" & Replace(codigo_consulta, "'", "''") & "')"
+                Consultasql = "SELECT* FROM Producto WHERE Activo=1 AND (" & SKU & "='" & Replace(codigoProduct, "'", "''") & "' OR " & CodigoBarra & "='" & Replace(codigoProduct, "'", "''") & "' OR " & CodigoBarra_Presentacion & "='" & Replace(codigoProduct, "'", "''") & "')"
             Else
                 ' The manual presentation markers are tested before IND-4 to IND-6, so a value
                 ' carrying both takes this branch.
@@ -223,18 +247,18 @@ Partial Public Class frm_imprimiretiquetas
                     ' AND binds tighter than OR, so Activo=1 applies to each alternative. With
                     ' these markers the code is matched on presentation barcode or barcode, never
                     ' on SKU.
-                    Consultasql = "SELECT* FROM Producto WHERE Activo=1 AND " & CodigoBarra_Presentacion & "='" & Replace(codigo_consulta, "'", "''") & "' OR Activo=1 AND " & CodigoBarra & "='" & Replace(codigo_consulta, "'", "''") & "'"
+                    Consultasql = "SELECT* FROM Producto WHERE Activo=1 AND " & CodigoBarra_Presentacion & "='" & Replace(codigoProduct, "'", "''") & "' OR Activo=1 AND " & CodigoBarra & "='" & Replace(codigoProduct, "'", "''") & "'"
                 ElseIf web_sku.Contains("IND-4") Or web_sku.Contains("IND-5") Or web_sku.Contains("IND-6") Then
                     ' IND-4 to IND-6 match the presentation barcode or the SKU, not the plain
                     ' barcode.
-                    Consultasql = "SELECT* FROM Producto WHERE Activo=1 AND (" & CodigoBarra_Presentacion & "='" & Replace(codigo_consulta, "'", "''") & "' OR " & SKU & "='" & Replace(codigo_consulta, "'", "''") & "')"
+                    Consultasql = "SELECT* FROM Producto WHERE Activo=1 AND (" & CodigoBarra_Presentacion & "='" & Replace(codigoProduct, "'", "''") & "' OR " & SKU & "='" & Replace(codigoProduct, "'", "''") & "')"
                 Else
                     ' With no marker, all three code columns are searched.
-                    Consultasql = "SELECT* FROM Producto WHERE Activo=1 AND (" & SKU & "='" & Replace(codigo_consulta, "'", "''") & "' OR " & CodigoBarra & "='" & Replace(codigo_consulta, "'", "''") & "' OR " & CodigoBarra_Presentacion & "='" & Replace(codigo_consulta, "'", "''") & "')"
+                    Consultasql = "SELECT* FROM Producto WHERE Activo=1 AND (" & SKU & "='" & Replace(codigoProduct, "'", "''") & "' OR " & CodigoBarra & "='" & Replace(codigoProduct, "'", "''") & "' OR " & CodigoBarra_Presentacion & "='" & Replace(codigoProduct, "'", "''") & "')"
                 End If
             End If
 
-            Dim Lector As DataTableReader = ConsultaBD_DataTableReader(Consultasql)
+            Dim Lector As DataTableReader = C_ConexionBD.ConsultaBD_DataTableReader(Consultasql)
             ' Unlike the variant passes, every matching product adds a row.
             While Lector.Read
                 ID = Lector("IDTallaColor")
@@ -244,7 +268,7 @@ Partial Public Class frm_imprimiretiquetas
                         ' This lookup has no Activo filter, so inactive products tied to the id
                         ' are listed too.
                         Dim Consultaproducto_con_tallacolor As String = "SELECT* FROM Producto WHERE (IDTallaColor=" & ID & " OR IDProducto=" & ID & ")"
-                        Dim lector2 As DataTableReader = ConsultaBD_DataTableReader(Consultaproducto_con_tallacolor)
+                        Dim lector2 As DataTableReader = C_ConexionBD.ConsultaBD_DataTableReader(Consultaproducto_con_tallacolor)
                         Do While lector2.Read
 
                             descripcioncategoria = lector2("Descripcioncategoria")

@@ -11,6 +11,19 @@ Partial Public Class frm_imprimiretiquetas
     Dim nombreProducto2 As String
     Dim precioVenta As String
     Dim cantidadetiquetas As String
+    ''' <summary>
+    ''' Table that the search by name reads.
+    ''' </summary>
+    Dim variableconsulta As String = "productos"
+
+    ''' <summary>
+    ''' A kit is a product whose items hang on it: rows whose id_producto is its code.
+    ''' </summary>
+    Private Function DetectarSiEsKit(ByVal codigo As Long) As Boolean
+        Dim consulta As New OleDb.OleDbCommand("SELECT codigo FROM " & variableconsulta & " WHERE id_producto = ?", conexBD_LeerDatos)
+        consulta.Parameters.AddWithValue("@id_producto", codigo)
+        Return consulta.ExecuteReader().Read()
+    End Function
 
     ''' <summary>
     ''' Appends one grid row per match, or one row per item for kits, and never clears the grid
@@ -42,7 +55,7 @@ Partial Public Class frm_imprimiretiquetas
 
         End If
 
-        Dim varDatos = accesoBaseDatos.ConsultaBD_DataTableReader(consultaRapida)
+        Dim varDatos = C_ConexionBD.ConsultaBD_DataTableReader(consultaRapida)
         Do While varDatos.Read
             'Con esta variable se hace la comparación por nombre a la base de datos
             existeCodigoProducto = varDatos("codigo")
@@ -56,7 +69,7 @@ Partial Public Class frm_imprimiretiquetas
                     ' Kit items are the rows whose id_producto equals the matched kit code. A kit
                     ' with no items adds no row at all.
                     seleccionarproductos = "select codigo,descripcion, precio, cantidad, producto_kit from " & variableconsulta & " where id_producto=" & existeCodigoProducto
-                    Dim selecionarProductoskits = accesoBaseDatos.ConsultaBD_DataTableReader(seleccionarproductos)
+                    Dim selecionarProductoskits = C_ConexionBD.ConsultaBD_DataTableReader(seleccionarproductos)
                     Do While selecionarProductoskits.Read
 
 
@@ -131,19 +144,19 @@ Partial Public Class frm_imprimiretiquetas
 
                 ' Re-reads the matched product by codigo, or by id_producto in the Dolar modes
                 ' below.
-                Dim consulta_Directa As String = "select codigo,descripcion,precio,cantidad,producto_kit  from " & variableconsulta & " where codigo=" & existeCodigoProducto & ""
+                Dim consulta_Directa As String = "select codigo,descripcion,precio,cantidad,producto_kit,codigo_barras  from " & variableconsulta & " where codigo=" & existeCodigoProducto & ""
 
                 If tipoImpresion.Contains("imprimirSelecionada") = True Or tipoImpresion.Contains("lataBolivar") = True Or tipoImpresion.Contains("BsMasIva") = True Then
 
-                    consulta_Directa = "select codigo,descripcion, precio, cantidad, producto_kit from " & variableconsulta & "  where id_producto=" & existeCodigoProducto & ""
+                    consulta_Directa = "select codigo,descripcion, precio, cantidad, producto_kit, codigo_barras from " & variableconsulta & "  where id_producto=" & existeCodigoProducto & ""
 
                 ElseIf tipoImpresion.Contains("imprimirDolar") = True Or tipoImpresion.Contains("lataDolar") = True Or tipoImpresion.Contains("DolarMasIva") = True Then
 
-                    consulta_Directa = "select codigo,descripcion, precio, cantidad, producto_kit from " & variableconsulta & " where id_producto=" & existeCodigoProducto & ""
+                    consulta_Directa = "select codigo,descripcion, precio, cantidad, producto_kit, codigo_barras from " & variableconsulta & " where id_producto=" & existeCodigoProducto & ""
 
                 End If
 
-                Dim varDatos2 = accesoBaseDatos.ConsultaBD_DataTableReader(consulta_Directa)
+                Dim varDatos2 = C_ConexionBD.ConsultaBD_DataTableReader(consulta_Directa)
 
 
 
@@ -242,14 +255,14 @@ Partial Public Class frm_imprimiretiquetas
     ''' search runs.
     ''' </summary>
     Private Sub txt_nombreproducto_Click(sender As Object, e As EventArgs) Handles txt_nombreproducto.Enter, txt_nombreproducto.Click
-        txt_codigoproducto.BackColor = objColorear.ObtenercolorTextBox
-        txt_nombreproducto.BackColor = objColorear.ObtenerColor_Foco
+        txt_codigoproducto.BackColor = C.ObtenercolorTextBox
+        txt_nombreproducto.BackColor = C.ObtenerColor_Foco
         txt_codigoproducto.Text = ""
     End Sub
 
     Private Sub txt_codigoproducto_Click(sender As Object, e As EventArgs) Handles txt_codigoproducto.Enter, txt_codigoproducto.Click
-        txt_codigoproducto.BackColor = objColorear.ObtenerColor_Foco
-        txt_nombreproducto.BackColor = objColorear.ObtenercolorTextBox
+        txt_codigoproducto.BackColor = C.ObtenerColor_Foco
+        txt_nombreproducto.BackColor = C.ObtenercolorTextBox
         txt_nombreproducto.Text = ""
     End Sub
 
@@ -343,9 +356,9 @@ Partial Public Class frm_imprimiretiquetas
         ' Moves focus to the quantity box so staff can type the count right after picking a row.
         txt_cantidadetiquetas.Focus()
 
-        txt_cantidadetiquetas.BackColor = objColorear.ObtenerColor_Foco
-        txt_codigoproducto.BackColor = objColorear.ObtenercolorTextBox
-        txt_nombreproducto.BackColor = objColorear.ObtenercolorTextBox
+        txt_cantidadetiquetas.BackColor = C.ObtenerColor_Foco
+        txt_codigoproducto.BackColor = C.ObtenercolorTextBox
+        txt_nombreproducto.BackColor = C.ObtenercolorTextBox
 
 
 
@@ -375,8 +388,8 @@ Partial Public Class frm_imprimiretiquetas
             txt_cantidadetiquetas.Text = ""
             ' Resets the screen and returns focus to the code box, ready for the next scan.
             txt_codigoproducto.Focus()
-            txt_codigoproducto.BackColor = objColorear.ObtenerColor_Foco
-            txt_cantidadetiquetas.BackColor = objColorear.ObtenercolorTextBox
+            txt_codigoproducto.BackColor = C.ObtenerColor_Foco
+            txt_cantidadetiquetas.BackColor = C.ObtenercolorTextBox
             lb_nombreproducto.Text = ""
             txt_nombreproducto.Text = ""
             txt_codigoproducto.Text = ""

@@ -24,8 +24,8 @@ Partial Public Class frm_imprimiretiquetas
 
 
     ''' <summary>
-    ''' Adds the product at row indiceproducto of grid_productos as one summary row in
-    ''' grid_seleccion, then one row per label in grid_seleccion_2. indiceproducto must point to an
+    ''' Adds the product at row indiceFila of grid_productos as one summary row in
+    ''' grid_seleccion, then one row per label in grid_seleccion_2. indiceFila must point to an
     ''' existing row, otherwise the row indexer throws.
     ''' </summary>
     Public Sub cargaretiquetasseleccionada()
@@ -35,21 +35,21 @@ Partial Public Class frm_imprimiretiquetas
         ' trailing new-row line; the same holds for grid_seleccion_2 below.
         indicepos_grid_temporal = grid_seleccion.RowCount
         grid_seleccion.Rows.Add()
-        grid_seleccion.Rows(indicepos_grid_temporal).Cells(0).Value = grid_productos.Rows(indiceproducto).Cells(0).Value
-        grid_seleccion.Rows(indicepos_grid_temporal).Cells(1).Value = grid_productos.Rows(indiceproducto).Cells(1).Value
-        grid_seleccion.Rows(indicepos_grid_temporal).Cells(2).Value = grid_productos.Rows(indiceproducto).Cells(2).Value
-        grid_seleccion.Rows(indicepos_grid_temporal).Cells(3).Value = grid_productos.Rows(indiceproducto).Cells(3).Value
-        grid_seleccion.Rows(indicepos_grid_temporal).Cells(4).Value = grid_productos.Rows(indiceproducto).Cells(4).Value
+        grid_seleccion.Rows(indicepos_grid_temporal).Cells(0).Value = grid_productos.Rows(indiceFila).Cells(0).Value
+        grid_seleccion.Rows(indicepos_grid_temporal).Cells(1).Value = grid_productos.Rows(indiceFila).Cells(1).Value
+        grid_seleccion.Rows(indicepos_grid_temporal).Cells(2).Value = grid_productos.Rows(indiceFila).Cells(2).Value
+        grid_seleccion.Rows(indicepos_grid_temporal).Cells(3).Value = grid_productos.Rows(indiceFila).Cells(3).Value
+        grid_seleccion.Rows(indicepos_grid_temporal).Cells(4).Value = grid_productos.Rows(indiceFila).Cells(4).Value
         ' The quantity is stored as typed, unparsed; product column 5 moves to column 6 because
         ' column 5 holds the quantity.
         grid_seleccion.Rows(indicepos_grid_temporal).Cells(5).Value = cantidadetiquetas
-        grid_seleccion.Rows(indicepos_grid_temporal).Cells(6).Value = grid_productos.Rows(indiceproducto).Cells(5).Value
+        grid_seleccion.Rows(indicepos_grid_temporal).Cells(6).Value = grid_productos.Rows(indiceFila).Cells(5).Value
 
         Dim cantidad As Double = Val(cantidadetiquetas)
         ' Val reads the leading number with a period as decimal point, so "3" gives 3 rows, "2.6"
         ' gives rows for i = 1 and 2, and "", "abc" or "0" give none while the summary row above
         ' is still added.
-        For i = 1 To cantidad
+        For i As Double = 1 To cantidad
 
             indicepos_grid_2 = grid_seleccion_2.RowCount
             grid_seleccion_2.Rows.Add()
@@ -69,7 +69,7 @@ Partial Public Class frm_imprimiretiquetas
     ''' <summary>
     ''' cantidadetiquetas must be set before cargaretiquetasseleccionada runs because that method
     ''' reads the field. Nothing is merged: each Enter adds new rows, and pressing Enter again after
-    ''' the reset adds the same product again, since indiceproducto is not cleared.
+    ''' the reset adds the same product again, since indiceFila is not cleared.
     ''' </summary>
     Private Sub txt_cantidadetiquetas_KeyDown(sender As Object, e As System.Windows.Forms.KeyEventArgs) Handles txt_cantidadetiquetas.KeyDown
         If e.KeyCode = Keys.Enter Then
@@ -81,8 +81,8 @@ Partial Public Class frm_imprimiretiquetas
             txt_codigoproducto.Text = ""
             ' Focus returns to the code box so the next product can be typed straight away.
             txt_codigoproducto.Focus()
-            txt_codigoproducto.BackColor = objColor.ObtenerColor_Foco
-            txt_cantidadetiquetas.BackColor = objColor.ObtenercolorTextBox
+            txt_codigoproducto.BackColor = C.ObtenerColor_Foco
+            txt_cantidadetiquetas.BackColor = C.ObtenercolorTextBox
 
             lb_nombreproducto.Text = ""
         End If
@@ -94,7 +94,7 @@ Partial Public Class frm_imprimiretiquetas
         Dim StrQuery As String = "SELECT * FROM ETIQUETAS where id_etiquetas = " & indice & ""
         Dim dtr_etiquetas As Data.DataTableReader
 
-        dtr_etiquetas = objConexionBD.ConsultaBD_DataTableReader(StrQuery)
+        dtr_etiquetas = C_ConexionBD.ConsultaBD_DataTableReader(StrQuery)
         ' With no matching row nothing is loaded: ETQ, nombrecortado, textvistaprevia and the
         ' panel visibility all keep their previous values.
         If dtr_etiquetas.Read Then

@@ -18,34 +18,34 @@ Partial Public Class frm_imprimiretiquetas
 
 #Disable Warning CC0021 ' Avoid overloading
     ''' <summary>
-    ''' Checks that something is selected, a printer is set and c0ba16aeadc2c28cbefef82635795b601 is
-    ''' non-zero, then prints in the mode held by c4a9a9ede4805c3fcebf4aad07595cf5f. The
+    ''' Checks that something is selected, a printer is set and myCustomString1 is
+    ''' non-zero, then prints in the mode held by nombrecortado. The
     ''' PrintDocument branches close the form afterwards; the 4x11, 3x11 and 3x9 loop leaves it
     ''' open.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button1.Click
         If grid_seleccion.Rows.Count > 0 Or grid_seleccion_2.Rows.Count > 0 Then
-            If IsNothing(cdf182cf6666e9cb21970b765581bd610) = False Then
-                If cdf182cf6666e9cb21970b765581bd610.Impresora.Length > 0 Then
+            If IsNothing(ETQ) = False Then
+                If ETQ.Impresora.Length > 0 Then
                     ' Val gives 0 for empty or non-numeric text, so those values block printing
                     ' just as 0 does.
-                    If Val(c0ba16aeadc2c28cbefef82635795b601) = 0 Then
+                    If Val(myCustomString1) = 0 Then
 
                         Dim o As MsgBoxResult = MsgBox(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(44836), MsgBoxStyle.OkOnly)
                         Exit Sub
                     End If
-                    If c4a9a9ede4805c3fcebf4aad07595cf5f = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(9011) Then
-                        If IsNothing(cdf182cf6666e9cb21970b765581bd610) = False Then
+                    If nombrecortado = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(9011) Then
+                        If IsNothing(ETQ) = False Then
                             ' VB's And binds tighter than Or, so this accepts exactly 4x11, 3x11
                             ' and 3x9.
-                            If cdf182cf6666e9cb21970b765581bd610.Columnas = 4 And cdf182cf6666e9cb21970b765581bd610.Filas = 11 Or cdf182cf6666e9cb21970b765581bd610.Columnas = 3 And cdf182cf6666e9cb21970b765581bd610.Filas = 11 Or cdf182cf6666e9cb21970b765581bd610.Columnas = 3 And cdf182cf6666e9cb21970b765581bd610.Filas = 9 Then
+                            If ETQ.Columnas = 4 And ETQ.Filas = 11 Or ETQ.Columnas = 3 And ETQ.Filas = 11 Or ETQ.Columnas = 3 And ETQ.Filas = 9 Then
                                 Dim total_albaran As Integer
                                 Dim prueba As Integer
                                 ' These are fields and keep their values from earlier prints, so
                                 ' they are reset before the loop.
-                                caab5e71079e7ed4371f740bcc2305af9 = 0
-                                c1834b4e8f5a8ab023520a27ed38fc890 = 0
-                                c5761ef9f141b18677a36850e15958c18 = 0
+                                registro_intervalo = 0
+                                indice0_original = 0
+                                num_veces_restar = 0
                                 total_albaran = 0
                                 For Each fila As DataGridViewRow In grid_seleccion.Rows
                                     ' CType turns an empty (Nothing) quantity cell into 0.
@@ -56,10 +56,10 @@ Partial Public Class frm_imprimiretiquetas
                                 Dim i As Integer = 1
                                 Dim contador As Integer = 1
 
-                                ' The loop exits only when c1834b4e8f5a8ab023520a27ed38fc890
+                                ' The loop exits only when indice0_original
                                 ' reaches total_albaran. Nothing here raises it, so each
                                 ' ImprimirEtiquetasConFormato call has to advance it.
-                                While c1834b4e8f5a8ab023520a27ed38fc890 < total_albaran
+                                While indice0_original < total_albaran
 
                                     ' Only the first sheet starts at the typed position; later
                                     ' sheets start at position 1. Val returns 0 for empty or
@@ -77,22 +77,22 @@ Partial Public Class frm_imprimiretiquetas
                             Else
 
                                 Dim documento = New PrintDocument
-                                documento.PrinterSettings.PrinterName = cdf182cf6666e9cb21970b765581bd610.Impresora
+                                documento.PrinterSettings.PrinterName = ETQ.Impresora
 
-                                If cdf182cf6666e9cb21970b765581bd610.Columnas = 4 And cdf182cf6666e9cb21970b765581bd610.Filas = 12 Then
-                                    AddHandler documento.PrintPage, AddressOf ccce11045f400468dc2dcdd77dd649ff1
-                                ElseIf cdf182cf6666e9cb21970b765581bd610.Columnas = 5 And cdf182cf6666e9cb21970b765581bd610.Filas = 12 Then
+                                If ETQ.Columnas = 4 And ETQ.Filas = 12 Then
+                                    AddHandler documento.PrintPage, AddressOf PrintPageHandlerformato
+                                ElseIf ETQ.Columnas = 5 And ETQ.Filas = 12 Then
                                     AddHandler documento.PrintPage, AddressOf ImprimirEtiquetas5x12
-                                ElseIf cdf182cf6666e9cb21970b765581bd610.Columnas = 6 And cdf182cf6666e9cb21970b765581bd610.Filas = 20 Then
+                                ElseIf ETQ.Columnas = 6 And ETQ.Filas = 20 Then
                                     '///AQUI ES DE OTRA IMPRESORA CON OTRAS MILIMETROS
-                                    AddHandler documento.PrintPage, AddressOf cea137900a5cb598890d62b0d4c30bef7
+                                    AddHandler documento.PrintPage, AddressOf PageNomrmalB
 
                                 End If
                                 ' Print raises every PrintPage event before returning, so closing
                                 ' the form afterwards does not cut the job short.
                                 documento.Print()
-                                ccca406f114f327e874bec600f2194ec9 = Nothing
-                                ce36b2911be6aae7d46f7e25244ddcdb0 = 0
+                                _Instance = Nothing
+                                columna = 0
                                 Me.Close()
 
                             End If
@@ -100,16 +100,16 @@ Partial Public Class frm_imprimiretiquetas
                             Dim o As MsgBoxResult = MsgBox(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29471), MsgBoxStyle.Information, A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20903))
                         End If
 
-                    ElseIf c4a9a9ede4805c3fcebf4aad07595cf5f = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(9031) Then 'TICKET
+                    ElseIf nombrecortado = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(9031) Then 'TICKET
                         For Each fila As DataGridViewRow In grid_seleccion.Rows
                             Dim prueba As Integer = CType(fila.Cells(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(31528)).Value, Integer)
-                            c04997dee90118f02f9a19c5b69d9ec8e = c04997dee90118f02f9a19c5b69d9ec8e + prueba
+                            total = total + prueba
                         Next
                         secuenciaCorte = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29329)
                         Dim documento = New PrintDocument
-                        documento.PrinterSettings.PrinterName = cdf182cf6666e9cb21970b765581bd610.Impresora
+                        documento.PrinterSettings.PrinterName = ETQ.Impresora
 
-                        AddHandler documento.PrintPage, AddressOf cfeab1c401b5e32c51ed4937c1f4f2a23
+                        AddHandler documento.PrintPage, AddressOf PageNomrmalC
 
 
                         documento.Print()
@@ -117,84 +117,84 @@ Partial Public Class frm_imprimiretiquetas
                         ' The cut is sent only after Print returns, so it follows the whole
                         ' ticket. An empty sequence sends nothing.
                         If secuenciaCorte.Length > 0 Then
-                            CortarTicket(cdf182cf6666e9cb21970b765581bd610.Impresora, secuenciaCorte, "")
+                            CortarTicket(ETQ.Impresora, secuenciaCorte, "")
                         End If
 
-                        ccca406f114f327e874bec600f2194ec9 = Nothing
-                        ce36b2911be6aae7d46f7e25244ddcdb0 = 0
+                        _Instance = Nothing
+                        columna = 0
                         Me.Close()
-                    ElseIf c4a9a9ede4805c3fcebf4aad07595cf5f = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(26525) Then ' Precio por referencia
+                    ElseIf nombrecortado = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(26525) Then ' Precio por referencia
                         For Each fila As DataGridViewRow In grid_seleccion.Rows
                             Dim prueba As Integer = CType(fila.Cells(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(31528)).Value, Integer)
-                            c04997dee90118f02f9a19c5b69d9ec8e = c04997dee90118f02f9a19c5b69d9ec8e + prueba
+                            total = total + prueba
                         Next
                         secuenciaCorte = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29329)
                         Dim documento = New PrintDocument
-                        documento.PrinterSettings.PrinterName = cdf182cf6666e9cb21970b765581bd610.Impresora
+                        documento.PrinterSettings.PrinterName = ETQ.Impresora
 
-                        AddHandler documento.PrintPage, AddressOf c6f9873a77c249a5a0987b76dd8721a27
+                        AddHandler documento.PrintPage, AddressOf PageNomrmalD
 
 
                         documento.Print()
 
                         If secuenciaCorte.Length > 0 Then
-                            CortarTicket(cdf182cf6666e9cb21970b765581bd610.Impresora, secuenciaCorte, "")
+                            CortarTicket(ETQ.Impresora, secuenciaCorte, "")
                         End If
 
-                        ccca406f114f327e874bec600f2194ec9 = Nothing
-                        ce36b2911be6aae7d46f7e25244ddcdb0 = 0
+                        _Instance = Nothing
+                        columna = 0
                         Me.Close()
                     Else
                         Dim documento = New PrintDocument
 
                         For Each fila As DataGridViewRow In grid_seleccion.Rows
                             Dim prueba As Integer = CType(fila.Cells(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(31528)).Value, Integer)
-                            c04997dee90118f02f9a19c5b69d9ec8e = c04997dee90118f02f9a19c5b69d9ec8e + prueba
+                            total = total + prueba
                         Next
-                        c751f952646890ea71850a474f0b0ed50 = c04997dee90118f02f9a19c5b69d9ec8e
+                        etiquetasimprimir = total
 
                         ' This is the ceiling of half the total: 7 gives 4 and 8 gives 4. The odd
                         ' case uses \ plus 1 because CInt rounds halves to even (CInt(2.5) is 2,
                         ' CInt(3.5) is 4), so rounding alone would give 2 for 5 instead of 3.
-                        Dim ent As Double = c751f952646890ea71850a474f0b0ed50 / 2
+                        Dim ent As Double = etiquetasimprimir / 2
                         If (ent - CInt(ent)) <> 0 Then
-                            c751f952646890ea71850a474f0b0ed50 = c04997dee90118f02f9a19c5b69d9ec8e \ 2
-                            c751f952646890ea71850a474f0b0ed50 += 1
+                            etiquetasimprimir = total \ 2
+                            etiquetasimprimir += 1
                         Else
-                            c751f952646890ea71850a474f0b0ed50 = CInt(c04997dee90118f02f9a19c5b69d9ec8e / 2)
+                            etiquetasimprimir = CInt(total / 2)
                         End If
 
-                        If c4a9a9ede4805c3fcebf4aad07595cf5f.Length > 0 Then
-                            If c4a9a9ede4805c3fcebf4aad07595cf5f = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4383) Then
+                        If nombrecortado.Length > 0 Then
+                            If nombrecortado = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4383) Then
                                 secuenciaCorte = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29329)
                             End If
                         End If
-                        documento.PrinterSettings.PrinterName = cdf182cf6666e9cb21970b765581bd610.Impresora
+                        documento.PrinterSettings.PrinterName = ETQ.Impresora
 
-                        If cdf182cf6666e9cb21970b765581bd610.Columnas = 2 Then
+                        If ETQ.Columnas = 2 Then
 
-                            AddHandler documento.PrintPage, AddressOf cc64e80c4ce2f018f8a80014f6a58447e
+                            AddHandler documento.PrintPage, AddressOf ImprimirNombre
 
                         Else
 
-                            AddHandler documento.PrintPage, AddressOf cd47b22f627c4b1ddf2c214eea709e32b
+                            AddHandler documento.PrintPage, AddressOf ImprimirTodo
                         End If
 
                         documento.Print()
-                        If c4a9a9ede4805c3fcebf4aad07595cf5f.Length > 0 Then
+                        If nombrecortado.Length > 0 Then
                             ' This is the same test that assigned secuenciaCorte above. Without
                             ' it, Length would be read from a string that may never have been set.
-                            If c4a9a9ede4805c3fcebf4aad07595cf5f = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4383) Then
+                            If nombrecortado = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4383) Then
                                 If secuenciaCorte.Length > 0 Then
-                                    CortarTicket(cdf182cf6666e9cb21970b765581bd610.Impresora, secuenciaCorte, "")
+                                    CortarTicket(ETQ.Impresora, secuenciaCorte, "")
                                 End If
 
                             End If
                         End If
 
 
-                        ccca406f114f327e874bec600f2194ec9 = Nothing
-                        ce36b2911be6aae7d46f7e25244ddcdb0 = 0
+                        _Instance = Nothing
+                        columna = 0
                         Me.Close()
                     End If
                 Else
@@ -240,16 +240,16 @@ Partial Public Class frm_imprimiretiquetas
         pos_inicial_ini = Val(txt_empezar.Text)
         ' Settings are in millimetres. 3.78 scales them to drawing units, and storing into an
         ' Integer rounds, so 10 mm gives 37.8, stored as 38.
-        v_p_e = cdf182cf6666e9cb21970b765581bd610.D * 3.78 'espacio etiquetas
-        v_p_a = cdf182cf6666e9cb21970b765581bd610.A * 3.78 'margen izquierdo
-        v_p_j = cdf182cf6666e9cb21970b765581bd610.C * 3.78 'margen superior
-        th = cdf182cf6666e9cb21970b765581bd610.F * 3.78 ' alto etiqueta
-        h_etiqueta = cdf182cf6666e9cb21970b765581bd610.B * 3.78
-        EnEtiquetas = cdf182cf6666e9cb21970b765581bd610.E * 3.78 'modificación de ancho de etiqueta en mm
-        ancho_papel = cdf182cf6666e9cb21970b765581bd610.Anchopapel * 3.78
+        v_p_e = ETQ.D * 3.78 'espacio etiquetas
+        v_p_a = ETQ.A * 3.78 'margen izquierdo
+        v_p_j = ETQ.C * 3.78 'margen superior
+        th = ETQ.F * 3.78 ' alto etiqueta
+        h_etiqueta = ETQ.B * 3.78
+        EnEtiquetas = ETQ.E * 3.78 'modificación de ancho de etiqueta en mm
+        ancho_papel = ETQ.Anchopapel * 3.78
         'esto sirve para llamar y que salga como en la configuracion de impresion
-        Dim col_num = cdf182cf6666e9cb21970b765581bd610.Columnas
-        Dim b_izq = cdf182cf6666e9cb21970b765581bd610.Anchopapel - cdf182cf6666e9cb21970b765581bd610.A - ((col_num - 1) * cdf182cf6666e9cb21970b765581bd610.B)
+        Dim col_num = ETQ.Columnas
+        Dim b_izq = ETQ.Anchopapel - ETQ.A - ((col_num - 1) * ETQ.B)
         Dim f As Integer = ((b_izq / col_num) / 2)
         ' This is the width of one label in drawing units after margins and gaps. For example,
         ' ancho_papel 794, v_p_a 38, v_p_e 38, h_etiqueta 8 and 5 columns give (794 - 38 - 38 -
@@ -275,8 +275,8 @@ Partial Public Class frm_imprimiretiquetas
         Dim fuente_refn As Font
         Dim tamano_letra As Single = 8.0
         fuente = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), tamano_letra, FontStyle.Regular)
-        fuente_VS = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), tamano_letra - 2.0, FontStyle.Regular) 'mas pequeña las letras
-        fuente_VSn = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), tamano_letra - 2.0, FontStyle.Bold)
+        fuente_VS = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), tamano_letra - 2.0F, FontStyle.Regular) 'mas pequeña las letras
+        fuente_VSn = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), tamano_letra - 2.0F, FontStyle.Bold)
         fuente_n = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), tamano_letra, FontStyle.Bold)
         fuente_ref = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), tamano_letra_cd_ref, FontStyle.Regular) 'codigo barras pag 5
         fuente_refn = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), tamano_letra_cd_ref, FontStyle.Bold)
@@ -307,9 +307,9 @@ Partial Public Class frm_imprimiretiquetas
         posicion = 0
         lin_num = 0
         total_filas = 0
-        total_filas = cdf182cf6666e9cb21970b765581bd610.Filas
+        total_filas = ETQ.Filas
         ' Rows stop at Filas or once every slot has been counted, whichever comes first.
-        While lin_num < total_filas And c1834b4e8f5a8ab023520a27ed38fc890 < pos_inicial
+        While lin_num < total_filas And indice0_original < pos_inicial
             Dim c_trabajar_linea As StringFormat = New StringFormat()
             c_trabajar_linea.LineAlignment = StringAlignment.Center
             px = 0 + v_p_a
@@ -336,14 +336,14 @@ Partial Public Class frm_imprimiretiquetas
 
                 End If
                 If cont_nombre < pos_inicial Then
-                    If cdf182cf6666e9cb21970b765581bd610.Nombre Then
+                    If ETQ.Nombre Then
                         nombre_lineas = nombre_unidad_embalaje
                         If nombre_lineas.Length > 0 Then
                             If nombre_lineas.Length > 20 Then
                                 nombre_lineas = nombre_lineas.Substring(0, 20)
                             End If
                         End If
-                        If cdf182cf6666e9cb21970b765581bd610.Nombre_negrita Then
+                        If ETQ.Nombre_negrita Then
                             e.Graphics.DrawString(nombre_lineas, fuente_n, Brushes.Black, px, py)
                         Else
                             e.Graphics.DrawString(nombre_lineas, fuente, Brushes.Black, px, py)
@@ -362,7 +362,7 @@ sigue_nombre:
             py += 20
             px = v_p_a
             'IMPRIME EL CODIGO DE BARRAS '
-            If cdf182cf6666e9cb21970b765581bd610.Codigobarras Then
+            If ETQ.Codigobarras Then
 
                 For col = 1 To col_num
                     If posicion >= pos_inicial Then
@@ -382,14 +382,14 @@ sigue_nombre:
                             n_codigobarras = n_codigobarras.Substring(0, 16)
                         End If
                         ' Truncation to 16 characters runs before
-                        ' cb2b545b1097b8d94f2bcf4424056120a, so the cap applies to the raw code,
+                        ' Transliterar, so the cap applies to the raw code,
                         ' not to its result.
-                        n_codigobarras = cb2b545b1097b8d94f2bcf4424056120a(n_codigobarras)
+                        n_codigobarras = Transliterar(n_codigobarras)
                         c_barras = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29631) & n_codigobarras & A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29631)
 
                     End If
                     If cont_codigo < pos_inicial Then
-                        If cdf182cf6666e9cb21970b765581bd610.Codigobarras_negrita Then
+                        If ETQ.Codigobarras_negrita Then
                             e.Graphics.DrawString(c_barras, fuente_refn, Brushes.Black, px, py)
                         Else
                             e.Graphics.DrawString(c_barras, fuente_ref, Brushes.Black, px, py)
@@ -412,7 +412,7 @@ sigue_codigo:
                 px = 0 + v_p_a
             End If
             'IMPRIME EL PRECIO '
-            If cdf182cf6666e9cb21970b765581bd610.Pvp Then
+            If ETQ.Pvp Then
 
                 For col = 1 To col_num
                     If posicion >= pos_inicial Then
@@ -426,14 +426,14 @@ sigue_codigo:
                         n_pvp = IIf(IsNothing(grid_seleccion_2.Rows(fila_datagrid).Cells(4).Value), "", grid_seleccion_2.Rows(fila_datagrid).Cells(4).Value)
 
                     End If
-                    If Not c1834b4e8f5a8ab023520a27ed38fc890 < pos_inicial Then GoTo sigue_pvp
+                    If Not indice0_original < pos_inicial Then GoTo sigue_pvp
 
                     If n_pvp.Length > 0 Then
                         ' FormatNumber uses the current culture, so 1234.5 prints as 1,234.50
                         ' under en-US. Text that is not a number throws here.
-                        n_pvp = FormatNumber(n_pvp, 2) & " " & c1bea777ac8735b66495b8da43ec92d95
+                        n_pvp = FormatNumber(n_pvp, 2) & " " & Moneda
 
-                        If cdf182cf6666e9cb21970b765581bd610.Pvp_negrita Then
+                        If ETQ.Pvp_negrita Then
 
                             If fila_datagrid < 0 Then
                                 e.Graphics.DrawString(n_pvp, fuente_n, Brushes.Black, px + 50, py)
@@ -460,7 +460,7 @@ sigue_codigo:
                     ' This counter, not posicion, ends the row loop and decides HasMorePages. It
                     ' also counts the blank leading slots, which keeps it comparable with
                     ' pos_inicial.
-                    c1834b4e8f5a8ab023520a27ed38fc890 += 1
+                    indice0_original += 1
 
 
 sigue_pvp:
@@ -469,7 +469,7 @@ sigue_pvp:
 
             Else
 
-                c1834b4e8f5a8ab023520a27ed38fc890 += 1
+                indice0_original += 1
 
             End If
 
@@ -477,7 +477,7 @@ sigue_pvp:
             'IMPRIME EL COLOR y LA TALLA '
             py += 20
             px = 0 + v_p_a
-            If cdf182cf6666e9cb21970b765581bd610.Talla Or cdf182cf6666e9cb21970b765581bd610.Color Then
+            If ETQ.Talla Or ETQ.Color Then
 
                 For col = 1 To col_num
                     talla_color_lineas = ""
@@ -496,7 +496,7 @@ sigue_pvp:
 
                     End If
 
-                    If cdf182cf6666e9cb21970b765581bd610.Talla Then
+                    If ETQ.Talla Then
                         If fila_datagrid < 0 Then
                             talla_color_lineas = ""
                         Else
@@ -509,7 +509,7 @@ sigue_pvp:
                         talla_color_lineas = ""
                     End If
 
-                    If cdf182cf6666e9cb21970b765581bd610.Color Then
+                    If ETQ.Color Then
                         If fila_datagrid < 0 Then
                             talla_color_lineas = ""
                         Else
@@ -528,7 +528,7 @@ sigue_pvp:
 
                     ' One font serves the whole line, so bold on either size or colour makes both
                     ' bold.
-                    If cdf182cf6666e9cb21970b765581bd610.Talla_negrita Or cdf182cf6666e9cb21970b765581bd610.Color_negrita Then
+                    If ETQ.Talla_negrita Or ETQ.Color_negrita Then
                         e.Graphics.DrawString(talla_color_lineas, fuente_VSn, Brushes.Black, px + 40, py)
                     Else
                         e.Graphics.DrawString(talla_color_lineas, fuente_VS, Brushes.Black, px + 40, py)
@@ -548,9 +548,9 @@ sigue_talla:
             col = 1
             lin_num += 1
         End While
-        ' c1834b4e8f5a8ab023520a27ed38fc890 is a field, so its count carries across PrintPage
+        ' indice0_original is a field, so its count carries across PrintPage
         ' calls. Print keeps calling this handler while HasMorePages is True.
-        If c1834b4e8f5a8ab023520a27ed38fc890 < pos_inicial Then
+        If indice0_original < pos_inicial Then
             e.HasMorePages = True
 
         Else

@@ -20,7 +20,7 @@ Partial Public Class frm_imprimiretiquetas
     Private contador_etiquetas As Integer
 
     ''' <summary>
-    ''' Prints a sheet of labels in rows of Etiqueta1.Columnas columns. Slots before the chosen
+    ''' Prints a sheet of labels in rows of ETQ.Columnas columns. Slots before the chosen
     ''' start position are left blank. Each row is drawn as horizontal bands: name, barcode, price,
     ''' then size/colour.
     ''' </summary>
@@ -50,14 +50,14 @@ Partial Public Class frm_imprimiretiquetas
 
         ' 3.78 is 96/25.4 rounded, so a measure in millimetres becomes 1/96-inch units. Assigning
         ' to Integer rounds, e.g. D = 50 gives 189.
-        Anchotemp = Etiqueta1.D * 3.78
+        Anchotemp = ETQ.D * 3.78
 
-        izqper = Etiqueta1.A * 3.78
-        derper = Etiqueta1.C * 3.78
-        nom_left = Etiqueta1.F * 3.78
+        izqper = ETQ.A * 3.78
+        derper = ETQ.C * 3.78
+        nom_left = ETQ.F * 3.78
 
-        altper = Etiqueta1.B * 3.78
-        nom_top = Etiqueta1.E * 3.78
+        altper = ETQ.B * 3.78
+        nom_top = ETQ.E * 3.78
         Dim tem As String
         Dim tem2 As String
         Dim tipo_p As Integer
@@ -66,11 +66,11 @@ Partial Public Class frm_imprimiretiquetas
         Dim col_max As Double
         Dim Anchopagina As Integer
 
-        Anchopagina = Etiqueta1.Anchopapel * 3.78
-        tipo_p = Etiqueta1.Columnas
+        Anchopagina = ETQ.Anchopapel * 3.78
+        tipo_p = ETQ.Columnas
         ' Columnas must be at least 1. With 0 the division yields infinity or NaN and the
         ' conversion to Integer throws.
-        limite_r = (Etiqueta1.Anchopapel - Etiqueta1.A - ((tipo_p - 1) * Etiqueta1.B)) / tipo_p / 2
+        limite_r = (ETQ.Anchopapel - ETQ.A - ((tipo_p - 1) * ETQ.B)) / tipo_p / 2
 
         ' Usable width of one column. Example: page 794, izqper 38, Anchotemp 0, gap 8, 3 columns
         ' gives (794 - 38 - 0 - 16) / 3 = 246.67. Each column then starts col_max + altper to the
@@ -156,14 +156,14 @@ Partial Public Class frm_imprimiretiquetas
                     ' Each band keeps its own drawn-count (pvpstopes, topes, tallastop), so no
                     ' band draws more than cont_total entries.
                     If pvpstopes < cont_total Then
-                        If Etiqueta1.Nombre Then
+                        If ETQ.Nombre Then
                             Dim txt_small As String = nombre
                             If txt_small.Length > 0 Then
                                 If txt_small.Length > 20 Then
                                     txt_small = txt_small.Substring(0, 20)
                                 End If
                             End If
-                            If Etiqueta1.Nombre_negrita Then
+                            If ETQ.Nombre_negrita Then
                                 e.Graphics.DrawString(txt_small, Is_Tamfuente_P_n, Brushes.Black, pos_left, cod) 'nombre
                             Else
                                 e.Graphics.DrawString(txt_small, Is_Tamfuente, Brushes.Black, pos_left, cod) 'nombre
@@ -181,7 +181,7 @@ Partial Public Class frm_imprimiretiquetas
             '************************************  codigos
             cod = cod + 10
             pos_left = izqper
-            If Etiqueta1.Codigobarras Then
+            If ETQ.Codigobarras Then
                 For index = 1 To tipo_p
 
                     If posi < cont_total Then
@@ -207,7 +207,7 @@ Partial Public Class frm_imprimiretiquetas
                         tem2 = "*" + codigo + "*"
 salta:
                         If topes < cont_total Then
-                            If Etiqueta1.Codigobarras_negrita Then
+                            If ETQ.Codigobarras_negrita Then
                                 e.Graphics.DrawString(tem2, Is_Tamfuente_Barrasb, Brushes.Black, pos_left, cod)
                             Else
                                 e.Graphics.DrawString(tem2, Is_Tamfuente_Barras, Brushes.Black, pos_left, cod)
@@ -234,7 +234,7 @@ salta:
                 pos_left = 0 + izqper
             End If
 
-            If Etiqueta1.Pvp Then
+            If ETQ.Pvp Then
                 For index = 1 To tipo_p
 
                     If posi < cont_total Then
@@ -253,7 +253,7 @@ salta:
                                 ' 12.5 gives "12.50" followed by the currency. A price that is not
                                 ' numeric throws.
                                 pvp = FormatNumber(pvp, 2) & " " & moneda
-                                If Etiqueta1.Pvp_negrita Then
+                                If ETQ.Pvp_negrita Then
                                     If asi < 0 Then
                                         e.Graphics.DrawString(pvp, Is_Tamfuente_P_n, Brushes.Black, pos_left + 30, cod)
                                     Else
@@ -290,7 +290,7 @@ salta:
             cod = cod + 10
             pos_left = 0 + izqper
 
-            If Etiqueta1.Talla Or Etiqueta1.Color Then
+            If ETQ.Talla Or ETQ.Color Then
                 For index = 1 To tipo_p
                     tem = ""
                     If posi < cont_total Then
@@ -303,7 +303,7 @@ salta:
                             color_txt = IIf(IsNothing(grid_seleccion_2.Rows(asi).Cells(3).Value), "", grid_seleccion_2.Rows(asi).Cells(3).Value)
                         End If
 
-                        If Etiqueta1.Talla Then
+                        If ETQ.Talla Then
                             If asi < 0 Then
                                 tem = ""
                             Else
@@ -316,7 +316,7 @@ salta:
                         End If
 
 
-                        If Etiqueta1.Color Then
+                        If ETQ.Color Then
                             If asi < 0 Then
                                 tem = ""
                             Else
@@ -333,7 +333,7 @@ salta:
 
                         If tallastop < cont_total Then
                             ' One bold flag is enough to make the whole size/colour line bold.
-                            If Etiqueta1.Talla_negrita Or Etiqueta1.Color_negrita Then
+                            If ETQ.Talla_negrita Or ETQ.Color_negrita Then
                                 e.Graphics.DrawString(tem, Is_Tamfuente_pequeb, Brushes.Black, pos_left + 30, cod)
                             Else
                                 e.Graphics.DrawString(tem, Is_Tamfuente_peq, Brushes.Black, pos_left + 30, cod)
@@ -417,17 +417,17 @@ salta:
 
             pvp = FormatNumber(pvp, 2) & " " & moneda
 
-            If Etiqueta1.Nombre Then
+            If ETQ.Nombre Then
                 ' ant_y keeps growing across all copies, so each label is drawn below the previous
                 ' one.
                 ant_y = Prueba_nombre(e.Graphics, referencia, Is_Tamfuente, nom_left, ant_y, 35)
             End If
-            If Etiqueta1.Pvp Then
+            If ETQ.Pvp Then
                 e.Graphics.DrawString(pvp, Is_Tamfuente_Pvp, Brushes.Black, nom_left + 70, ant_y) 'pvp
                 ant_y = ant_y + e.Graphics.MeasureString(pvp, Is_Tamfuente_Pvp).Height
             End If
 
-            If Etiqueta1.Codigobarras Then
+            If ETQ.Codigobarras Then
                 nombre = Transliterar(nombre)
                 nombre = "*" + nombre + "*"
                 e.Graphics.DrawString(nombre, Is_Tamfuente_Barras_mini, Brushes.Black, nom_left + 70, ant_y)
@@ -435,7 +435,7 @@ salta:
             End If
 
 
-            If Etiqueta1.Nombre = False And Etiqueta1.Pvp = False And Etiqueta1.Codigobarras Then
+            If ETQ.Nombre = False And ETQ.Pvp = False And ETQ.Codigobarras Then
                 Dim txt As String = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29634)
                 e.Graphics.DrawString(txt, Is_Tamfuente, Brushes.Black, 0, ant_y)
                 ant_y = ant_y + e.Graphics.MeasureString(txt, Is_Tamfuente).Height
@@ -499,15 +499,15 @@ salta:
 
             pvp = FormatNumber(pvp, 2) & " " & moneda
 
-            If Etiqueta1.Nombre Then
+            If ETQ.Nombre Then
                 ant_y = Prueba_nombre(e.Graphics, referencia, Is_Tamfuente, nom_left, ant_y, 37)
             End If
-            If Etiqueta1.Pvp Then
+            If ETQ.Pvp Then
                 e.Graphics.DrawString(pvp, Is_Tamfuente_Pvp, Brushes.Black, nom_left + 70, ant_y) 'pvp
                 ant_y = ant_y + e.Graphics.MeasureString(pvp, Is_Tamfuente_Pvp).Height
             End If
 
-            If Etiqueta1.Codigobarras Then
+            If ETQ.Codigobarras Then
                 nombre = Transliterar(nombre)
                 nombre = "*" + nombre + "*"
                 e.Graphics.DrawString(nombre, Is_Tamfuente_Barras_mini, Brushes.Black, nom_left + 70, ant_y)
@@ -515,7 +515,7 @@ salta:
             End If
 
 
-            If Etiqueta1.Nombre = False And Etiqueta1.Pvp = False And Etiqueta1.Codigobarras Then
+            If ETQ.Nombre = False And ETQ.Pvp = False And ETQ.Codigobarras Then
                 Dim txt As String = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29634)
                 e.Graphics.DrawString(txt, Is_Tamfuente, Brushes.Black, 0, ant_y)
                 ant_y = ant_y + e.Graphics.MeasureString(txt, Is_Tamfuente).Height
@@ -572,5 +572,17 @@ salta:
 
         Return posY
 
+    End Function
+
+    ''' <summary>
+    ''' Leaves only what the barcode font draws: capitals, digits, space and - . $ / + %. For
+    ''' example "ab-12ñ" gives "AB-12".
+    ''' </summary>
+    Private Function Transliterar(ByVal codigo As String) As String
+        Dim resultado As String = ""
+        For Each letra As Char In UCase(codigo)
+            If "0123456789ABCDEFGHIJKLMNOPQRSTUVWXYZ -.$/+%".Contains(letra) Then resultado &= letra
+        Next
+        Return resultado
     End Function
 End Class

@@ -18,7 +18,7 @@ Partial Public Class frm_imprimiretiquetas
 
         Dim tabla_Datos As System.Data.DataTableReader
         ' Single quotes are doubled before the value goes into the query text.
-        tabla_Datos = ConsultaGeneral.ConsultaBD_DataTableReader("" + Replace(Me.cadenaConexionOrigen, "'", "''") + "")
+        tabla_Datos = C_ConexionBD.ConsultaBD_DataTableReader("" + Replace(Me.cadenaConexionOrigen, "'", "''") + "")
 
         If tabla_Datos.Read Then
             Me.secuenciaCorte = IIf(IsDBNull(tabla_Datos.Item("")), "", tabla_Datos.Item(""))
@@ -103,7 +103,7 @@ Partial Public Class frm_imprimiretiquetas
         'Definimos la estructura general de la etiqueta
         Dim x_desplazado0 As Integer
         ' Each setting is scaled by 3.78 and rounded to the nearest integer, e.g. 10 becomes 38.
-        x_desplazado0 = Me.datosEtiqueta.D * 3.78
+        x_desplazado0 = Me.ETQ.D * 3.78
 
         Dim Centrado_codigoBarras As Integer
         Dim Centrado_Pvp As Integer
@@ -111,25 +111,25 @@ Partial Public Class frm_imprimiretiquetas
 
         Dim separacion As Integer
 
-        Centrado_codigoBarras = Me.datosEtiqueta.A * 3.78
-        Centrado_Pvp = Me.datosEtiqueta.C * 3.78
+        Centrado_codigoBarras = Me.ETQ.A * 3.78
+        Centrado_Pvp = Me.ETQ.C * 3.78
 
-        Centrado_Color = Me.datosEtiqueta.F * 3.78
-        Centrado_Talla = Me.datosEtiqueta.B * 3.78
+        Centrado_Color = Me.ETQ.F * 3.78
+        Centrado_Talla = Me.ETQ.B * 3.78
 
-        separacion = Me.datosEtiqueta.E * 3.78
+        separacion = Me.ETQ.E * 3.78
         Dim anchoPapel As Integer
 
-        anchoPapel = Me.datosEtiqueta.Anchopapel * 3.78
+        anchoPapel = Me.ETQ.Anchopapel * 3.78
 
         Dim op As String
 
         'Cuantas etiquetas hay por cada fila
         Dim iEtiquetasorizonal As Integer
-        iEtiquetasorizonal = Me.datosEtiqueta.Columnas
+        iEtiquetasorizonal = Me.ETQ.Columnas
 
         Dim margen_centrar As Integer
-        margen_centrar = ((Me.datosEtiqueta.Anchopapel - Me.datosEtiqueta.A) - ((iEtiquetasorizonal - 1) * Me.datosEtiqueta.B)) / iEtiquetasorizonal / 2
+        margen_centrar = ((Me.ETQ.Anchopapel - Me.ETQ.A) - ((iEtiquetasorizonal - 1) * Me.ETQ.B)) / iEtiquetasorizonal / 2
 
         'ancho disponible para cada etiqueta
         Dim anchoB As Double
@@ -236,7 +236,7 @@ Partial Public Class frm_imprimiretiquetas
 
                     If iBarridoNombre < total_seleccionados Then
 
-                        If Me.datosEtiqueta.Nombre = True Then
+                        If Me.ETQ.Nombre = True Then
 
                             Dim nombreColocar As String = nombre_art
 
@@ -247,7 +247,7 @@ Partial Public Class frm_imprimiretiquetas
                                 End If
                             End If
 
-                            If Me.datosEtiqueta.Nombre_negrita = True Then
+                            If Me.ETQ.Nombre_negrita = True Then
                                 e.Graphics.DrawString(nombreColocar, miFuente2, Brushes.Black, x0_desplazado, y0_desplazado)
                             Else
                                 e.Graphics.DrawString(nombreColocar, miFuente0, Brushes.Black, x0_desplazado, y0_desplazado)
@@ -270,7 +270,7 @@ Partial Public Class frm_imprimiretiquetas
             x0_desplazado = Centrado_codigoBarras
 
             'Fila de codigos de barras
-            If Me.datosEtiqueta.Codigobarras = True Then
+            If Me.ETQ.Codigobarras = True Then
 
                 For i_numer_etiquetas_H = 1 To iEtiquetasorizonal
                     If posRegistro < total_seleccionados Then
@@ -289,7 +289,7 @@ Partial Public Class frm_imprimiretiquetas
                                 cod_barras = cod_barras.Substring(0, 16)
                             End If
 
-                            cod_barras = ConvertirCodigoBarras(cod_barras)
+                            cod_barras = Transliterar(cod_barras)
 
                             ' The converted code is framed by the same character on both sides.
                             ' ImprimirEtiquetasConFormato builds it the same way, so the sheet and
@@ -299,7 +299,7 @@ Partial Public Class frm_imprimiretiquetas
 
                         If iBarraCodigos < total_seleccionados Then
 
-                            If Me.datosEtiqueta.Codigobarras_negrita = True Then
+                            If Me.ETQ.Codigobarras_negrita = True Then
                                 e.Graphics.DrawString(op, miFuentetalla, Brushes.Black, x0_desplazado, y0_desplazado)
                             Else
                                 e.Graphics.DrawString(op, miFuentetalla0, Brushes.Black, x0_desplazado, y0_desplazado)
@@ -331,7 +331,7 @@ Partial Public Class frm_imprimiretiquetas
                 x0_desplazado = 0 + Centrado_codigoBarras
             End If
 
-            If Me.datosEtiqueta.Pvp = True Then
+            If Me.ETQ.Pvp = True Then
 
                 For i_numer_etiquetas_H = 1 To iEtiquetasorizonal
                     If posRegistro < total_seleccionados Then
@@ -353,7 +353,7 @@ Partial Public Class frm_imprimiretiquetas
                                 ' "12.50", followed by a space and the currency.
                                 pvp = FormatNumber(pvp, 2) + " " + Me.moneda
 
-                                If Me.datosEtiqueta.Pvp_negrita = True Then
+                                If Me.ETQ.Pvp_negrita = True Then
 
                                     If indiceFila < 0 Then
                                         e.Graphics.DrawString(pvp, miFuente2, Brushes.Black, x0_desplazado + 50, y0_desplazado)
@@ -391,7 +391,7 @@ Partial Public Class frm_imprimiretiquetas
             x0_desplazado = 0 + Centrado_codigoBarras
 
             'Sacamos del grid la información de Color y talla
-            If Me.datosEtiqueta.Talla = True Or Me.datosEtiqueta.Color = True Then
+            If Me.ETQ.Talla = True Or Me.ETQ.Color = True Then
 
                 For i_numer_etiquetas_H = 1 To iEtiquetasorizonal
                     TallaColor = ""
@@ -408,7 +408,7 @@ Partial Public Class frm_imprimiretiquetas
                             colorArt = CStr(IIf(IsNothing(Me.grid_seleccion_2.Rows(indiceFila).Cells(3).Value), "", Me.grid_seleccion_2.Rows(indiceFila).Cells(3).Value))
                         End If
 
-                        If Me.datosEtiqueta.Talla = True Then
+                        If Me.ETQ.Talla = True Then
 
                             If indiceFila < 0 Then
                                 TallaColor = ""
@@ -419,7 +419,7 @@ Partial Public Class frm_imprimiretiquetas
                             TallaColor = ""
                         End If
 
-                        If Me.datosEtiqueta.Color = True Then
+                        If Me.ETQ.Color = True Then
                             If indiceFila < 0 Then
                                 TallaColor = ""
                             Else
@@ -434,7 +434,7 @@ Partial Public Class frm_imprimiretiquetas
                         If ibarraTallaColor < total_seleccionados Then
 
                             ' Either bold flag makes the whole size/colour text bold.
-                            If Me.datosEtiqueta.Talla_negrita = True Or Me.datosEtiqueta.Color_negrita = True Then
+                            If Me.ETQ.Talla_negrita = True Or Me.ETQ.Color_negrita = True Then
                                 e.Graphics.DrawString(TallaColor, miFuente3, Brushes.Black, x0_desplazado + 40, y0_desplazado)
                             Else
                                 e.Graphics.DrawString(TallaColor, miFuente1, Brushes.Black, x0_desplazado + 40, y0_desplazado)
@@ -494,11 +494,11 @@ Partial Public Class frm_imprimiretiquetas
 
         ' Only the 4x11, 3x11 and 3x9 layouts have a slot count. Any other layout fills nothing
         ' and opens no preview.
-        If Me.datosEtiqueta.Columnas = 4 And Me.datosEtiqueta.Filas = 11 Then
+        If Me.ETQ.Columnas = 4 And Me.ETQ.Filas = 11 Then
             registroModelo = 44
-        ElseIf Me.datosEtiqueta.Columnas = 3 And Me.datosEtiqueta.Filas = 11 Then
+        ElseIf Me.ETQ.Columnas = 3 And Me.ETQ.Filas = 11 Then
             registroModelo = 33
-        ElseIf Me.datosEtiqueta.Columnas = 3 And Me.datosEtiqueta.Filas = 9 Then
+        ElseIf Me.ETQ.Columnas = 3 And Me.ETQ.Filas = 9 Then
             registroModelo = 27
         End If
 
@@ -544,7 +544,7 @@ Partial Public Class frm_imprimiretiquetas
 
                     If cod_art.Length > 16 Then cod_art = cod_art.Substring(0, 16)
 
-                    cod_art = ConvertirCodigoBarras(cod_art)
+                    cod_art = Transliterar(cod_art)
 
                     op = Chr(181) + cod_art + Chr(181)
 
@@ -558,7 +558,7 @@ Partial Public Class frm_imprimiretiquetas
 
                     Dim tallaColor As String = ""
 
-                    If Me.datosEtiqueta.Talla = True Then
+                    If Me.ETQ.Talla = True Then
 
                         tallaArt = CStr(IIf(IsNothing(Me.grid_seleccion.Rows(Me.registro_intervalo).Cells(2).Value), "", Me.grid_seleccion.Rows(Me.registro_intervalo).Cells(2).Value))
 
@@ -572,7 +572,7 @@ Partial Public Class frm_imprimiretiquetas
 
                     End If
 
-                    If Me.datosEtiqueta.Color = True Then
+                    If Me.ETQ.Color = True Then
 
                         If tallaArt.Length > 0 Then
                             tallaColor = tallaColor + "  "
@@ -632,20 +632,20 @@ Partial Public Class frm_imprimiretiquetas
         End If
 
         'Llamamos al reports
-        If Me.datosEtiqueta.Talla = True Or Me.datosEtiqueta.Color = True Then
-            If Me.datosEtiqueta.Columnas = 4 And Me.datosEtiqueta.Filas = 11 Then
+        If Me.ETQ.Talla = True Or Me.ETQ.Color = True Then
+            If Me.ETQ.Columnas = 4 And Me.ETQ.Filas = 11 Then
                 mostrarVistaPrecia("", listadoDatos)
-            ElseIf Me.datosEtiqueta.Columnas = 3 And Me.datosEtiqueta.Filas = 11 Then
+            ElseIf Me.ETQ.Columnas = 3 And Me.ETQ.Filas = 11 Then
                 mostrarVistaPrecia("", listadoDatos)
-            ElseIf Me.datosEtiqueta.Columnas = 3 And Me.datosEtiqueta.Filas = 9 Then
+            ElseIf Me.ETQ.Columnas = 3 And Me.ETQ.Filas = 9 Then
                 mostrarVistaPrecia("", listadoDatos)
             End If
         Else
-            If Me.datosEtiqueta.Columnas = 4 And Me.datosEtiqueta.Filas = 11 Then
+            If Me.ETQ.Columnas = 4 And Me.ETQ.Filas = 11 Then
                 mostrarVistaPrecia("", listadoDatos)
-            ElseIf Me.datosEtiqueta.Columnas = 3 And Me.datosEtiqueta.Filas = 11 Then
+            ElseIf Me.ETQ.Columnas = 3 And Me.ETQ.Filas = 11 Then
                 mostrarVistaPrecia("", listadoDatos)
-            ElseIf Me.datosEtiqueta.Columnas = 3 And Me.datosEtiqueta.Filas = 9 Then
+            ElseIf Me.ETQ.Columnas = 3 And Me.ETQ.Filas = 9 Then
                 mostrarVistaPrecia("", listadoDatos)
             End If
         End If

@@ -92,6 +92,12 @@ Namespace Global.System.Data.OleDb
             Sqlite = command
         End Sub
 
+        Public ReadOnly Property Parameters As OleDbParameterCollection
+            Get
+                Return New OleDbParameterCollection(Sqlite.Parameters)
+            End Get
+        End Property
+
         Public Function ExecuteReader() As OleDbDataReader
             Try
                 Return New OleDbDataReader(Sqlite.ExecuteReader())
@@ -107,6 +113,19 @@ Namespace Global.System.Data.OleDb
                 Throw OleDbException.Desde(ex)
             End Try
         End Function
+    End Class
+
+    ' OLE DB binds the "?" marks by position, whatever the names: the names are not handed on.
+    Public Class OleDbParameterCollection
+        Private ReadOnly lista As SqliteParameterCollection
+
+        Friend Sub New(lista As SqliteParameterCollection)
+            Me.lista = lista
+        End Sub
+
+        Public Sub AddWithValue(nombre As String, valor As Object)
+            lista.Add(New SqliteParameter() With {.Value = valor})
+        End Sub
     End Class
 
     Public Class OleDbDataReader
