@@ -397,10 +397,15 @@ Partial Public Class frm_imprimiretiquetas
 	Private Sub Quitar_Fila2(sender As Object, e As DataGridViewCellEventArgs) Handles grid_seleccion.CellClick
 		If e.RowIndex > -1 Then
 			If e.ColumnIndex = grid_seleccion.Columns("Borrar2").Index Then
-				' Both grids are removed at the same index, which relies on their rows being
-				' paired one-to-one in order.
+				' The row's copies follow, in grid_seleccion_2, the copies of the rows above it.
+				Dim primera As Integer = 0
+				For r As Integer = 0 To e.RowIndex - 1
+					primera += Int(Val(grid_seleccion.Rows(r).Cells(5).Value))
+				Next
+				For copia As Double = 1 To Val(grid_seleccion.Rows(e.RowIndex).Cells(5).Value)
+					grid_seleccion_2.Rows.RemoveAt(primera)
+				Next
 				grid_seleccion.Rows.RemoveAt(e.RowIndex)
-				grid_seleccion_2.Rows.RemoveAt(e.RowIndex)
 			End If
 		End If
 	End Sub

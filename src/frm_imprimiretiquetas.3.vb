@@ -34,9 +34,8 @@ Partial Public Class frm_imprimiretiquetas
         grid_seleccion.Columns(3).Width = grid_seleccion.Width * 10 / 100 'modelo
         grid_seleccion.Columns(4).Width = grid_seleccion.Width * 20 / 100 'precio
         grid_seleccion.Columns(5).Width = grid_seleccion.Width * 10 / 100 'cantidad
-        ' For any usual grid width this share is well under one pixel, which keeps the stock title
-        ' column out of view.
-        grid_seleccion.Columns(6).Width = grid_seleccion.Width * 0.01 / 100 'titulo stock
+        ' The narrowest width a column takes keeps the stock title column out of view.
+        grid_seleccion.Columns(6).Width = grid_seleccion.Columns(6).MinimumWidth 'titulo stock
 
         ' Contains is a case-sensitive substring test, so any role that includes one of these
         ' words counts; with no role set (vcargo empty) none does.

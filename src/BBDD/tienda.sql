@@ -17,3 +17,27 @@ CREATE TABLE Idioma (Buscar VARCHAR(255), Nuevo VARCHAR(255), activo BOOLEAN);
 -- "0" normal label, "2" gondola 50, "3" gondola 40, "4" folio sheet.
 CREATE TABLE codigos_barras (ID_CODIGO_BARRAS INT PRIMARY KEY, NOMBRE_CODIGO_BARRAS VARCHAR(255),
   FECHA_CREACION_ETIQUETA DATETIME NOT NULL, tipo_etiqueta_HIJO VARCHAR(10), tamano_etiqueta VARCHAR(10));
+-- Print labels window (frm_imprimiretiquetas). Label printers, one tile each while imp_estado = 'a';
+-- imp_tipo laser/matrix/termica/zebra, imp_n + imp_k ('200'/'203'/'300' + 'DPI'/'PPP') name the Zebra model.
+CREATE TABLE imp_etiquetas (imp_id INT PRIMARY KEY, imp_nombre VARCHAR(255), imp_tipo VARCHAR(50),
+  imp_n VARCHAR(10), imp_k VARCHAR(10), imp_estado VARCHAR(10));
+CREATE TABLE Moneda (simbolo VARCHAR(10));
+-- Label templates, read by id_etiquetas (the printer tile's imp_id). The on/off columns hold the
+-- "yes" text; the mode, sizes, margins, fonts and printer sit in columns whose names are hidden strings.
+CREATE TABLE ETIQUETAS (id_etiquetas INT PRIMARY KEY, NOMBRE_ETQ VARCHAR(255), CODIGO_PRODUCTO_ETQ VARCHAR(10),
+  NOMBRE_PRODUCTO_ETQ VARCHAR(10), REFERENCIA_ETQ VARCHAR(10), PROVEEDOR_ETQ VARCHAR(10), PRECIO_COSTO_ETQ VARCHAR(10),
+  FECHA_ADQUISICION_ETQ VARCHAR(10), DESCUENTO_PVP_ETQ VARCHAR(10), DESCUENTO_PVP_ETQ_2 VARCHAR(10),
+  MARCA_PRODUCTO_ETQ VARCHAR(10), CODIGO_BARRAS_ETQ VARCHAR(10), PRECIO_TARIFA_1 VARCHAR(10), PRECIO_TARIFA_2 VARCHAR(10));
+-- Products listed when a search box is empty (active: product_activador and product_cant_palas 'a').
+CREATE TABLE products (product_id INT PRIMARY KEY, product_name2 VARCHAR(255), product_codigo_barras VARCHAR(50),
+  product_precio_comercial DOUBLE, product_activador VARCHAR(10), product_cant_palas VARCHAR(10), product_activo VARCHAR(10));
+-- Search by code: size/colour variants and products, matched on SKU, CodigoBarra or CodigoBarra_Presentacion.
+CREATE TABLE Talla_color_productos (IDTallaColor INT PRIMARY KEY, Descripcion VARCHAR(255), SKU VARCHAR(50),
+  CodigoBarra VARCHAR(50), CodigoBarra_Presentacion VARCHAR(50), Stock INT);
+CREATE TABLE Producto (IDProducto INT PRIMARY KEY, IDTallaColor INT, Activo INT, Descripcioncategoria VARCHAR(255),
+  Descripcion VARCHAR(255), Categoria VARCHAR(50), Caracteristicas VARCHAR(255), Condicion VARCHAR(255), Precio DOUBLE,
+  SKU VARCHAR(50), CodigoBarra VARCHAR(50), CodigoBarra_Presentacion VARCHAR(50), Stock INT);
+-- Search by name; a kit's items have id_producto = the kit's codigo.
+CREATE TABLE productos (codigo INT PRIMARY KEY, descripcion VARCHAR(255), precio DOUBLE, cantidad VARCHAR(50),
+  producto_kit VARCHAR(50), id_producto INT, codigo_barras VARCHAR(50), mca VARCHAR(255), material VARCHAR(255),
+  navegacion VARCHAR(255));
