@@ -20,7 +20,7 @@ Partial Public Class frmArbol
     ''' </summary>
     Public Shared ReadOnly Property Instance(ByVal conexion As OleDbConnection, ByVal disco As String, ByVal proc As String, ByVal tamaño As Redimensionar, ByVal idiomaTrad As String) As frmArbol
         Get
-            If _instance Is Nothing Then
+            If _instance Is Nothing OrElse _instance.IsDisposed Then
                 _instance = New frmArbol(conexion, disco, proc, tamaño, idiomaTrad)
             Else
                 _instance.Activate()
@@ -32,8 +32,8 @@ Partial Public Class frmArbol
     Public Sub lanzarPrincipal()
         InitializeComponent()
         Dim f As Form = Me
-        objColorear.ColorearFormulario(f)
-        objRedimensionar.CambiarTamaño(Me, Me.Width, Me.Height, Screen.PrimaryScreen.WorkingArea.Width, Screen.PrimaryScreen.WorkingArea.Height, True)
+        _objColor.ColorearFormulario(f)
+        _objRedimensionar.CambiarTamaño(Me, Me.Width, Me.Height, Screen.PrimaryScreen.WorkingArea.Width, Screen.PrimaryScreen.WorkingArea.Height, True)
     End Sub
 
     Public Sub ObtenerDisco_Procesador(ByRef disco As String, ByRef procesador As String)
@@ -63,11 +63,11 @@ Partial Public Class frmArbol
     Public Function obtenerNombreBD() As String
         Dim bd As String = ""
         ' A data source of "C:\Datos\Tienda.accdb" gives "Tienda", returned as "TIENDA".
-        bd = Split(Path.GetFileName(conexion.DataSource), ".ac")(0)
+        bd = Split(Path.GetFileName(cx.DataSource), ".ac")(0)
         ' Any connection string containing "sistema" takes the database name instead of the file
         ' name.
-        If LCase(conexion.ConnectionString).Contains("sistemabd") Or LCase(conexion.ConnectionString).Contains("sistema") Then
-            bd = conexion.Database
+        If LCase(cx.ConnectionString).Contains("sistemabd") Or LCase(cx.ConnectionString).Contains("sistema") Then
+            bd = cx.Database
         End If
         Return UCase(bd)
     End Function
@@ -75,8 +75,8 @@ Partial Public Class frmArbol
     Private Sub _traducir()
         ' When sDatosEmpresa is "1" the form keeps its designer text.
         If sDatosEmpresa <> "1" Then
-            objIdiomas = New Idiomas()
-            objIdiomas.TraducirFormulario(conexion, Me)
+            objIdioma = New Idiomas()
+            objIdioma.TraducirFormulario(cx, Me)
         End If
     End Sub
 

@@ -30,7 +30,7 @@ Partial Public Class frmArbol
             intTipoArbol = 1
         End If
         ' The tree has to be loaded before its first step is shown.
-        CargarArbol()
-        MostrarNodo(0, Nothing)
+        ArmarConsultas()
+        CargarNodosArbol(0, Nothing)
     End Sub
 End Class

@@ -15,6 +15,17 @@ Partial Public Class frmArbol
     Dim TextoLectura As String
     Dim FraseActual As Integer
 
+    ''' <summary>
+    ''' Valores de partida del árbol: sin texto de consulta, textos en castellano (columnas ES) y
+    ''' hasta el tercer nivel de profundidad.
+    ''' </summary>
+    Private Sub iniciarVariables()
+        strTipoArbol = ""
+        ConsultaBuscar = ""
+        Idioma = 2
+        Profundidad = 3
+    End Sub
+
     Private Sub ArmarConsultas()
 
         ' The broader the query wording, the more search levels are allowed: "TODAS" admits
@@ -111,7 +122,7 @@ Partial Public Class frmArbol
             NodoTemporal.Tag = New Categoria(Integer.Parse(Renglon("IDTEXTO").ToString), Integer.Parse(
                                                  Renglon("IDTEMA").ToString), Renglon("TEXTODES").ToString.Trim,
                                              Integer.Parse(Renglon("IDIDIOMA").ToString),
-                                             Integer.Parse(Renglon("CPROFUNDIDAD").ToString), PadreId, ResultadoId)
+                                             PadreId, Integer.Parse(Renglon("CPROFUNDIDAD").ToString), ResultadoId)
 
             If NodoPadre Is Nothing Then
                 trvEnlaces.Nodes.Add(NodoTemporal)
@@ -163,6 +174,7 @@ Partial Public Class frmArbol
             TextoLectura = ""
             FraseActual = 0
             tmrLectura.Enabled = False
+            txtRespuestaTexto.Text = ""
             ' An idTexto of 0 or less means there is no explanation to read aloud.
             If c.idTexto > 0 Then
                 TextoLectura = ObtenerFrasesRespuesta(c.idTexto)
@@ -272,7 +284,7 @@ Partial Public Class frmArbol
             trvEnlaces.Nodes.Clear()
 
             'Dar todas las vueltas como si se hubieran abierto de nuevo el formulario y son todos los nuevos datos
-            CargarTemas()
+            ArmarConsultas()
 
             ' Rebuilds the tree from the root (parent id 0) using the freshly filtered rows.
             CargarNodosArbol(0, Nothing)

@@ -171,7 +171,7 @@ Partial Public Class frmArbol
 
     Private Sub FiltrarCategorias(ByVal filtro As String)
 
-        lstEncontrados.Clear()
+        _nodosEncontrados.Clear()
         For Each objNodoPadre As TreeNode In trvEnlaces.Nodes
 
             If objNodoPadre IsNot Nothing Then
@@ -183,7 +183,7 @@ Partial Public Class frmArbol
 
                 'Si cumple el filtro
                 If objCategoriaPadre.Descripcion.ToLower.Contains(filtro) Then
-                    lstEncontrados.Add(objNodoPadre)
+                    _nodosEncontrados.Add(objNodoPadre)
                 End If
 
                 ' First pass, with val False: it only collects matches, and nothing is removed
@@ -195,7 +195,7 @@ Partial Public Class frmArbol
         ' Clearing detaches the roots, so the collected nodes are added back as the only roots.
         trvEnlaces.Nodes.Clear()
 
-        For Each obj As TreeNode In lstEncontrados
+        For Each obj As TreeNode In _nodosEncontrados
             ' FiltrarNodo adds both a matching node and its parent, so the list can hold a node
             ' and its ancestor. Find searches every level by Name, and a node already in the
             ' rebuilt tree, directly or under an added ancestor, is skipped.
@@ -213,11 +213,11 @@ Partial Public Class frmArbol
 
                 'Si cumple el filtro
                 If objCategoriaPadre.Descripcion.ToLower.Contains(filtro) Then
-                    lstEncontrados.Add(objNodoPadre)
+                    _nodosEncontrados.Add(objNodoPadre)
                 End If
 
                 ' Second pass, with val True: it prunes non-matching leaves from the rebuilt tree.
-                ' lstEncontrados grows here but is not read again in this method.
+                ' _nodosEncontrados grows here but is not read again in this method.
                 FiltrarNodo(objNodoPadre, filtro, True)
             End If
 
@@ -235,7 +235,7 @@ Partial Public Class frmArbol
         If objCategoria.Descripcion.ToLower.Contains(filtro) Then
 
             If Not val Then
-                lstEncontrados.Add(nod)
+                _nodosEncontrados.Add(nod)
             End If
 
         Else 'Si no cumple el filtro
@@ -265,7 +265,7 @@ Partial Public Class frmArbol
                         If Not val Then
                             ' The parent is added here, not the child; the recursive call below
                             ' adds the child.
-                            lstEncontrados.Add(nod)
+                            _nodosEncontrados.Add(nod)
                         End If
 
                     Else 'Si no cumple el filtro
@@ -293,9 +293,9 @@ Partial Public Class frmArbol
 #Region "TextBox's - Teclado"
 
     Private Sub TextBox_GotFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtBuscar.GotFocus
-        ' txt keeps the last focused TextBox for the on-screen keyboard. LostFocus leaves it set,
+        ' _cajaActiva keeps the last focused TextBox for the on-screen keyboard. LostFocus leaves it set,
         ' because clicking a key button takes focus from the box before the key is written.
-        txt = sender
+        _cajaActiva = sender
         sender.BackColor = Color.Yellow
     End Sub
 
@@ -343,9 +343,14 @@ Partial Public Class frmArbol
         'Limpiamos el arbol
         trvEnlaces.Nodes.Clear()
         LimpiarSeleccionNodo()
-        CargarArbol(0, Nothing)
+        CargarNodosArbol(0, Nothing)
 
 
+    End Sub
+
+    'Quita la selección del árbol
+    Private Sub LimpiarSeleccionNodo()
+        trvEnlaces.SelectedNode = Nothing
     End Sub
 
     'Evento Click del boton LANZAR NAVEGADOR EXTERNO
@@ -378,6 +383,11 @@ Partial Public Class frmArbol
         Dim p As Process = System.Diagnostics.Process.Start(rutaAyuda)
 
     End Sub
+
+    'La dirección de la ayuda del árbol viene entera de EnlacesWeb_Cls("ayudaArbol"): no se añade ninguna ruta
+    Private Function RutaArchivoAyuda() As String
+        Return ""
+    End Function
 
     'No hace nada al hacer click en la etiqueta de presentación de la ayuda
     Private Sub Label3_Click(sender As Object, e As EventArgs) Handles Label3.Click
@@ -413,9 +423,9 @@ Partial Public Class frmArbol
 
     Private Sub tmrLectura_Tick(sender As Object, e As EventArgs) Handles tmrLectura.Tick
         'Vamos cogiendo letras del array, y las vamos añadiendo a la respuesta de texto
-        If cont <= vec.Length - 1 Then
-            txtRespuestaTexto.AppendText(vec(cont))
-            cont += 1
+        If FraseActual <= TextoLectura.Length - 1 Then
+            txtRespuestaTexto.AppendText(TextoLectura(FraseActual))
+            FraseActual += 1
         Else
             tmrLectura.Enabled = False
 
@@ -428,10 +438,10 @@ Partial Public Class frmArbol
 
     Private Sub tmrResalto_Tick(sender As Object, e As EventArgs) Handles tmrResalto.Tick
         ' Any colour other than the highlight becomes the highlight on the next tick.
-        If Me.Button4.BackColor = clsMoverItems.ObtenerColor_Resalto Then
-            Me.Button4.BackColor = clsMoverItems.ObtenercolorFondoBoton
+        If Me.Button4.BackColor = _objColor.ObtenerColor_Resalto Then
+            Me.Button4.BackColor = _objColor.ObtenercolorFondoBoton
         Else
-            Me.Button4.BackColor = clsMoverItems.ObtenerColor_Resalto
+            Me.Button4.BackColor = _objColor.ObtenerColor_Resalto
         End If
     End Sub
 
@@ -445,6 +455,11 @@ Partial Public Class frmArbol
 #End Region
 
 #Region "Teclado"
+
+    'Esconde el teclado en pantalla
+    Private Sub VaciarTeclado()
+        PanelTeclado.Visible = False
+    End Sub
 
     ''' <summary>
     ''' KeyPress de los botones del teclado personalizado que hemos creado
@@ -465,13 +480,13 @@ Partial Public Class frmArbol
 
         Dim res As Integer
         'Comprobación de si hay algún textbox activo para escribir la tecla pulsada
-        If txt IsNot Nothing Then
+        If _cajaActiva IsNot Nothing Then
 
             ' When all text is selected, a key press replaces it, as with a physical keyboard.
             ' This is also true of an empty box.
-            If txt.SelectionLength = txt.Text.Length Then txt.Text = ""
+            If _cajaActiva.SelectionLength = _cajaActiva.Text.Length Then _cajaActiva.Text = ""
             ' Edits always happen at the end of the text, not at the caret.
-            txt.SelectionStart = txt.Text.Length
+            _cajaActiva.SelectionStart = _cajaActiva.Text.Length
 
             Dim objButton As System.Windows.Forms.Button
             objButton = tecla
@@ -504,13 +519,13 @@ Partial Public Class frmArbol
             ' next statement.
             On Error Resume Next
 
-            If txt.ReadOnly = False Then
+            If _cajaActiva.ReadOnly = False Then
                 ' Backspace on an empty box falls to the else branch and changes nothing.
-                If res = Keys.Back And Len(txt.Text) > 0 Then
-                    txt.Text = txt.Text.Substring(0, Len(txt.Text) - 1)
+                If res = Keys.Back And Len(_cajaActiva.Text) > 0 Then
+                    _cajaActiva.Text = _cajaActiva.Text.Substring(0, Len(_cajaActiva.Text) - 1)
                 Else
                     If res <> Keys.Back And res <> Keys.Enter Then
-                        txt.Text = txt.Text & Chr(res)
+                        _cajaActiva.Text = _cajaActiva.Text & Chr(res)
                     End If
                 End If
                 txtBuscar.BackColor = Color.Yellow

@@ -70,6 +70,11 @@ Partial Public Class frmArbol
     ''' The list is created here, so it is never Nothing before the first search.
     ''' </summary>
     Dim _nodosEncontrados As List(Of TreeNode) = New List(Of TreeNode)
+    Dim hiloNavegarPagina As Thread
+    ' Filtros de la búsqueda (tabla, instituto y curso), que la consulta oculta completa.
+    Dim acronimo As String = ""
+    Dim idInstituto As Integer
+    Dim idCurso As Integer
 
 
 #Region "Constructor"

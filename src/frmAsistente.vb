@@ -161,7 +161,7 @@ Public Class frmAsistente
         ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
         ' URL de la API v1/engines/:engine_id/completions
-        Dim apiUrl As String = "https://api.openai.com/v1/engines/davinci-codex/completions"
+        Dim apiUrl As String = My.Settings.DireccionAsistente
         ' Crear una solicitud HTTP POST
         Dim httpRequest As HttpWebRequest = DirectCast(WebRequest.Create(apiUrl), HttpWebRequest)
         httpRequest.Method = "POST"
@@ -236,7 +236,7 @@ Public Class frmAsistente
 
         ' ConfigureAwait(False) is required because cmdBuscar_Click blocks the UI thread on
         ' .Result. If the continuation tried to resume on the UI thread, it would wait forever.
-        Dim response As HttpResponseMessage = Await client.PostAsync("https://api.openai.com/v1/engines/davinci-codex/completions", requestContent).ConfigureAwait(False)
+        Dim response As HttpResponseMessage = Await client.PostAsync(My.Settings.DireccionAsistente, requestContent).ConfigureAwait(False)
 
         If response.IsSuccessStatusCode Then
             Dim responseJson As String = Await response.Content.ReadAsStringAsync().ConfigureAwait(False)

@@ -105,15 +105,15 @@ Public Class frmImprimirProductos
 
         nombreBD = obtenerNombreBD()
 
+        ' lanzarPrincipal calls InitializeComponent, so the designed size is scaled to the size
+        ' given. TraducirFormulario runs after it so that the controls it receives already exist.
+        lanzarPrincipal()
         redimensionar.CambiarTamaño(Me, Me.Width, Me.Height, dimensiones.Width, dimensiones.Height, False)
         ' StartPosition is Manual in the designer, so these coordinates are kept when the form is
         ' shown.
         Me.Top = posicion.Y
         Me.Left = posicion.X
 
-        ' lanzarPrincipal calls InitializeComponent. TraducirFormulario runs after it so that the
-        ' controls it receives already exist.
-        lanzarPrincipal()
         TraducirFormulario()
         bd_disco = -1
 

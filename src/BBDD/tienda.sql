@@ -17,3 +17,10 @@ CREATE TABLE Idioma (Buscar VARCHAR(255), Nuevo VARCHAR(255), activo BOOLEAN);
 -- "0" normal label, "2" gondola 50, "3" gondola 40, "4" folio sheet.
 CREATE TABLE codigos_barras (ID_CODIGO_BARRAS INT PRIMARY KEY, NOMBRE_CODIGO_BARRAS VARCHAR(255),
   FECHA_CREACION_ETIQUETA DATETIME NOT NULL, tipo_etiqueta_HIJO VARCHAR(10), tamano_etiqueta VARCHAR(10));
+-- Help topics of frmArbol, which reads them from Datos.accdb in the current folder (a file made from
+-- this schema). A topic's children have IDTEMA = its IDTEXTO (top topics IDTEMA 0); VARIABLE numbers its
+-- answer in textoAyudaESRespuestas, VARIABLEQ its text read aloud in varResultadoRespuestas.
+CREATE TABLE tablaArbol (idVariable INT, textoDesES VARCHAR(255), IDTEMA INT, VARIABLE INT, VARIABLEQ INT,
+  IDTEXTO INT, IDIDIOMA INT, CPROFUNDIDAD INT, NivelBusqueda INT);
+CREATE TABLE textoAyudaESRespuestas (textoAyudaESTexto VARCHAR(255), textoAyudaESNIdRes INT);
+CREATE TABLE varResultadoRespuestas (varResultadoTexto VARCHAR(255), varResultadoNIdRes INT);

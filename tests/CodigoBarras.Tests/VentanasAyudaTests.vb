@@ -1,0 +1,125 @@
+' The help, tree, assistant and product-printing windows, opened through Instance as a caller does.
+Public Class VentanasAyudaTests
+    Private Const Temas As String = "INSERT INTO tablaArbol (textoDesES, IDTEMA, VARIABLE, VARIABLEQ, IDTEXTO, IDIDIOMA, CPROFUNDIDAD, NivelBusqueda) VALUES " &
+        "('Etiquetas', 0, NULL, NULL, 1, 2, 1, 1), ('Imprimir una etiqueta', 1, 10, 20, 2, 2, 2, 1), ('Diseñar una góndola', 1, 11, 0, 3, 2, 2, 1)"
+    Private Const Respuestas As String = "INSERT INTO textoAyudaESRespuestas VALUES ('Elija el producto y pulse Imprimir.', 10), ('Abra el diseño de góndola.', 11)"
+    Private Const Lectura As String = "INSERT INTO varResultadoRespuestas VALUES ('Primero el producto.', 20)"
+
+    Private Shared Function Control(Of T As Control)(ventana As Form, nombre As String) As T
+        Return CType(ventana.Controls.Find(nombre, True)(0), T)
+    End Function
+
+    ' frmArbol reads its topics from Datos.accdb in the current folder: a copy of a database made from the schema.
+    Private Shared Sub CarpetaConDatosDeAyuda()
+        Dim ayuda As Object = BaseDatos.Crear(Temas, Respuestas, Lectura)
+        Dim carpeta As String = IO.Path.Combine(IO.Path.GetTempPath(), "cb_" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(carpeta)
+        IO.File.Copy(ayuda.DataSource, IO.Path.Combine(carpeta, "Datos.accdb"))
+        ayuda.Close()
+        Environment.CurrentDirectory = carpeta
+    End Sub
+
+    <Fact>
+    Public Sub ManualDeUsuarioAbreElArbolDeTemas()
+        CarpetaConDatosDeAyuda()
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim menu As Form = frmMenuAyuda.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        menu.Show()
+        Control(Of Button)(menu, "cmdManual").PerformClick()
+        Dim arbol As Form = Application.OpenForms.OfType(Of frmArbol)().Single()
+        Dim raiz As TreeNode = Control(Of TreeView)(arbol, "trvEnlaces").Nodes.Cast(Of TreeNode)().Single()
+        Assert.Equal({"Etiquetas", "Imprimir una etiqueta", "Diseñar una góndola"}, {raiz.Text, raiz.Nodes(0).Text, raiz.Nodes(1).Text})
+        arbol.Close()
+        menu.Close()
+    End Sub
+
+    <Fact>
+    Public Sub ElegirUnTemaMuestraSuRespuestaYSuLectura()
+        CarpetaConDatosDeAyuda()
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim arbol As Form = frmArbol.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        arbol.Show()
+        Dim temas As TreeView = Control(Of TreeView)(arbol, "trvEnlaces")
+        temas.SelectedNode = temas.Nodes(0).Nodes(0)
+        Dim limite As Date = Now.AddSeconds(10)
+        While Control(Of TextBox)(arbol, "txtRespuestaTexto").Text.Length < 20 And Now < limite
+            Application.DoEvents()
+        End While
+        Assert.Equal("Elija el producto y pulse Imprimir.", Control(Of TextBox)(arbol, "txtRespuestaCliente").Text)
+        Assert.Equal("Primero el producto.", Control(Of TextBox)(arbol, "txtRespuestaTexto").Text)
+        temas.SelectedNode = temas.Nodes(0).Nodes(1)
+        Assert.Equal("Abra el diseño de góndola.", Control(Of TextBox)(arbol, "txtRespuestaCliente").Text)
+        Assert.Equal("", Control(Of TextBox)(arbol, "txtRespuestaTexto").Text)
+        arbol.Close()
+    End Sub
+
+    ' Mono (6.8) finds no browser for an address handed to Process.Start: it runs a program of that
+    ' name from the current folder. Here that program notes the path it was started under.
+    <Fact>
+    Public Sub WhatsappDaSuDireccionAlSistemaYCierraElMenu()
+        Dim carpeta As String = IO.Path.Combine(IO.Path.GetTempPath(), "cb_" & Guid.NewGuid().ToString("N"))
+        Dim navegador As String = IO.Path.Combine(carpeta, "https:", "api.whatsapp.com", "send?phone=+34600000001&text=")
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(navegador))
+        IO.File.WriteAllText(navegador, "#!/bin/sh" & vbLf & "echo ""$0"" > " & carpeta & "/direccion" & vbLf)
+        Process.Start("chmod", "+x """ & navegador & """").WaitForExit()
+        Environment.CurrentDirectory = carpeta
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim menu As Form = frmMenuAyuda.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        menu.Show()
+        Control(Of Button)(menu, "cmdWhatsapp").PerformClick()
+        Dim limite As Date = Now.AddSeconds(10)
+        While Not IO.File.Exists(carpeta & "/direccion") And Now < limite
+            Threading.Thread.Sleep(100)
+        End While
+        Assert.Equal(carpeta & "/https://api.whatsapp.com/send?phone=+34600000001&text=", IO.File.ReadAllText(carpeta & "/direccion").Trim())
+        Assert.True(menu.IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub SalirCierraElMenuYElSiguienteEsNuevo()
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim menu As Form = frmMenuAyuda.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        menu.Show()
+        Control(Of Button)(menu, "cmd_Salir").PerformClick()
+        Dim otro As Form = frmMenuAyuda.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        Assert.True(menu.IsDisposed)
+        Assert.NotSame(menu, otro)
+        otro.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub ElAsistenteAñadeLaRespuestaDelServidor()
+        Using servidor As New ServidorAsistente()
+            Global.CodigoBarras.My.MySettings.Default.DireccionAsistente = servidor.Direccion
+            Dim conexion As Object = BaseDatos.Crear()
+            Dim asistente As Form = frmAsistente.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+            asistente.Show()
+            Control(Of TextBox)(asistente, "txtBuscar").Text = "¿Cómo imprimo etiquetas?"
+            Control(Of Button)(asistente, "cmdBuscar").PerformClick()
+            Assert.Equal("Pregunta: ¿Cómo imprimo etiquetas?" & vbLf & "Respuesta: " & ServidorAsistente.Responder("¿Cómo imprimo etiquetas?") & vbLf,
+                         Control(Of RichTextBox)(asistente, "txtRespuestaTexto").Text.Replace(vbCr, ""))
+            asistente.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ImprimirProductosSeAbreDondeYDelTamañoDados()
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim ventana As Form = frmImprimirProductos.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "es-ES", New Point(100, 120), New Size(420, 396), 7)
+        Assert.Equal(New Rectangle(100, 120, 420, 396), ventana.Bounds)
+        ventana.Dispose()
+    End Sub
+
+    ' Its Load rests on hidden SQL (UnesDesencriptar): the keys are given to the quantity box of the built window.
+    <Fact>
+    Public Sub LaCantidadDeEtiquetasSoloAdmiteCifras()
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim ventana As Form = frmImprimirProductos.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "es-ES", New Point(100, 120), New Size(350, 330), 7)
+        Dim teclas() As KeyPressEventArgs = {New KeyPressEventArgs("7"c), New KeyPressEventArgs("a"c), New KeyPressEventArgs(Chr(8))}
+        For Each tecla As KeyPressEventArgs In teclas
+            GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Control(Of TextBox)(ventana, "txt_cantidadetiquetas"), {tecla})
+        Next
+        Assert.Equal({"7"c, Chr(0), Chr(8)}, teclas.Select(Function(t) t.KeyChar).ToArray())
+        ventana.Dispose()
+    End Sub
+End Class
