@@ -15,8 +15,8 @@ Partial Public Class frmArbol
     'Requerido por el Diseñador de Windows Forms
 
     ''' <summary>
-    ''' Only the first call builds the form, so later calls ignore their arguments and just bring
-    ''' the open window to the front.
+    ''' A call builds the form when none is open (the first, or the first after it was closed); while
+    ''' it is open, later calls ignore their arguments and just bring the window to the front.
     ''' </summary>
     Public Shared ReadOnly Property Instance(ByVal conexion As OleDbConnection, ByVal disco As String, ByVal proc As String, ByVal tamaño As Redimensionar, ByVal idiomaTrad As String) As frmArbol
         Get

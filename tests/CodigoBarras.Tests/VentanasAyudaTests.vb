@@ -1,5 +1,7 @@
 ' The help, tree, assistant and product-printing windows, opened through Instance as a caller does.
 Public Class VentanasAyudaTests
+    Implements IDisposable
+    Private ReadOnly carpetaInicial As String = Environment.CurrentDirectory
     Private Const Temas As String = "INSERT INTO tablaArbol (textoDesES, IDTEMA, VARIABLE, VARIABLEQ, IDTEXTO, IDIDIOMA, CPROFUNDIDAD, NivelBusqueda) VALUES " &
         "('Etiquetas', 0, NULL, NULL, 1, 2, 1, 1), ('Imprimir una etiqueta', 1, 10, 20, 2, 2, 2, 1), ('Diseñar una góndola', 1, 11, 0, 3, 2, 2, 1)"
     Private Const Respuestas As String = "INSERT INTO textoAyudaESRespuestas VALUES ('Elija el producto y pulse Imprimir.', 10), ('Abra el diseño de góndola.', 11)"
@@ -121,5 +123,9 @@ Public Class VentanasAyudaTests
         Next
         Assert.Equal({"7"c, Chr(0), Chr(8)}, teclas.Select(Function(t) t.KeyChar).ToArray())
         ventana.Dispose()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Environment.CurrentDirectory = carpetaInicial
     End Sub
 End Class
