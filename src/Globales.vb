@@ -30,3 +30,9 @@ Public Module Globales
     Public Const sAnchoImage24 As String = "24"
     Public Const sPath As String = ""
 End Module
+
+''' <summary>Language names with which callers open the windows.</summary>
+Public Class Idioma
+    ''' <summary>The language the windows are designed in: no translation is needed for it.</summary>
+    Public Const CASTELLANO As String = "Español"
+End Class
