@@ -597,6 +597,9 @@ Public Class frmDiseñoGondola
         Else
             IDDISEÑO = 0
         End If
+        ' The id is also the design's id in codigos_barras, which every kind of design shares.
+        Dim rLista As DataTableReader = ConexionBD_Detalle.ConsultaBD_DataTableReader("SELECT MAX(ID_CODIGO_BARRAS) AS IDLISTA FROM codigos_barras")
+        If rLista.Read AndAlso Not IsDBNull(rLista("IDLISTA")) Then IDDISEÑO = Math.Max(IDDISEÑO, CInt(rLista("IDLISTA")))
 
         ' The next id is the highest IDETIQUETA in the whole table plus one, across every BD
         ' value. On an empty table MAX returns NULL, which becomes 0, so the first design gets 1.

@@ -29,23 +29,22 @@ Public Class GondolaTests
         Assert.Equal("3", lista("tipo_etiqueta_HIJO"))
         Assert.Equal(Today, CDate(lista("FECHA_CREACION_ETIQUETA")).Date)
         ' After the save the next call builds a fresh window.
-        Assert.NotSame(form, Abrir(conexion, 0, False))
+        Dim otra As frmDiseñoGondola = Abrir(conexion, 0, False)
+        Assert.NotSame(form, otra)
+        otra.cmd_Salir.PerformClick()
     End Sub
 
     <Fact>
     Public Sub SinNombreNoSeGuarda()
         Dim conexion As Object = BaseDatos.Crear()
         Dim form As frmDiseñoGondola = Abrir(conexion, 0, False)
+        form.txt_nombreetiqueta.Text = "A"
         form.bt_on_pvp.cmdOn.PerformClick()
-        AddHandler Application.Idle, AddressOf CerrarMensaje
-        form.cmdGuardarDiseño.PerformClick()
-        RemoveHandler Application.Idle, AddressOf CerrarMensaje
+        form.txt_nombreetiqueta.Text = ""
+        form.panelImpresoras.Controls(0).Controls.OfType(Of ObjetoPanel).First().cmdBoton.PerformClick()
+        Assert.Single(Dialogos.Responder("ok", Sub() form.cmdGuardarDiseño.PerformClick()))
         Assert.Equal(0, New ConexionBD(conexion).ConsultaBD_DataTable("SELECT * FROM CODIGOS_ETIQUETAS").Rows.Count)
         form.cmd_Salir.PerformClick()
-    End Sub
-
-    Private Shared Sub CerrarMensaje(sender As Object, e As EventArgs)
-        SendKeys.Send("{ENTER}")
     End Sub
 
     <Fact>

@@ -20,31 +20,8 @@ Public Class PrincipalTests
         clic.Invoke(form, {form.grid_etiquetas, New DataGridViewCellEventArgs(form.grid_etiquetas.Columns(columna).Index, fila)})
     End Sub
 
-    ' The window a click shows as a dialog is recorded and left through its own Salir button.
-    Private Shared ReadOnly abiertas As New List(Of Form)
-    Private Shared Sub SalirDelDialogo(sender As Object, e As EventArgs)
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If f.Modal AndAlso Not abiertas.Contains(f) Then
-                abiertas.Add(f)
-                Dim salir As Button = Botones(f).First(Function(b) b.Name.ToLower().Contains("salir"))
-                salir.PerformClick()
-            End If
-        Next
-    End Sub
-
-    Private Shared Function Botones(c As Control) As IEnumerable(Of Button)
-        Return c.Controls.OfType(Of Button).Concat(c.Controls.Cast(Of Control).SelectMany(Function(h) Botones(h)))
-    End Function
-
     Private Shared Function Abre(accion As Action) As Form
-        abiertas.Clear()
-        AddHandler Application.Idle, AddressOf SalirDelDialogo
-        Try
-            accion()
-        Finally
-            RemoveHandler Application.Idle, AddressOf SalirDelDialogo
-        End Try
-        Return abiertas.Single()
+        Return Dialogos.Responder("salir", accion).Single()
     End Function
 
     <Fact>
@@ -58,21 +35,11 @@ Public Class PrincipalTests
     Public Sub BorrarPreguntaSiONo()
         Dim conexion As Object = ConDisenos()
         Dim form As frm_principal = Abrir(conexion)
-        Responder("{TAB}{ENTER}", Sub() Celda(form, 1, "Eliminar"))
+        Dialogos.Responder("no", Sub() Celda(form, 1, "Eliminar"))
         Assert.Equal(4, form.grid_etiquetas.Rows.Count)
-        Responder("{ENTER}", Sub() Celda(form, 1, "Eliminar"))
+        Dialogos.Responder("yes", Sub() Celda(form, 1, "Eliminar"))
         Assert.Equal(3, form.grid_etiquetas.Rows.Count)
         Assert.Equal(0, New ConexionBD(conexion).ConsultaBD_DataTable("SELECT * FROM codigos_barras WHERE ID_CODIGO_BARRAS=2").Rows.Count)
-    End Sub
-
-    Private Shared Sub Responder(teclas As String, accion As Action)
-        Dim enviar As EventHandler = Sub(s, e) SendKeys.Send(teclas)
-        AddHandler Application.Idle, enviar
-        Try
-            accion()
-        Finally
-            RemoveHandler Application.Idle, enviar
-        End Try
     End Sub
 
     <Fact>
