@@ -5,7 +5,7 @@ Namespace My
     ''' frmAsistente asks.
     ''' </summary>
     <Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()>
-    Partial Public NotInheritable Class MySettings
+    Partial Friend NotInheritable Class MySettings
         Inherits Global.System.Configuration.ApplicationSettingsBase
 
         Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings()), MySettings)
