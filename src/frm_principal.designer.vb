@@ -396,7 +396,7 @@ Partial Class frm_principal
         '
         'VerDiseno
         '
-        Me.VerDiseno.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.ColumnHeader
+        Me.VerDiseno.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.None
         Me.VerDiseno.HeaderText = "Vista Impresión"
         Me.VerDiseno.Image = CType(resources.GetObject("VerDiseno.Image"), System.Drawing.Image)
         Me.VerDiseno.Name = "VerDiseno"
@@ -405,7 +405,7 @@ Partial Class frm_principal
         '
         'Eliminar
         '
-        Me.Eliminar.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.ColumnHeader
+        Me.Eliminar.AutoSizeMode = System.Windows.Forms.DataGridViewAutoSizeColumnMode.None
         Me.Eliminar.HeaderText = "Eliminar"
         Me.Eliminar.Image = CType(resources.GetObject("Eliminar.Image"), System.Drawing.Image)
         Me.Eliminar.Name = "Eliminar"

@@ -14,7 +14,10 @@ Public Class PrincipalTests
                                "INSERT INTO codigos_barras VALUES (4, 'Folio D', '2026-12-04', '4', NULL)")
     End Function
 
+    ' The cell is clicked only where the grid displays it: a column out of the user's reach fails here.
     Private Shared Sub Celda(form As frm_principal, fila As Integer, columna As String)
+        Dim zona As Rectangle = form.grid_etiquetas.GetCellDisplayRectangle(form.grid_etiquetas.Columns(columna).Index, fila, False)
+        Assert.True(form.grid_etiquetas.ClientRectangle.Contains(zona), columna & " " & zona.ToString())
         form.grid_etiquetas.CurrentCell = form.grid_etiquetas.Rows(fila).Cells(1)
         Dim clic As MethodInfo = GetType(frm_principal).GetMethod("grid_etiquetas_CellClick", BindingFlags.NonPublic Or BindingFlags.Instance)
         clic.Invoke(form, {form.grid_etiquetas, New DataGridViewCellEventArgs(form.grid_etiquetas.Columns(columna).Index, fila)})
