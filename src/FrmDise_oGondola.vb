@@ -808,7 +808,8 @@ Public Class frmDiseñoGondola
 
             '----------------------------------------------------------------------------------------------------------
 
-            idImpresora = lb_impresora.Text
+            ' The label shows the stored or chosen printer after its fixed prefix text.
+            idImpresora = Replace(lb_impresora.Text, "Impresora Seleccionada:", "")
 
             Dim s_bundadora As String = "NO"
             If bGondola_40 = True Then
@@ -840,6 +841,8 @@ Public Class frmDiseñoGondola
             sCadena = sCadena & " ALTURAN2=" & alturan2 & ";"
             sCadena = sCadena & " BUNDADORA=" & s_bundadora & ";"
             sCadena = sCadena & " CortaLinea=" & check_corta_linea & ";"
+            sCadena = sCadena & " IMPRESORADOS=" & idImpresora & ";"
+            sCadena = sCadena & " DistanciaEtiquetas=" & Val(txt_e.Text) & ";"
             ' The row is located by the id shown in lb_codigoetiqueta, which
             ' CargarDatosDiseñoGondola filled from iCodigoLista.
             ConexionBD_Detalle.Update_BD_Local("CODIGOS_ETIQUETAS", sCadena, "", False, "IDETIQUETA=" & Val(lb_codigoetiqueta.Text) & " ", False, "", "", "", -1)

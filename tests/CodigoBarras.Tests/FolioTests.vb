@@ -80,6 +80,7 @@ Public Class FolioTests
         Assert.Equal("0", diseno("col_s_visible_pvp"))
         Assert.Equal(4, diseno("col_n_numero_etiq_x_columna"))
         Assert.Equal(55, diseno("col_n_ancho_etiq_mm"))
+        Assert.Equal("Folio C", Fila(conexion, "SELECT * FROM codigos_barras WHERE ID_CODIGO_BARRAS = 7")("NOMBRE_CODIGO_BARRAS"))
     End Sub
 
     <Fact>

@@ -50,19 +50,24 @@ Public Class GondolaTests
     <Fact>
     Public Sub AbreBloqueadaYModificaLaFila()
         Dim conexion As Object = BaseDatos.Crear(
-            "INSERT INTO CODIGOS_ETIQUETAS (IDETIQUETA, NOMBREETIQUETA, NOMBRELARGO, NOMBRELARGONEGRITA, CortaLinea, PVP, PVPNEGRITA, CODIGOBARRAS, CODIGOALEMBALAJENEGRITA, IMPRESORADOS, DistanciaEtiquetas, BUNDADORA) VALUES (7, 'Vieja', '0', '0', '1', '1', '0', '1', '0', 'PDF', 0, 'NO')",
+            "INSERT INTO CODIGOS_ETIQUETAS (IDETIQUETA, NOMBREETIQUETA, NOMBRELARGO, NOMBRELARGONEGRITA, CortaLinea, PVP, PVPNEGRITA, CODIGOBARRAS, CODIGOALEMBALAJENEGRITA, IMPRESORADOS, DistanciaEtiquetas, BUNDADORA) VALUES (7, 'Vieja', '0', '0', '1', '1', '0', '1', '0', 'Otra', 0, 'NO')",
             "INSERT INTO codigos_barras VALUES (7, 'Vieja', '2026-01-01', '2', NULL)")
         Dim form As frmDiseñoGondola = Abrir(conexion, 7, False)
         Assert.Equal("Vieja", form.txt_nombreetiqueta.Text)
         Assert.True(form.bt_on_pvp.Valor)
         Assert.False(form.bt_on_nombre.Valor)
-        Assert.Equal("Impresora Seleccionada:PDF", form.lb_impresora.Text)
+        Assert.Equal("Impresora Seleccionada:Otra", form.lb_impresora.Text)
         Assert.False(form.bt_on_pvp.Enabled)
         form.cmd_modificar.PerformClick()
         form.txt_nombreetiqueta.Text = "Nueva"
         form.bt_on_nombre.cmdOn.PerformClick()
+        Dim tile As ObjetoPanel = form.panelImpresoras.Controls(0).Controls.OfType(Of ObjetoPanel).First()
+        tile.cmdBoton.PerformClick()
+        form.txt_e.Text = "5"
         form.cmdGuardarDiseño.PerformClick()
         Dim fila As DataRow = Leer(conexion, "SELECT * FROM CODIGOS_ETIQUETAS WHERE IDETIQUETA=7")
+        Assert.Equal(tile.TextoBoton, fila("IMPRESORADOS"))
+        Assert.Equal(5.0, CDbl(fila("DistanciaEtiquetas")))
         Assert.Equal("Nueva", fila("NOMBREETIQUETA"))
         Assert.Equal("1", fila("NOMBRELARGO"))
         Assert.Equal("Nueva", Leer(conexion, "SELECT * FROM codigos_barras")("NOMBRE_CODIGO_BARRAS"))
