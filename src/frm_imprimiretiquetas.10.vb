@@ -397,24 +397,27 @@ Partial Public Class frm_imprimiretiquetas
 	Private Sub Quitar_Fila2(sender As Object, e As DataGridViewCellEventArgs) Handles grid_seleccion.CellClick
 		If e.RowIndex > -1 Then
 			If e.ColumnIndex = grid_seleccion.Columns("Borrar2").Index Then
-				' The row's copies follow, in grid_seleccion_2, the copies of the rows above it.
-				Dim primera As Integer = 0
-				For r As Integer = 0 To e.RowIndex - 1
-					primera += Int(Val(grid_seleccion.Rows(r).Cells(5).Value))
-				Next
-				For copia As Double = 1 To Val(grid_seleccion.Rows(e.RowIndex).Cells(5).Value)
-					grid_seleccion_2.Rows.RemoveAt(primera)
-				Next
-				grid_seleccion.Rows.RemoveAt(e.RowIndex)
+				Quitar_Seleccion(e.RowIndex)
 			End If
 		End If
 	End Sub
 
 	Private Sub Quitar_Fila3(sender As Object, e As DataGridViewCellEventArgs) Handles grid_seleccion.CellDoubleClick
 		If e.RowIndex > -1 Then
-			grid_seleccion.Rows.RemoveAt(e.RowIndex)
-			grid_seleccion_2.Rows.RemoveAt(e.RowIndex)
+			Quitar_Seleccion(e.RowIndex)
 		End If
+	End Sub
+
+	' Removes a queued product and its copies, which follow in grid_seleccion_2 the copies of the rows above it.
+	Private Sub Quitar_Seleccion(fila As Integer)
+		Dim primera As Integer = 0
+		For r As Integer = 0 To fila - 1
+			primera += Int(Val(grid_seleccion.Rows(r).Cells(5).Value))
+		Next
+		For copia As Double = 1 To Val(grid_seleccion.Rows(fila).Cells(5).Value)
+			grid_seleccion_2.Rows.RemoveAt(primera)
+		Next
+		grid_seleccion.Rows.RemoveAt(fila)
 	End Sub
 
 	Private Sub Quitar_Fila4(sender As Object, e As DataGridViewCellEventArgs) Handles grid_seleccion_2.CellContentDoubleClick

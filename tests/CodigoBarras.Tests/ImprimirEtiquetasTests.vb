@@ -93,7 +93,8 @@ Public Class ImprimirEtiquetasTests
             Assert.Equal({"Gorra", "Bolso"}, form.grid_seleccion.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(1).Value).ToArray())
             Assert.Equal({"Gorra", "Gorra", "Bolso", "Bolso", "Bolso"}, form.grid_seleccion_2.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(1).Value).ToArray())
 
-            Lanzar(form.grid_seleccion, "OnCellClick", New DataGridViewCellEventArgs(form.Borrar2.Index, 0))
+            ' Borrar2 is hidden: the user removes a queued product by double-clicking it.
+            Lanzar(form.grid_seleccion, "OnCellDoubleClick", New DataGridViewCellEventArgs(1, 0))
             Assert.Equal({"Bolso"}, form.grid_seleccion.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(1).Value).ToArray())
             Assert.Equal({"Bolso", "Bolso", "Bolso"}, form.grid_seleccion_2.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(1).Value).ToArray())
         Finally
