@@ -64,10 +64,3 @@ CREATE TABLE Producto (IDProducto INT PRIMARY KEY, IDTallaColor INT, Activo INT,
 CREATE TABLE productos (codigo INT PRIMARY KEY, descripcion VARCHAR(255), precio DOUBLE, cantidad VARCHAR(50),
   producto_kit VARCHAR(50), id_producto INT, codigo_barras VARCHAR(50), mca VARCHAR(255), material VARCHAR(255),
   navegacion VARCHAR(255));
--- Help topics of frmArbol, which reads them from Datos.accdb in the current folder (a file made from
--- this schema). A topic's children have IDTEMA = its IDTEXTO (top topics IDTEMA 0); VARIABLE numbers its
--- answer in textoAyudaESRespuestas, VARIABLEQ its text read aloud in varResultadoRespuestas.
-CREATE TABLE tablaArbol (idVariable INT, textoDesES VARCHAR(255), IDTEMA INT, VARIABLE INT, VARIABLEQ INT,
-  IDTEXTO INT, IDIDIOMA INT, CPROFUNDIDAD INT, NivelBusqueda INT);
-CREATE TABLE textoAyudaESRespuestas (textoAyudaESTexto VARCHAR(255), textoAyudaESNIdRes INT);
-CREATE TABLE varResultadoRespuestas (varResultadoTexto VARCHAR(255), varResultadoNIdRes INT);

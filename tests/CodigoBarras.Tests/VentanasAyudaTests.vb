@@ -11,9 +11,9 @@ Public Class VentanasAyudaTests
         Return CType(ventana.Controls.Find(nombre, True)(0), T)
     End Function
 
-    ' frmArbol reads its topics from Datos.accdb in the current folder: a copy of a database made from the schema.
+    ' frmArbol reads its topics from Datos.accdb in the current folder: a copy of a database made from ayuda.sql.
     Private Shared Sub CarpetaConDatosDeAyuda()
-        Dim ayuda As Object = BaseDatos.Crear(Temas, Respuestas, Lectura)
+        Dim ayuda As Object = BaseDatos.CrearDesde("ayuda.sql", Temas, Respuestas, Lectura)
         Dim carpeta As String = IO.Path.Combine(IO.Path.GetTempPath(), "cb_" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(carpeta)
         IO.File.Copy(ayuda.DataSource, IO.Path.Combine(carpeta, "Datos.accdb"))
