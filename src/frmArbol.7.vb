@@ -490,7 +490,7 @@ Partial Public Class frmArbol
 
             Dim objButton As System.Windows.Forms.Button
             objButton = tecla
-            If objButton.Tag.Length > 1 Then
+            If "®£ç".Contains(objButton.Tag) Then
                 If objButton.Tag = "®" Then
                     res = Keys.Back
                 Else

@@ -55,6 +55,23 @@ Public Class VentanasAyudaTests
         arbol.Close()
     End Sub
 
+    ' The touch keyboard writes into the search box: Espacio adds a space, Borrar takes off the last letter.
+    <Fact>
+    Public Sub ElTecladoEscribeUnEspacioYBorra()
+        CarpetaConDatosDeAyuda()
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim arbol As Form = frmArbol.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        arbol.Show()
+        Control(Of Button)(arbol, "btnMostrarTeclado").PerformClick()
+        Dim caja As TextBox = Control(Of TextBox)(arbol, "txtBuscar")
+        caja.Focus()
+        For Each tecla As String In {"E", "Espacio", "T", "Borrar"}
+            Control(Of Panel)(arbol, "PanelTeclado").Controls.OfType(Of Button)().First(Function(b) b.Text = tecla).PerformClick()
+        Next
+        Assert.Equal("E ", caja.Text)
+        arbol.Close()
+    End Sub
+
     ' Mono (6.8) finds no browser for an address handed to Process.Start: it runs a program of that
     ' name from the current folder. Here that program notes the path it was started under.
     <Fact>
