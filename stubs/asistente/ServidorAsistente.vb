@@ -1,7 +1,8 @@
 ' STAND-IN for the text-completion server that frmAsistente asks (My.Settings.DireccionAsistente):
 ' a small HTTP server on 127.0.0.1, on a free port, that answers each POST in the JSON shape that
 ' the window reads, {"choices":[{"text": ...}]}, with a text made from the question's "prompt".
-' It is compiled into the test project, which starts it and points the setting at Direccion.
+' It is compiled into the test project and the example (ejemplo/), which start it and point the
+' setting at Direccion.
 Public Class ServidorAsistente
     Implements IDisposable
 
