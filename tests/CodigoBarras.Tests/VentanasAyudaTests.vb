@@ -11,9 +11,9 @@ Public Class VentanasAyudaTests
         Return CType(ventana.Controls.Find(nombre, True)(0), T)
     End Function
 
-    ' frmArbol reads its topics from Datos.accdb in the current folder: a copy of a database made from the schema.
+    ' frmArbol reads its topics from Datos.accdb in the current folder: a copy of a database made from ayuda.sql.
     Private Shared Sub CarpetaConDatosDeAyuda()
-        Dim ayuda As Object = BaseDatos.Crear(Temas, Respuestas, Lectura)
+        Dim ayuda As Object = BaseDatos.CrearDesde("ayuda.sql", Temas, Respuestas, Lectura)
         Dim carpeta As String = IO.Path.Combine(IO.Path.GetTempPath(), "cb_" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(carpeta)
         IO.File.Copy(ayuda.DataSource, IO.Path.Combine(carpeta, "Datos.accdb"))
@@ -52,6 +52,23 @@ Public Class VentanasAyudaTests
         temas.SelectedNode = temas.Nodes(0).Nodes(1)
         Assert.Equal("Abra el diseño de góndola.", Control(Of TextBox)(arbol, "txtRespuestaCliente").Text)
         Assert.Equal("", Control(Of TextBox)(arbol, "txtRespuestaTexto").Text)
+        arbol.Close()
+    End Sub
+
+    ' The touch keyboard writes into the search box: Espacio adds a space, Borrar takes off the last letter.
+    <Fact>
+    Public Sub ElTecladoEscribeUnEspacioYBorra()
+        CarpetaConDatosDeAyuda()
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim arbol As Form = frmArbol.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        arbol.Show()
+        Control(Of Button)(arbol, "btnMostrarTeclado").PerformClick()
+        Dim caja As TextBox = Control(Of TextBox)(arbol, "txtBuscar")
+        caja.Focus()
+        For Each tecla As String In {"E", "Espacio", "T", "Borrar"}
+            Control(Of Panel)(arbol, "PanelTeclado").Controls.OfType(Of Button)().First(Function(b) b.Text = tecla).PerformClick()
+        Next
+        Assert.Equal("E ", caja.Text)
         arbol.Close()
     End Sub
 
