@@ -742,7 +742,7 @@ Public Class frmDiseñoGondola
             registrosAfectados = ConexionBD_Detalle.GrabacionBD("SET DATEFORMAT DMY  ")
 
             ' The main window lists the design from codigos_barras; "2" and "3" open this editor.
-            Dim cmdLista As New OleDbCommand("INSERT INTO codigos_barras (ID_CODIGO_BARRAS, NOMBRE_CODIGO_BARRAS, FECHA_CREACION_ETIQUETA, tipo_etiqueta_HIJO) VALUES (?, ?, ?, ?)", ConexionBD_Detalle._conexion)
+            Dim cmdLista As New OleDbCommand(sGrabaNuevaImpEtiqueta, ConexionBD_Detalle._conexion)
             cmdLista.Parameters.AddWithValue("id", CInt(orden))
             cmdLista.Parameters.AddWithValue("nombre", txt_nombreetiqueta.Text)
             cmdLista.Parameters.AddWithValue("fecha", Now)
@@ -846,7 +846,7 @@ Public Class frmDiseñoGondola
             ' The row is located by the id shown in lb_codigoetiqueta, which
             ' CargarDatosDiseñoGondola filled from iCodigoLista.
             ConexionBD_Detalle.Update_BD_Local("CODIGOS_ETIQUETAS", sCadena, "", False, "IDETIQUETA=" & Val(lb_codigoetiqueta.Text) & " ", False, "", "", "", -1)
-            Dim cmdLista As New OleDbCommand("UPDATE codigos_barras SET NOMBRE_CODIGO_BARRAS = ? WHERE ID_CODIGO_BARRAS = ?", ConexionBD_Detalle._conexion)
+            Dim cmdLista As New OleDbCommand(sRenombraEtiqueta, ConexionBD_Detalle._conexion)
             cmdLista.Parameters.AddWithValue("nombre", txt_nombreetiqueta.Text)
             cmdLista.Parameters.AddWithValue("id", CInt(Val(lb_codigoetiqueta.Text)))
             cmdLista.ExecuteNonQuery()

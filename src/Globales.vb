@@ -12,12 +12,14 @@ Public Module Globales
     Public gAncho As Integer
     Public gEtiqImpres As String = ""
 
-    ' Saving a folio sheet design: table Tbl_Posiciones_Impresion_Etiqueta and its row in codigos_barras.
+    ' Saving a folio sheet design: table Tbl_Posiciones_Impresion_Etiqueta and its row in codigos_barras,
+    ' which the gondola editor writes and renames with the same two statements.
     Public Const STABLAPosicon_Impresion_Etiqueta As String = "Tbl_Posiciones_Impresion_Etiqueta"
     ' The highest id among the designs and the main window's list, so that the new id is free in both.
     Public Const sSelectFolioPosiciones03 As String = "SELECT MAX(id) AS col_n_id_posicion_etiqueta FROM (SELECT col_n_id_posicion_etiqueta AS id FROM Tbl_Posiciones_Impresion_Etiqueta UNION ALL SELECT ID_CODIGO_BARRAS FROM codigos_barras) AS ids"
     Public Const sSelectFolioPosiciones03New As String = "SELECT * FROM Tbl_Posiciones_Impresion_Etiqueta"
     Public Const sGrabaNuevaImpEtiqueta As String = "INSERT INTO codigos_barras (ID_CODIGO_BARRAS, NOMBRE_CODIGO_BARRAS, FECHA_CREACION_ETIQUETA, tipo_etiqueta_HIJO) VALUES (?, ?, ?, ?)"
+    Public Const sRenombraEtiqueta As String = "UPDATE codigos_barras SET NOMBRE_CODIGO_BARRAS = ? WHERE ID_CODIGO_BARRAS = ?"
     Public Const sGrabandoReg As String = "Grabando"
     Public Const sModReg As String = "Modificando"
     Public Const sNombreEtiqueta As String = "Falta introducir nombre de la etiqueta"
@@ -35,4 +37,10 @@ End Module
 Public Class Idioma
     ''' <summary>The language the windows are designed in: no translation is needed for it.</summary>
     Public Const CASTELLANO As String = "Español"
+End Class
+
+''' <summary>The central users' workgroup files, which ConexionBD also looks for in a connection string.</summary>
+Public Class f_Oracle_Centrales_Electricas
+    Public Const usuario_central As String = "sscf.mdw"
+    Public Const usuario_replica_central As String = "sgtbt.mdw"
 End Class

@@ -86,10 +86,9 @@ Partial Public Class frmDiseñoFolio
         Traducir()
         ' Only this constructor sets -1; the parameterless one leaves IdModulo at 0.
         IdModulo = -1
-        ' The lowercased connection string is checked against both central users (the workgroup
-        ' files that ConexionBD also checks); on a match the database counts as open and the company
-        ' label becomes "Recipient Company".
-        If (LCase(ConexionBDAux._conexion.ConnectionString).Contains("sscf.mdw") Or LCase(ConexionBDAux._conexion.ConnectionString).Contains("sgtbt.mdw")) Then
+        ' The lowercased connection string is checked against both central users; on a match the
+        ' database counts as open and the company label becomes "Recipient Company".
+        If (LCase(ConexionBDAux._conexion.ConnectionString).Contains(f_Oracle_Centrales_Electricas.usuario_central) Or LCase(ConexionBDAux._conexion.ConnectionString).Contains(f_Oracle_Centrales_Electricas.usuario_replica_central)) Then
             BDAbierta = True
             mensajeIntEmp = "Recipient Company"
         End If
@@ -116,7 +115,7 @@ Partial Public Class frmDiseñoFolio
 
         Traducir()
 
-        If (LCase(ConexionBDAux._conexion.ConnectionString).Contains("sscf.mdw") Or LCase(ConexionBDAux._conexion.ConnectionString).Contains("sgtbt.mdw")) Then
+        If (LCase(ConexionBDAux._conexion.ConnectionString).Contains(f_Oracle_Centrales_Electricas.usuario_central) Or LCase(ConexionBDAux._conexion.ConnectionString).Contains(f_Oracle_Centrales_Electricas.usuario_replica_central)) Then
             BDAbierta = True
             mensajeIntEmp = "Recipient Company"
         End If
@@ -216,7 +215,7 @@ Partial Public Class frmDiseñoFolio
         nombre = Split(IO.Path.GetFileName(conectadoExterno.DataSource), ".")(0)
         ' For the central users the name comes from the connection's Database instead of the data
         ' source file name.
-        If (LCase(conectadoExterno.ConnectionString).Contains("sscf.mdw") Or LCase(conectadoExterno.ConnectionString).Contains("sgtbt.mdw")) Then
+        If (LCase(conectadoExterno.ConnectionString).Contains(f_Oracle_Centrales_Electricas.usuario_central) Or LCase(conectadoExterno.ConnectionString).Contains(f_Oracle_Centrales_Electricas.usuario_replica_central)) Then
             nombre = conectadoExterno.Database
         End If
         Return UCase(nombre)

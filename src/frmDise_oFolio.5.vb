@@ -310,7 +310,7 @@ Partial Public Class frmDiseñoFolio
                 ' in the WHERE clause.
                 ConexionBDAux.Update_BD_Local(STABLAPosicon_Impresion_Etiqueta, sentencia, "", False, "col_n_id_posicion_etiqueta=" & Val(lb_codigoetiqueta.Text) & sNulabtest, False, "", "", "", -1L)
                 ' The main window lists the design under its name in codigos_barras.
-                Dim cmdLista As New OleDb.OleDbCommand("UPDATE codigos_barras SET NOMBRE_CODIGO_BARRAS = ? WHERE ID_CODIGO_BARRAS = ?", ConexionBDAux._conexion)
+                Dim cmdLista As New OleDb.OleDbCommand(sRenombraEtiqueta, ConexionBDAux._conexion)
                 cmdLista.Parameters.AddWithValue("nombre", txt_nombreetiqueta.Text)
                 cmdLista.Parameters.AddWithValue("id", CInt(Val(lb_codigoetiqueta.Text)))
                 cmdLista.ExecuteNonQuery()
