@@ -20,6 +20,15 @@ Namespace Global.System.Data.OleDb
             If TypeOf ex Is SqliteException OrElse TypeOf ex Is InvalidOperationException Then Return New OleDbException(ex.Message, ex)
             Return ex
         End Function
+
+        ' Runs one call of the engine, its errors reaching the caller as Desde hands them on.
+        Friend Shared Function Traducir(Of T)(llamada As Func(Of T)) As T
+            Try
+                Return llamada()
+            Catch ex As Exception
+                Throw Desde(ex)
+            End Try
+        End Function
     End Class
 
     Public Class OleDbConnection
@@ -95,19 +104,11 @@ Namespace Global.System.Data.OleDb
         Public ReadOnly Property Parameters As New OleDbParameterCollection(Me)
 
         Public Function ExecuteReader() As OleDbDataReader
-            Try
-                Return New OleDbDataReader(Sqlite.ExecuteReader())
-            Catch ex As Exception
-                Throw OleDbException.Desde(ex)
-            End Try
+            Return OleDbException.Traducir(Function() New OleDbDataReader(Sqlite.ExecuteReader()))
         End Function
 
         Public Function ExecuteNonQuery() As Integer
-            Try
-                Return Sqlite.ExecuteNonQuery()
-            Catch ex As Exception
-                Throw OleDbException.Desde(ex)
-            End Try
+            Return OleDbException.Traducir(Function() Sqlite.ExecuteNonQuery())
         End Function
     End Class
 
@@ -163,35 +164,19 @@ Namespace Global.System.Data.OleDb
         End Property
 
         Public Function Fill(tabla As DataTable) As Integer
-            Try
-                Return Sqlite.Fill(tabla)
-            Catch ex As Exception
-                Throw OleDbException.Desde(ex)
-            End Try
+            Return OleDbException.Traducir(Function() Sqlite.Fill(tabla))
         End Function
 
         Public Function Fill(ds As DataSet, Optional nombre As String = "Table") As Integer
-            Try
-                Return Sqlite.Fill(ds, nombre)
-            Catch ex As Exception
-                Throw OleDbException.Desde(ex)
-            End Try
+            Return OleDbException.Traducir(Function() Sqlite.Fill(ds, nombre))
         End Function
 
         Public Function Update(tabla As DataTable) As Integer
-            Try
-                Return Sqlite.Update(tabla)
-            Catch ex As Exception
-                Throw OleDbException.Desde(ex)
-            End Try
+            Return OleDbException.Traducir(Function() Sqlite.Update(tabla))
         End Function
 
         Public Function Update(ds As DataSet) As Integer
-            Try
-                Return Sqlite.Update(ds)
-            Catch ex As Exception
-                Throw OleDbException.Desde(ex)
-            End Try
+            Return OleDbException.Traducir(Function() Sqlite.Update(ds))
         End Function
     End Class
 
