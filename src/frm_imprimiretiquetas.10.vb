@@ -389,7 +389,7 @@ Partial Public Class frm_imprimiretiquetas
 		' Header clicks report RowIndex -1 and are ignored.
 		If (e.RowIndex > -1) Then
 			If e.ColumnIndex = grid_seleccion_2.Columns("Borrar").Index Then
-				grid_seleccion_2.Rows.RemoveAt(e.RowIndex)
+				Quitar_Copia(e.RowIndex)
 			End If
 		End If
 	End Sub
@@ -402,8 +402,9 @@ Partial Public Class frm_imprimiretiquetas
 		End If
 	End Sub
 
+	' On the delete column the click that comes first has already removed the row.
 	Private Sub Quitar_Fila3(sender As Object, e As DataGridViewCellEventArgs) Handles grid_seleccion.CellDoubleClick
-		If e.RowIndex > -1 Then
+		If e.RowIndex > -1 AndAlso e.ColumnIndex <> grid_seleccion.Columns("Borrar2").Index Then
 			Quitar_Seleccion(e.RowIndex)
 		End If
 	End Sub
@@ -421,9 +422,21 @@ Partial Public Class frm_imprimiretiquetas
 	End Sub
 
 	Private Sub Quitar_Fila4(sender As Object, e As DataGridViewCellEventArgs) Handles grid_seleccion_2.CellContentDoubleClick
-		If e.RowIndex > -1 Then
-			grid_seleccion.Rows.RemoveAt(e.RowIndex)
-			grid_seleccion_2.Rows.RemoveAt(e.RowIndex)
+		If e.RowIndex > -1 AndAlso e.ColumnIndex <> grid_seleccion_2.Columns("Borrar").Index Then
+			Quitar_Copia(e.RowIndex)
 		End If
+	End Sub
+
+	' Removes one copy and takes it off the quantity of the queued product it belongs to; the product goes with its last copy.
+	Private Sub Quitar_Copia(copia As Integer)
+		Dim fila As Integer = 0
+		Dim hasta As Integer = Int(Val(grid_seleccion.Rows(0).Cells(5).Value))
+		While hasta <= copia
+			fila += 1
+			hasta += Int(Val(grid_seleccion.Rows(fila).Cells(5).Value))
+		End While
+		grid_seleccion_2.Rows.RemoveAt(copia)
+		grid_seleccion.Rows(fila).Cells(5).Value = Int(Val(grid_seleccion.Rows(fila).Cells(5).Value)) - 1
+		If grid_seleccion.Rows(fila).Cells(5).Value = 0 Then grid_seleccion.Rows.RemoveAt(fila)
 	End Sub
 End Class

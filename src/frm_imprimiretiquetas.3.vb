@@ -385,14 +385,14 @@ Partial Public Class frm_imprimiretiquetas
 
         txt_nombreproducto.Text = ""
 
-        ' A typed code clears the grid and searches by barcode; an empty code lists every product
-        ' instead.
+        ' The grid is cleared; a typed code then searches by barcode, and an empty code lists every
+        ' product instead.
+        While (grid_productos.Rows.Count > 0)
+            grid_productos.Rows.RemoveAt(0)
+        End While
         If (txt_codigoproducto.Text <> "") Then
 
             codigoProduct = txt_codigoproducto.Text
-            While (grid_productos.Rows.Count > 0)
-                grid_productos.Rows.RemoveAt(0)
-            End While
             Buscarproductoporcodigo()
         Else
             cargartodosproductos()

@@ -261,7 +261,7 @@ Partial Public Class frm_imprimiretiquetas
             Dim Lector As DataTableReader = C_ConexionBD.ConsultaBD_DataTableReader(Consultasql)
             ' Unlike the variant passes, every matching product adds a row.
             While Lector.Read
-                ID = Lector("IDTallaColor")
+                ID = Lector("IDProducto")
                 descripcion = True
                 If web_sku.Contains("SKU") Or web_sku.Contains("sku") Or web_sku.Contains("Sku") Or web_sku.Contains("sKU") Then
                     If existerow(ID) Then

@@ -305,6 +305,9 @@ Partial Public Class frm_imprimiretiquetas
                 Buscarproductopornombre()
             End If
         Else
+            While grid_productos.Rows.Count > 0
+                grid_productos.Rows.RemoveAt(0)
+            End While
             cargartodosproductos()
         End If
 
