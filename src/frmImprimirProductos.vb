@@ -264,9 +264,9 @@ Public Class frmImprimirProductos
 
         Dim sConsulta As String = UnesDesencriptar(106) & codproducto
 
-        If nombreBD.Contains("demo") Or nombreBD.Contains("comerc") Or nombreBD.Contains(UnesDesencriptar(394)) Then
+        If LCase(nombreBD).Contains("demo") Or LCase(nombreBD).Contains("comerc") Or nombreBD.Contains(UnesDesencriptar(394)) Then
             sConsulta = UnesDesencriptar(107) & codproducto
-        ElseIf nombreBD.Contains("scanner") Or nombreBD.Contains(UnesDesencriptar(395)) Or nombreBD.Contains(UnesDesencriptar(396)) Then
+        ElseIf LCase(nombreBD).Contains("scanner") Or nombreBD.Contains(UnesDesencriptar(395)) Or nombreBD.Contains(UnesDesencriptar(396)) Then
             sConsulta = UnesDesencriptar(108) & codproducto
         End If
 
@@ -285,7 +285,7 @@ Public Class frmImprimirProductos
     ''' </summary>
     Sub ObtenerMoneda()
         Dim consultamoneda As String = UnesDesencriptar(115)
-        If nombreBD.Contains("demo") Or nombreBD.Contains("comerc") Or nombreBD.Contains(UnesDesencriptar(394)) Then
+        If LCase(nombreBD).Contains("demo") Or LCase(nombreBD).Contains("comerc") Or nombreBD.Contains(UnesDesencriptar(394)) Then
 
             consultamoneda = UnesDesencriptar(116)
         End If
@@ -431,9 +431,9 @@ Public Class frmImprimirProductos
             Dim ancho_etiq As Integer = IIf(IsDBNull(dtr(UnesDesencriptar(153))), 0, dtr(UnesDesencriptar(153)))
             Dim altopapel As Integer = IIf(IsDBNull(dtr(UnesDesencriptar(156))), 0, dtr(UnesDesencriptar(156)))
             Dim Anchopapel As Integer = IIf(IsDBNull(dtr(UnesDesencriptar(155))), 0, dtr(UnesDesencriptar(155)))
-            ' A null printer column becomes the string "0", not an empty string. The
-            ' Impresora.Length check in Button1_Click therefore passes for it.
-            Dim nombreimpresora As String = IIf(IsDBNull(dtr(UnesDesencriptar(157))), 0, dtr(UnesDesencriptar(157)))
+            ' A null printer column becomes an empty string, which the Impresora.Length check in
+            ' Button1_Click stops with its message.
+            Dim nombreimpresora As String = IIf(IsDBNull(dtr(UnesDesencriptar(157))), "", dtr(UnesDesencriptar(157)))
             ' A null date is replaced with the current date and time.
             Dim fechaVerificacion As Date = IIf(IsDBNull(dtr(UnesDesencriptar(158))), Date.Now, dtr(UnesDesencriptar(158)))
 

@@ -90,13 +90,17 @@ Partial Public Class frm_imprimiretiquetas
         Dim cadena As String = "" & Application.StartupPath & ""
         Dim con As New OleDb.OleDbConnection(cadena)
         con.Open()
-        Dim consulta As New ConexionBD(con)
-        Dim lector As DataTableReader = consulta.ConsultaBD_DataTableReader("")
-        If lector.Read() Then
-            disco = CStr(lector(""))
-            procesador = CStr(lector(""))
-        End If
-        con.Close()
+        ' The connection is closed even when the query or a null column throws.
+        Try
+            Dim consulta As New ConexionBD(con)
+            Dim lector As DataTableReader = consulta.ConsultaBD_DataTableReader("")
+            If lector.Read() Then
+                disco = CStr(lector(""))
+                procesador = CStr(lector(""))
+            End If
+        Finally
+            con.Close()
+        End Try
     End Sub
 
 End Class

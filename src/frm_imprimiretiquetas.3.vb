@@ -285,7 +285,9 @@ Partial Public Class frm_imprimiretiquetas
             vcargo.Contains("conductor") Or
             vcargo.Contains("evaluador") Then
             sql = "select * from products_instructor where (product_activador = 'a') and (product_cant_palas = 'a') order by product_name2"
-        ElseIf vcargo.Contains("instructor prev") Or
+        End If
+        ' The prevention, padel and tennis instructors, whom the test above takes in too, read their own table.
+        If vcargo.Contains("instructor prev") Or
             vcargo.Contains("instructor padel") Or
             vcargo.Contains("instructor tenis") Then
             sql = "select * from products_prevencion where (product_activador = 'a') and (product_cant_palas = 'a') order by product_name2"
@@ -322,8 +324,8 @@ Partial Public Class frm_imprimiretiquetas
                         grid_productos.Rows.Add()
                         grid_productos.Rows(id).Cells(0).Value = codigobarra
                         grid_productos.Rows(id).Cells(1).Value = nombre
-                        grid_productos.Rows(id).Cells(2).Value = modelo
-                        grid_productos.Rows(id).Cells(3).Value = talla
+                        grid_productos.Rows(id).Cells(2).Value = talla
+                        grid_productos.Rows(id).Cells(3).Value = modelo
                         grid_productos.Rows(id).Cells(4).Value = precio
                     End While
                     dr_talla.Close()

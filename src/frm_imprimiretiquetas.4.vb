@@ -103,11 +103,12 @@ Partial Public Class frm_imprimiretiquetas
                         Else
                             ' Variant rows put the barcode (held in descripcion) in column 0, or
                             ' the description when the barcode is empty. The SKU goes in column 1
-                            ' and the stock in column 4, and columns 2 and 3 stay blank.
-                            Codigo = lector1("SKU")
-                            condicion = lector1("Descripcion")
-                            descripcion = lector1(CodigoBarra)
-                            Precio = lector1("Stock")
+                            ' and the stock in column 4, and columns 2 and 3 stay blank. Null
+                            ' columns read as the product pass reads them.
+                            Codigo = IIf(IsDBNull(lector1("SKU")), "", lector1("SKU"))
+                            condicion = descripciontallacolor
+                            descripcion = IIf(IsDBNull(lector1(CodigoBarra)), "", lector1(CodigoBarra))
+                            Precio = IIf(IsDBNull(lector1("Stock")), "0", lector1("Stock"))
                             Dim i As Integer = grid_productos.RowCount
                             Dim k = grid_productos.Rows.Add()
                             If descripcion <> "" Then

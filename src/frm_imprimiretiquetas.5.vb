@@ -68,7 +68,7 @@ Partial Public Class frm_imprimiretiquetas
                     Dim seleccionarproductos As String
                     ' Kit items are the rows whose id_producto equals the matched kit code. A kit
                     ' with no items adds no row at all.
-                    seleccionarproductos = "select codigo,descripcion, precio, cantidad, producto_kit from " & variableconsulta & " where id_producto=" & existeCodigoProducto
+                    seleccionarproductos = "select codigo,descripcion, precio, cantidad, producto_kit, mca, material, navegacion from " & variableconsulta & " where id_producto=" & existeCodigoProducto
                     Dim selecionarProductoskits = C_ConexionBD.ConsultaBD_DataTableReader(seleccionarproductos)
                     Do While selecionarProductoskits.Read
 

@@ -131,8 +131,8 @@ Partial Public Class frm_imprimiretiquetas
                 End If
             End If
             Dim pvp As Boolean = False
-            If IsDBNull(dtr_etiquetas("CODIGO_PRODUCTO_ETQ")) = False Then
-                If dtr_etiquetas("CODIGO_PRODUCTO_ETQ") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+            If IsDBNull(dtr_etiquetas("PVP_ETQ")) = False Then
+                If dtr_etiquetas("PVP_ETQ") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
                     pvp = True
                 End If
             End If

@@ -48,7 +48,7 @@ CREATE TABLE Moneda (simbolo VARCHAR(10));
 -- Label templates, read by id_etiquetas (the printer tile's imp_id). The on/off columns hold the
 -- "yes" text; the mode, sizes, margins, fonts and printer sit in columns whose names are hidden strings.
 CREATE TABLE ETIQUETAS (id_etiquetas INT PRIMARY KEY, NOMBRE_ETQ VARCHAR(255), CODIGO_PRODUCTO_ETQ VARCHAR(10),
-  NOMBRE_PRODUCTO_ETQ VARCHAR(10), REFERENCIA_ETQ VARCHAR(10), PROVEEDOR_ETQ VARCHAR(10), PRECIO_COSTO_ETQ VARCHAR(10),
+  NOMBRE_PRODUCTO_ETQ VARCHAR(10), PVP_ETQ VARCHAR(10), REFERENCIA_ETQ VARCHAR(10), PROVEEDOR_ETQ VARCHAR(10), PRECIO_COSTO_ETQ VARCHAR(10),
   FECHA_ADQUISICION_ETQ VARCHAR(10), DESCUENTO_PVP_ETQ VARCHAR(10), DESCUENTO_PVP_ETQ_2 VARCHAR(10),
   MARCA_PRODUCTO_ETQ VARCHAR(10), CODIGO_BARRAS_ETQ VARCHAR(10), PRECIO_TARIFA_1 VARCHAR(10), PRECIO_TARIFA_2 VARCHAR(10));
 -- Products listed when a search box is empty (active: product_activador and product_cant_palas 'a').
