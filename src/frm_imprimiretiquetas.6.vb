@@ -25,10 +25,11 @@ Partial Public Class frm_imprimiretiquetas
 
     ''' <summary>
     ''' Adds the product at row indiceFila of grid_productos as one summary row in
-    ''' grid_seleccion, then one row per label in grid_seleccion_2. indiceFila must point to an
-    ''' existing row, otherwise the row indexer throws.
+    ''' grid_seleccion, then one row per label in grid_seleccion_2. When indiceFila points to no
+    ''' row, as before any product is listed, nothing is added.
     ''' </summary>
     Public Sub cargaretiquetasseleccionada()
+        If indiceFila >= grid_productos.RowCount Then Return
         Dim indicepos_grid_temporal As Integer = 0
         Dim indicepos_grid_2 As Integer = 0
         ' RowCount read before Rows.Add is the index the new row gets only while the grid has no

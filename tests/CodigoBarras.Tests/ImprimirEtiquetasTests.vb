@@ -156,6 +156,19 @@ Public Class ImprimirEtiquetasTests
         End Try
     End Sub
 
+    ' A quantity confirmed before any product is picked queues nothing.
+    <Fact>
+    Public Sub CantidadSinProductoElegidoNoEncolaNada()
+        Dim form = Abrir("INSERT INTO products VALUES (1, 'Gorra', '8400099', 4.5, 'a', 'a', '1')")
+        Try
+            form.txt_cantidadetiquetas.Text = "3"
+            form.bt_confirmarcantidad.PerformClick()
+            Assert.Equal(0, form.grid_seleccion.Rows.Count)
+        Finally
+            form.bt_salir_imprimir.PerformClick()
+        End Try
+    End Sub
+
     <Fact>
     Public Sub EncolaConCantidadYBorraLaFila()
         Dim form = Abrir("INSERT INTO products VALUES (1, 'Gorra', '8400099', 4.5, 'a', 'a', '1'), (2, 'Bolso', '8400077', 20, 'a', 'a', '1')")
