@@ -25,10 +25,11 @@ Partial Public Class frm_imprimiretiquetas
 
     ''' <summary>
     ''' Adds the product at row indiceFila of grid_productos as one summary row in
-    ''' grid_seleccion, then one row per label in grid_seleccion_2. indiceFila must point to an
-    ''' existing row, otherwise the row indexer throws.
+    ''' grid_seleccion, then one row per label in grid_seleccion_2. When indiceFila points to no
+    ''' row, as before any product is listed, nothing is added.
     ''' </summary>
     Public Sub cargaretiquetasseleccionada()
+        If indiceFila >= grid_productos.RowCount Then Return
         Dim indicepos_grid_temporal As Integer = 0
         Dim indicepos_grid_2 As Integer = 0
         ' RowCount read before Rows.Add is the index the new row gets only while the grid has no
@@ -131,8 +132,8 @@ Partial Public Class frm_imprimiretiquetas
                 End If
             End If
             Dim pvp As Boolean = False
-            If IsDBNull(dtr_etiquetas("CODIGO_PRODUCTO_ETQ")) = False Then
-                If dtr_etiquetas("CODIGO_PRODUCTO_ETQ") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+            If IsDBNull(dtr_etiquetas("PVP_ETQ")) = False Then
+                If dtr_etiquetas("PVP_ETQ") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
                     pvp = True
                 End If
             End If
