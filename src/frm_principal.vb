@@ -59,12 +59,12 @@ Public Class frm_principal
     '-- Singleton 
     Private Shared Inst As frm_principal
     ''' <summary>
-    ''' The arguments are used only when the first instance is built. Later calls ignore them and
-    ''' bring the existing form forward.
+    ''' The arguments are used only when an instance is built: the first time, or after the form
+    ''' was closed. Later calls ignore them and bring the existing form forward.
     ''' </summary>
     Public Shared ReadOnly Property Instance(ByVal conexion As OleDbConnection, ByVal disco As String, ByVal proc As String, ByVal tamaño As Redimensionar, ByVal idiomaTrad As String) As frm_principal
         Get
-            If Inst Is Nothing Then
+            If Inst Is Nothing OrElse Inst.IsDisposed Then
                 Inst = New frm_principal(conexion, disco, proc, tamaño, idiomaTrad)
             Else
                 Inst.Activate()
@@ -375,11 +375,11 @@ Public Class frm_principal
                 Dim REGISTRO As DataTableReader
                 REGISTRO = Me.ConBD.ConsultaBD_DataTableReader("Select Tipo_Etiqueta_Hijo from codigos_barras where id_codigo_barras=" & codigolista & "")
                 If REGISTRO.Read Then
-                    etiqueta = CStr(REGISTRO.Item("Tipo_Etiqueta_Hijo"))
+                    etiqueta = CStr(IIf(IsDBNull(REGISTRO.Item("Tipo_Etiqueta_Hijo")) = True, "", REGISTRO.Item("Tipo_Etiqueta_Hijo")))
                 End If
                 ' The type code picks the editor: "4" opens the folio design, "0" the plain label,
                 ' "2" the gondola with False and "3" the gondola with True. When no row matches,
-                ' etiqueta keeps its "0" default. Any other code opens nothing.
+                ' etiqueta keeps its "0" default. Any other code, or none, opens nothing.
                 If etiqueta = "4" Then
                     Dim form As frmDiseñoFolio = frmDiseñoFolio.Instance(Me.conexion, Me.Disco, Me.Proc, Me.myred, Me.NomIdioma, codigolista1)
                     If form.ShowDialog = Windows.Forms.DialogResult.OK Then

@@ -80,4 +80,25 @@ Public Class PrincipalTests
         form.Button3.PerformClick()
         Assert.True(form.IsDisposed)
     End Sub
+
+    ' A design whose type is null in the database is listed with no type and opens no editor.
+    <Fact>
+    Public Sub VerUnDisenoSinTipoNoAbreNada()
+        Dim form As frm_principal = Abrir(BaseDatos.Crear("INSERT INTO codigos_barras VALUES (1, 'Sin tipo', '2026-12-01', NULL, NULL)"))
+        Assert.Empty(Dialogos.Responder("salir", Sub() Celda(form, 0, "VerDiseno")))
+        Assert.Equal(1, form.grid_etiquetas.Rows.Count)
+    End Sub
+
+    ' Closed with its close box rather than Salir, the main window is built anew by the next Instance.
+    <Fact>
+    Public Sub InstanceTrasCerrarDaOtraVentana()
+        Dim conexion As Object = ConDisenos()
+        Dim primera As frm_principal = frm_principal.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        primera.Show()
+        primera.Close()
+        Dim segunda As frm_principal = frm_principal.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        Assert.NotSame(primera, segunda)
+        Assert.False(segunda.IsDisposed)
+        segunda.Button3.PerformClick()
+    End Sub
 End Class
