@@ -708,8 +708,8 @@ Public Class Colorear
                         logo.Image = Nothing
                         Dim dR As DataTableReader = conex.ConsultaBD_DataTableReader("Select logo1,logo2 from registrador")
                         If dR.Read Then
-                            If System.IO.File.Exists(CStr(System.Windows.Forms.Application.StartupPath & "\BD_SIGIN\" & dR("PbLogo"))) Then
-                                logo.Load(CStr(System.Windows.Forms.Application.StartupPath & "\BD_SIGIN\" & dR("PbLogo")))
+                            If System.IO.File.Exists(CStr(System.Windows.Forms.Application.StartupPath & "\BD_SIGIN\" & dR("logo1"))) Then
+                                logo.Load(CStr(System.Windows.Forms.Application.StartupPath & "\BD_SIGIN\" & dR("logo1")))
                             End If
                         End If
                     End If
@@ -860,8 +860,8 @@ Public Class Colorear
                         logo.Image = Nothing
                         Dim dR As DataTableReader = conex.ConsultaBD_DataTableReader("Select logo1,logo2 from registrador")
                         If dR.Read Then
-                            If System.IO.File.Exists(CStr(System.Windows.Forms.Application.StartupPath & "\BD_SIGIN\" & dR("PbLogo"))) Then
-                                logo.Load(CStr(System.Windows.Forms.Application.StartupPath & "\BD_SIGIN\" & dR("PbLogo")))
+                            If System.IO.File.Exists(CStr(System.Windows.Forms.Application.StartupPath & "\BD_SIGIN\" & dR("logo1"))) Then
+                                logo.Load(CStr(System.Windows.Forms.Application.StartupPath & "\BD_SIGIN\" & dR("logo1")))
                             End If
                         End If
                     End If

@@ -11,6 +11,8 @@ CREATE TABLE colores (codigo INT, disco VARCHAR(255), indicecol INT,
   colorFondoLista VARCHAR(50), colorLetraPanel VARCHAR(50), campo3 VARCHAR(50), campo4 VARCHAR(50));
 CREATE TABLE colores_formularios_nula (controlform VARCHAR(255), codigoform VARCHAR(255), proceso VARCHAR(255), disco VARCHAR(255));
 CREATE TABLE usu_no_modificar (usuario VARCHAR(255), nombreform VARCHAR(255), proceso VARCHAR(255), disco VARCHAR(255));
+-- Logo of a form's picture box PbLogo (Colorear): a file name under BD_SIGIN beside the program.
+CREATE TABLE registrador (logo1 VARCHAR(255), logo2 VARCHAR(255));
 -- Translations (Idiomas): a control's text Buscar becomes Nuevo while activo.
 CREATE TABLE Idioma (Buscar VARCHAR(255), Nuevo VARCHAR(255), activo BOOLEAN);
 -- The designs that the main window lists; tipo_etiqueta_HIJO names the editor that opens each one:

@@ -31,4 +31,31 @@ Public Class ColorearTests
         Assert.Equal("Hello", form.Controls("L1").Text)
         Assert.Equal("Adios", form.Controls("L2").Text)
     End Sub
+
+    ' A picture box named PbLogo, on the form or inside a panel, shows the registrador's logo from
+    ' BD_SIGIN beside the program.
+    <Fact>
+    Public Sub CargaElLogoDelRegistrador()
+        Dim carpeta As String = Application.StartupPath & "\BD_SIGIN"
+        Dim archivo As String = carpeta & "\logo_prueba.png"
+        IO.Directory.CreateDirectory(carpeta)
+        Using imagen As New Bitmap(4, 4), datos As New IO.MemoryStream
+            imagen.Save(datos, Imaging.ImageFormat.Png)
+            IO.File.WriteAllBytes(archivo, datos.ToArray())
+        End Using
+        Try
+            Dim form As Form = Formulario()
+            Dim arriba As New PictureBox With {.Name = "PbLogo", .Tag = ""}
+            Dim dentro As New PictureBox With {.Name = "PbLogo", .Tag = ""}
+            form.Controls.Add(arriba)
+            form.Controls("Panel1").Controls.Add(dentro)
+            Dim conexion As Object = BaseDatos.Crear("INSERT INTO registrador VALUES ('logo_prueba.png', NULL)")
+            Call New Colorear(conexion, "HD", "PRO", "CodigoBarras\CodigoBarras.frm_prueba").ColorearFormulario(form)
+            ' The file each logo loads (Mono's GDI+ does not read the "\" path, so only the name is checked here).
+            Assert.Equal(archivo, arriba.ImageLocation)
+            Assert.Equal(archivo, dentro.ImageLocation)
+        Finally
+            IO.File.Delete(archivo)
+        End Try
+    End Sub
 End Class
