@@ -110,8 +110,9 @@ Public Class ConexionBD
             cmd = New OleDbCommand(consulta, _conexion)
             Resultado = cmd.ExecuteReader()
         Catch ex As OleDbException
-
+            Throw
         Catch ex As Exception
+            Throw
         End Try
         If cmd IsNot Nothing Then cmd.Dispose()
         Return Resultado
@@ -152,9 +153,9 @@ Public Class ConexionBD
             Result = New DataTable
             Dim num As Integer = dataAdapter.Fill(Result)
         Catch ex As OleDbException
-
+            Throw
         Catch ex As Exception
-
+            Throw
         End Try
         Return Result
     End Function
@@ -200,7 +201,7 @@ Public Class ConexionBD
                     nombres_General = nombres_General & c_array(posicion) & ", "
                 Else
                     If tienda.Length > 0 Then
-                        nombres_General = nombres_General & c_array(posicion) & ") "
+                        nombres_General = nombres_General & c_array(posicion) & ", Tienda) "
                     Else
                         nombres_General = nombres_General & c_array(posicion) & ")"
                     End If
@@ -278,10 +279,10 @@ Public Class ConexionBD
                     Dim dameCadena As String = ""
 
                     For x As Integer = 0 To ContenidoTDBD.Count - 1
-                        If x = ContenidoTDBD.Count - 1 Then
-                            dameCadena = dameCadena & " [select " & ContenidoTDBD(x).ToString()
+                        If x = 0 Then
+                            dameCadena = dameCadena & ContenidoTDBD(x).ToString()
                         Else
-                            dameCadena = dameCadena & " [select " & ContenidoTDBD(x).ToString() & separadores(0)
+                            dameCadena = dameCadena & separadores(0) & ContenidoTDBD(x).ToString()
                         End If
 
                     Next
@@ -488,14 +489,14 @@ Public Class ConexionBD
         Dim consulta As String
         consulta = ""
         If DetalleModificacion = "" Then
-            consulta = "INSERT INTO INCIDENCIAS ( Tipo,TIMEINCID,CODIGO1,DETALLE2,DETALLE3,DETALLE1_ANTERIOR,DETALLE1_NUEVO,DETALLE2_ANTERIOR,DETALLE2_NUEVO,DETALLE3_ANTERIOR,DETALLE3_NUEVO,TEXTO_LIBRE,CODIGO5) VALUES ('" & System.DateTime.Now.ToShortDateString & "','" & System.DateTime.Now.ToShortTimeString & "', " & codigoIncidencia & ",'" & Tabla & "','" & Replace(condicion, "'", "..") & "','" & textolibreincidencia & "'," & codEmpleado_Autor & ")"
+            consulta = "INSERT INTO INCIDENCIAS ( Tipo,TIMEINCID,CODIGO1,DETALLE2,DETALLE3,TEXTO_LIBRE,CODIGO5) VALUES ('" & System.DateTime.Now.ToShortDateString & "','" & System.DateTime.Now.ToShortTimeString & "', " & codigoIncidencia & ",'" & Tabla & "','" & Replace(condicion, "'", "..") & "','" & textolibreincidencia & "'," & codEmpleado_Autor & ")"
             GrabacionBD(consulta)
         Else
             IncidTipo = Split(DetalleModificacion, ";")(0)
             dato_guardar2 = Split(DetalleModificacion, ";")(1)
             dato_guardar3 = Split(DetalleModificacion, ";")(2)
             If GenerarTextoIncidenciaModifiacion(Tabla, condicion, cadenaValores, IncidTipo, codigo1_anterior, codigo1_nuevo, dato_guardar2, codigo2_anterior, codigo2_nuevo, dato_guardar3, codigo3_anterior, codigo3_nuevo) Then
-                consulta = "INSERT INTO INCIDENCIAS ( Tipo,TIMEINCID,CODIGO1,DETALLE2,DETALLE3,DETALLE1_ANTERIOR,DETALLE1_NUEVO,DETALLE2_ANTERIOR,DETALLE2_NUEVO,DETALLE3_ANTERIOR,DETALLE3_NUEVO,TEXTO_LIBRE,CODIGO5) VALUES ('" & System.DateTime.Now.ToShortDateString & "','" & System.DateTime.Now.ToShortTimeString & "', " & codigoIncidencia & ",'" & Tabla & "','" & Replace(condicion, "'", "..") & "','" & IncidTipo & "','" & codigo1_anterior & "','" & codigo1_nuevo & "','" & dato_guardar2 & "','" & codigo2_anterior & "','" & codigo2_nuevo & "','" & dato_guardar3 & "','" & codigo3_anterior & "','" & codigo3_nuevo & "','" & textolibreincidencia & "'," & codEmpleado_Autor & ")"
+                consulta = "INSERT INTO INCIDENCIAS ( Tipo,TIMEINCID,CODIGO1,DETALLE2,DETALLE3,CAMPO1,DETALLE1_ANTERIOR,DETALLE1_NUEVO,CAMPO2,DETALLE2_ANTERIOR,DETALLE2_NUEVO,CAMPO3,DETALLE3_ANTERIOR,DETALLE3_NUEVO,TEXTO_LIBRE,CODIGO5) VALUES ('" & System.DateTime.Now.ToShortDateString & "','" & System.DateTime.Now.ToShortTimeString & "', " & codigoIncidencia & ",'" & Tabla & "','" & Replace(condicion, "'", "..") & "','" & IncidTipo & "','" & codigo1_anterior & "','" & codigo1_nuevo & "','" & dato_guardar2 & "','" & codigo2_anterior & "','" & codigo2_nuevo & "','" & dato_guardar3 & "','" & codigo3_anterior & "','" & codigo3_nuevo & "','" & textolibreincidencia & "'," & codEmpleado_Autor & ")"
                 GrabacionBD(consulta)
             End If
         End If
@@ -506,13 +507,13 @@ Public Class ConexionBD
         consulta = ""
         Dim index = Obtener_IncidenciaINDEX_By_Incidencia_Condicion(codigoIncidencia, condicion)
 
-        consulta = "INSERT INTO INCIDENCIAS ( Tipo,TIMEINCID,CODIGO1,DETALLE2,DETALLE3,DETALLE1_ANTERIOR,DETALLE1_NUEVO,TEXTO_LIBRE,CODIGO5) VALUES ('" & System.DateTime.Now.ToShortDateString & "','" & System.DateTime.Now.ToShortTimeString & "', " & codigoIncidencia & ",'" & Tabla & "','" & Replace(condicion, "'", "..") & "','" & index & "','" & dato1_anterior & "','" & dato1_nuevo & "','" & textolibreincidencia & "'," & codEmpleado_Autor & ")"
+        consulta = "INSERT INTO INCIDENCIAS ( Tipo,TIMEINCID,CODIGO1,DETALLE2,DETALLE3,DETALLE1_ANTERIOR,DETALLE2_ANTERIOR,DETALLE2_NUEVO,TEXTO_LIBRE,CODIGO5) VALUES ('" & System.DateTime.Now.ToShortDateString & "','" & System.DateTime.Now.ToShortTimeString & "', " & codigoIncidencia & ",'" & Tabla & "','" & Replace(condicion, "'", "..") & "','" & index & "','" & dato1_anterior & "','" & dato1_nuevo & "','" & textolibreincidencia & "'," & codEmpleado_Autor & ")"
         GrabacionBD(consulta)
     End Sub
 
     Friend Function Obtener_IncidenciaINDEX_By_Incidencia_Condicion(codigoincidencia As String, condicionSQL As String) As Long
         Dim resultado As Long = 1
-        Dim consulta As String = "SELECT MAX(DETALLE1_ANTERIOR) AS VALOR FROM INCIDENCIAS WHERE CODIGO1 = '" & codigoincidencia & "' AND DETALLE3 = '" & condicionSQL & "'"
+        Dim consulta As String = "SELECT MAX(DETALLE1_ANTERIOR) AS VALOR FROM INCIDENCIAS WHERE CODIGO1 = '" & codigoincidencia & "' AND DETALLE3 = '" & Replace(condicionSQL, "'", "..") & "'"
         Dim dr As DataTableReader = ConsultaBD_DataTableReader(consulta)
         If dr.Read Then
             If Not IsDBNull(dr("VALOR")) Then
@@ -623,7 +624,7 @@ Public Class ConexionBD
         ArrayValores = Split(cadenaValores, ",")
         triga = 0
         If UBound(ArrayValores) > 0 Then
-            While triga < UBound(ArrayValores) And Sw_Esta = False
+            While triga <= UBound(ArrayValores) And Sw_Esta = False
                 If Trim(UCase(Split(ArrayValores(triga), "=")(0))) = UCase(cadenaBuscada) Then
                     subCadena = UCase(Split(ArrayValores(triga), "=")(1))
                     subCadena = Trim(subCadena)
@@ -660,9 +661,9 @@ Public Class ConexionBD
         MIGRACAP = ObtenerDirectorioEjecutable(False)
         Dim IdFichero As Integer = FreeFile()
         If tienda = "CENTRAL" Then
-            fich = Dir$(MIGRACAP & "central.sql")
+            fich = Path.Combine(MIGRACAP, "central.sql")
         Else
-            fich = Dir$(MIGRACAP & "migracion.sql")
+            fich = Path.Combine(MIGRACAP, "migracion.sql")
         End If
         Dim sw2 As StreamWriter
         sw2 = New StreamWriter(fich, True)

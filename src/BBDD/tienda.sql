@@ -13,6 +13,14 @@ CREATE TABLE colores_formularios_nula (controlform VARCHAR(255), codigoform VARC
 CREATE TABLE usu_no_modificar (usuario VARCHAR(255), nombreform VARCHAR(255), proceso VARCHAR(255), disco VARCHAR(255));
 -- Logo of a form's picture box PbLogo (Colorear): a file name under BD_SIGIN beside the program.
 CREATE TABLE registrador (logo1 VARCHAR(255), logo2 VARCHAR(255));
+-- Incidents that ConexionBD records (GenerarIncidencia, GuardarIncidenciaModificacionEliminacion): Tipo and
+-- TIMEINCID the date and time, CODIGO1 the incident's code, DETALLE2 the table, DETALLE3 the condition,
+-- CODIGO5 the author. A change: CAMPOn a field, DETALLEn_ANTERIOR/_NUEVO its old and new value. A saved
+-- change or deletion: DETALLE1_ANTERIOR its number for the code and condition, DETALLE2_ANTERIOR/_NUEVO the values.
+CREATE TABLE INCIDENCIAS (Tipo VARCHAR(20), TIMEINCID VARCHAR(20), CODIGO1 VARCHAR(50), DETALLE2 VARCHAR(255),
+  DETALLE3 VARCHAR(255), CAMPO1 VARCHAR(255), DETALLE1_ANTERIOR VARCHAR(255), DETALLE1_NUEVO VARCHAR(255),
+  CAMPO2 VARCHAR(255), DETALLE2_ANTERIOR VARCHAR(255), DETALLE2_NUEVO VARCHAR(255), CAMPO3 VARCHAR(255),
+  DETALLE3_ANTERIOR VARCHAR(255), DETALLE3_NUEVO VARCHAR(255), TEXTO_LIBRE VARCHAR(255), CODIGO5 INT);
 -- Translations (Idiomas): a control's text Buscar becomes Nuevo while activo.
 CREATE TABLE Idioma (Buscar VARCHAR(255), Nuevo VARCHAR(255), activo BOOLEAN);
 -- The designs that the main window lists; tipo_etiqueta_HIJO names the editor that opens each one:
