@@ -32,12 +32,13 @@ Public Class ColorearTests
         Assert.Equal("Adios", form.Controls("L2").Text)
     End Sub
 
-    ' A picture box named PbLogo, on the form or inside a panel, shows the registrador's logo from
+    ' A picture box named PbLogo, on the form or inside a panel, loads the registrador's logo1 from
     ' BD_SIGIN beside the program.
     <Fact>
     Public Sub CargaElLogoDelRegistrador()
         Dim carpeta As String = Application.StartupPath & "\BD_SIGIN"
         Dim archivo As String = carpeta & "\logo_prueba.png"
+        Dim creada As Boolean = Not IO.Directory.Exists(carpeta)
         IO.Directory.CreateDirectory(carpeta)
         Using imagen As New Bitmap(4, 4), datos As New IO.MemoryStream
             imagen.Save(datos, Imaging.ImageFormat.Png)
@@ -51,11 +52,12 @@ Public Class ColorearTests
             form.Controls("Panel1").Controls.Add(dentro)
             Dim conexion As Object = BaseDatos.Crear("INSERT INTO registrador VALUES ('logo_prueba.png', NULL)")
             Call New Colorear(conexion, "HD", "PRO", "CodigoBarras\CodigoBarras.frm_prueba").ColorearFormulario(form)
-            ' The file each logo loads (Mono's GDI+ does not read the "\" path, so only the name is checked here).
+            ' The file that each logo loads (GDI+ under Mono does not map the "\" path, so the image itself is not checked).
             Assert.Equal(archivo, arriba.ImageLocation)
             Assert.Equal(archivo, dentro.ImageLocation)
         Finally
             IO.File.Delete(archivo)
+            If creada Then IO.Directory.Delete(carpeta)
         End Try
     End Sub
 End Class
