@@ -372,7 +372,8 @@ Partial Public Class frm_imprimiretiquetas
 			_Instance = Nothing
 			columna = 0
 			Me.Close()
-			contador = contador + 1
+			' One Print sends every label, as ImprimirNombre moves paso past each one it draws.
+			contador = paso
 		Loop
 	End Sub
 

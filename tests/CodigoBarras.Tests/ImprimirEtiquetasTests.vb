@@ -2,7 +2,7 @@
 Public Class ImprimirEtiquetasTests
     Private Const Impresoras As String = "INSERT INTO imp_etiquetas VALUES (1,'PDF','laser','','','a'), (2,'Z1','zebra','203','DPI','a'), (3,'Vieja','matrix','','','b')"
 
-    Private Shared Function Abrir(ParamArray datos() As String) As frm_imprimiretiquetas
+    Friend Shared Function Abrir(ParamArray datos() As String) As frm_imprimiretiquetas
         Dim conexion As Object = BaseDatos.Crear(datos)
         Dim form = frm_imprimiretiquetas.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
         form.Show()
