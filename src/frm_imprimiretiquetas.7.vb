@@ -304,7 +304,8 @@ Partial Public Class frm_imprimiretiquetas
         cont_nombre = 0
         cont_talla = 0
 
-        posicion = 0
+        ' A page starts at the first slot that the pages before it did not print.
+        posicion = indice0_original
         lin_num = 0
         total_filas = 0
         total_filas = ETQ.Filas
@@ -469,7 +470,8 @@ sigue_pvp:
 
             Else
 
-                indice0_original += 1
+                ' Without the price row the whole row of slots is counted at once.
+                indice0_original += col_num
 
             End If
 

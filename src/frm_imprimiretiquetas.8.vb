@@ -14,8 +14,8 @@ Partial Public Class frm_imprimiretiquetas
     Private etiquetasCopias As Integer
     ''' <summary>
     ''' Count of labels already printed. It is a field so it survives between PrintPage calls.
-    ''' PageNomrmalB stops on it and sets HasMorePages from it, and PageNomrmalC/D use it to find
-    ''' the next grid row. Nothing in these methods resets it to 0.
+    ''' PageNomrmalB starts each page at it, stops on it and sets HasMorePages from it, and
+    ''' PageNomrmalC/D use it to find the next grid row. Nothing in these methods resets it to 0.
     ''' </summary>
     Private contador_etiquetas As Integer
 
@@ -120,7 +120,8 @@ Partial Public Class frm_imprimiretiquetas
         topes = 0
         pvpstopes = 0
         tallastop = 0
-        posi = 0
+        ' A page starts at the first slot that the pages before it did not print.
+        posi = contador_etiquetas
 
         Dim buclemayor As Double
         Dim c2 As Integer = 0
@@ -280,8 +281,8 @@ salta:
                 Next
 
             Else
-                ' With prices off, each row adds only 1 to contador_etiquetas, whatever tipo_p is.
-                contador_etiquetas = contador_etiquetas + 1
+                ' With prices off, the whole row of tipo_p slots is counted at once.
+                contador_etiquetas = contador_etiquetas + tipo_p
 
             End If
             posi = cont_col

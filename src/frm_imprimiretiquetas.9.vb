@@ -198,7 +198,8 @@ Partial Public Class frm_imprimiretiquetas
         iBarraCodigos = 0
         iBarridoNombre = 0
         ibarraTallaColor = 0
-        posRegistro = 0
+        ' A page starts at the first position that the pages before it did not print.
+        posRegistro = Me.indice0_original
         iBarridoEtiquetas = 0
         regnumber = 0
 
@@ -380,9 +381,8 @@ Partial Public Class frm_imprimiretiquetas
                 Next
 
             Else
-                ' With the price row hidden, the counter moves one per row of labels rather than
-                ' one per label, which changes when printing stops.
-                Me.indice0_original = Me.indice0_original + 1
+                ' With the price row hidden, the counter moves on by the whole row of labels.
+                Me.indice0_original = Me.indice0_original + iEtiquetasorizonal
             End If
 
             posRegistro = posInicioFila
