@@ -150,7 +150,9 @@ Partial Public Class frm_imprimiretiquetas
 
 		Dim separacion_y_derecha As Single = 5
 		Dim separacion_y_izquierda As Single = 5
-		While (i <= total)
+		' Height of the tallest label drawn so far on this page.
+		Dim alto As Single = 0
+		While (paso < total)
 			Dim impresas As Integer = 0
 			' Column 5 holds how many copies each row wants. The first row whose running total
 			' exceeds paso owns the current label. For example, with counts 2 and 3, paso 0–1
@@ -185,6 +187,9 @@ Partial Public Class frm_imprimiretiquetas
 				x = 0
 				y = separacion_y_izquierda
 			End If
+			' A label that would run past the bottom of the page goes on the next page.
+			If y + alto > e.PageBounds.Height Then Exit While
+			Dim arriba As Single = y
 
 			If (etq.Nombre) Then
 				e.Graphics.DrawString(nombre_etiqueta, fuente_nombre, Brushes.Black, x, y)
@@ -251,12 +256,14 @@ Partial Public Class frm_imprimiretiquetas
 			Else
 				separacion_y_izquierda += e.Graphics.MeasureString(" ", fuente_nombre).Height
 			End If
+			alto = Math.Max(alto, y - arriba)
 			x = 0
 			i += 1
 			paso += 1
 		End While
 		' Blank text 50 units below the end of the left column.
 		e.Graphics.DrawString(" ", fuente_nombre, Brushes.Black, 0, separacion_y_izquierda + 50)
+		e.HasMorePages = paso < total
 
 	End Sub
 
@@ -281,7 +288,12 @@ Partial Public Class frm_imprimiretiquetas
 
 		Dim separacion_y_derecha As Single = 5
 		Dim separacion_y_izquierda As Single = 5
-		While (i <= total)
+		' Height of the tallest label drawn so far on this page.
+		Dim alto As Single = 0
+		While (paso < total)
+			' A label that would run past the bottom of the page goes on the next page.
+			If y + alto > e.PageBounds.Height Then Exit While
+			Dim arriba As Single = y
 			Dim impresas As Integer = 0
 			For c As Integer = 0 To grid_seleccion.Rows.Count - 1
 				impresas += grid_seleccion.Rows(c).Cells(5).Value ' Obtenemos la suma de las etiquetas que vamos a imprimir
@@ -347,11 +359,13 @@ Partial Public Class frm_imprimiretiquetas
 			End If
 			e.Graphics.DrawString(" ", fuente_nombre, Brushes.Black, 0, y)
 			y += e.Graphics.MeasureString(" ", fuente_nombre).Height
+			alto = Math.Max(alto, y - arriba)
 			x = 0
 			i += 1
 			paso += 1
 		End While
 		e.Graphics.DrawString(" ", fuente_nombre, Brushes.Black, 0, y + 60) 'Salto final
+		e.HasMorePages = paso < total
 	End Sub
 
 	Private Sub print(sender As Object, e As EventArgs)
