@@ -280,7 +280,8 @@ Partial Public Class frm_imprimiretiquetas
         fuente_n = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), tamano_letra, FontStyle.Bold)
         fuente_ref = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), tamano_letra_cd_ref, FontStyle.Regular) 'codigo barras pag 5
         fuente_refn = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), tamano_letra_cd_ref, FontStyle.Bold)
-        py = fuente.GetHeight(e.Graphics)
+        ' The first row starts one text line below the top margin added above.
+        py += fuente.GetHeight(e.Graphics)
         Dim nombre_unidad_embalaje As String = ""
         Dim n_codigobarras As String = ""
         Dim n_pvp As String = ""

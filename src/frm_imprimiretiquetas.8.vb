@@ -97,9 +97,9 @@ Partial Public Class frm_imprimiretiquetas
         Dim Is_Tamfuente_P_n As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), Is_fuente_a, FontStyle.Bold)
         Dim Is_Tamfuente_Barras As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), ant_y, FontStyle.Regular)
         Dim Is_Tamfuente_Barrasb As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), ant_y, FontStyle.Bold)
-        ' cod is the running vertical position of the current band and is overwritten here with
-        ' one line height of the name font.
-        cod = Is_Tamfuente.GetHeight(e.Graphics)
+        ' cod is the running vertical position of the current band; the first band starts one
+        ' line height of the name font below the top margin added above.
+        cod += Is_Tamfuente.GetHeight(e.Graphics)
 
         Dim nombre, pvp, codigo, talla_txt, color_txt As String
         nombre = "" : pvp = "" : codigo = "" : talla_txt = "" : color_txt = ""

@@ -168,9 +168,8 @@ Partial Public Class frm_imprimiretiquetas
         Dim miFuentetalla0 As New System.Drawing.Font("Courier New", y_desplazado, FontStyle.Regular)
         Dim miFuentetalla As New System.Drawing.Font("Courier New", y_desplazado, FontStyle.Bold)
 
-        ' Replaces the offsets added above, so the first row always starts one text line below the
-        ' top.
-        y0_desplazado = miFuente0.GetHeight(e.Graphics)
+        ' The first row starts one text line below the top margin added above.
+        y0_desplazado += miFuente0.GetHeight(e.Graphics)
 
         Dim nombre_art As String = ""
         Dim cod_barras As String = ""
