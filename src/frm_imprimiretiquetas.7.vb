@@ -334,7 +334,7 @@ Partial Public Class frm_imprimiretiquetas
                     ' grid_seleccion_2 must hold one row per printed copy, at least as many rows
                     ' as the quantity total of grid_seleccion, or Rows() throws. Its columns are 0
                     ' barcode, 1 name, 2 size, 3 colour and 4 price.
-                    nombre_unidad_embalaje = grid_seleccion_2.Rows(fila_datagrid).Cells(1).Value
+                    nombre_unidad_embalaje = IIf(IsNothing(grid_seleccion_2.Rows(fila_datagrid).Cells(1).Value), "", grid_seleccion_2.Rows(fila_datagrid).Cells(1).Value)
 
                 End If
                 If cont_nombre < pos_inicial Then

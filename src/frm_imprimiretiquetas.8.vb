@@ -151,7 +151,7 @@ Partial Public Class frm_imprimiretiquetas
                     If asi < 0 Then
                         nombre = ""
                     Else
-                        nombre = grid_seleccion_2.Rows(asi).Cells(1).Value
+                        nombre = IIf(IsNothing(grid_seleccion_2.Rows(asi).Cells(1).Value), "", grid_seleccion_2.Rows(asi).Cells(1).Value)
                     End If
 
                     ' Each band keeps its own drawn-count (pvpstopes, topes, tallastop), so no

@@ -231,7 +231,7 @@ Partial Public Class frm_imprimiretiquetas
                         nombre_art = ""
                     Else
                         ' grid_seleccion_2 columns are 0 code, 1 name, 2 size, 3 colour, 4 price.
-                        nombre_art = Me.grid_seleccion_2.Rows(indiceFila).Cells(1).Value
+                        nombre_art = CStr(IIf(IsNothing(Me.grid_seleccion_2.Rows(indiceFila).Cells(1).Value), "", Me.grid_seleccion_2.Rows(indiceFila).Cells(1).Value))
                     End If
 
                     If iBarridoNombre < total_seleccionados Then
@@ -529,7 +529,7 @@ Partial Public Class frm_imprimiretiquetas
 
                 Do Until y > veces_etiqueta
 
-                    nombre_art = Me.grid_seleccion.Rows(Me.registro_intervalo).Cells(1).Value
+                    nombre_art = CStr(IIf(IsNothing(Me.grid_seleccion.Rows(Me.registro_intervalo).Cells(1).Value), "", Me.grid_seleccion.Rows(Me.registro_intervalo).Cells(1).Value))
 
                     Dim nombreColocar As String = nombre_art
 
@@ -547,8 +547,8 @@ Partial Public Class frm_imprimiretiquetas
 
                     op = Chr(181) + cod_art + Chr(181)
 
-                    ' The price cell must hold a number, since CDbl converts it.
-                    pvp = CDbl(IIf(IsNothing(Me.grid_seleccion.Rows(Me.registro_intervalo).Cells(4).Value), "", Me.grid_seleccion.Rows(Me.registro_intervalo).Cells(4).Value))
+                    ' An empty price cell gives 0; any other must hold a number, since CDbl converts it.
+                    pvp = CDbl(IIf(CStr(Me.grid_seleccion.Rows(Me.registro_intervalo).Cells(4).Value) = "", 0, Me.grid_seleccion.Rows(Me.registro_intervalo).Cells(4).Value))
 
                     'cargamos en el objeto listado los datos y lo añadimos a la lista
                     datosAImprimir.texto(registro, nombreColocar)
