@@ -38,24 +38,24 @@ Partial Public Class frm_imprimiretiquetas
         Dim i5 As String = ""
 
         'Primero dividimos la secuencia de corte con codigo ascii que hemos obtenido de la base de datos
-        'Si hay mas de 1 dato expresamos a i1 su valor
+        'Si hay 1 dato o mas expresamos a i1 su valor
 
-        If UBound(Split(secuencia, "")) > 0 Then
+        If UBound(Split(secuencia, "")) >= 0 Then
             i1 = Split(secuencia, "")(0)
         End If
-        'Si hay mas de 2 datos expresamos a i2 su valor
+        'Si hay 2 datos o mas expresamos a i2 su valor
 
-        If UBound(Split(secuencia, "")) > 1 Then
+        If UBound(Split(secuencia, "")) >= 1 Then
             i2 = Split(secuencia, "")(1)
         End If
-        'Si hay mas de 3 datos expresamos a i3 su valor
+        'Si hay 3 datos o mas expresamos a i3 su valor
 
-        If UBound(Split(secuencia, "")) > 2 Then
+        If UBound(Split(secuencia, "")) >= 2 Then
             i3 = Split(secuencia, "")(2)
         End If
-        'Si hay mas de 4 datos expresamos a i4 su valor
+        'Si hay 4 datos o mas expresamos a i4 su valor
 
-        If UBound(Split(secuencia, "")) > 3 Then
+        If UBound(Split(secuencia, "")) >= 3 Then
             i4 = Split(secuencia, "")(3)
         End If
         'Si hay 5 datos o mas expresamos a i5 su valor
@@ -506,7 +506,7 @@ Partial Public Class frm_imprimiretiquetas
         Dim registro As Integer = 1
         Dim y As Integer
 
-        Do While registro < registroModelo
+        Do While registro <= registroModelo
             ' Slots before comenzar, and every slot after the last grid row, are blanked so the
             ' report positions stay aligned.
             If comenzar > registro Or Me.registro_intervalo > Me.grid_seleccion.Rows.Count - 1 Then
