@@ -280,7 +280,8 @@ Partial Public Class frm_imprimiretiquetas
         fuente_n = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), tamano_letra, FontStyle.Bold)
         fuente_ref = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), tamano_letra_cd_ref, FontStyle.Regular) 'codigo barras pag 5
         fuente_refn = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), tamano_letra_cd_ref, FontStyle.Bold)
-        py = fuente.GetHeight(e.Graphics)
+        ' The first row starts one text line below the top margin added above.
+        py += fuente.GetHeight(e.Graphics)
         Dim nombre_unidad_embalaje As String = ""
         Dim n_codigobarras As String = ""
         Dim n_pvp As String = ""
@@ -304,7 +305,8 @@ Partial Public Class frm_imprimiretiquetas
         cont_nombre = 0
         cont_talla = 0
 
-        posicion = 0
+        ' A page starts at the first slot that the pages before it did not print.
+        posicion = indice0_original
         lin_num = 0
         total_filas = 0
         total_filas = ETQ.Filas
@@ -332,7 +334,7 @@ Partial Public Class frm_imprimiretiquetas
                     ' grid_seleccion_2 must hold one row per printed copy, at least as many rows
                     ' as the quantity total of grid_seleccion, or Rows() throws. Its columns are 0
                     ' barcode, 1 name, 2 size, 3 colour and 4 price.
-                    nombre_unidad_embalaje = grid_seleccion_2.Rows(fila_datagrid).Cells(1).Value
+                    nombre_unidad_embalaje = IIf(IsNothing(grid_seleccion_2.Rows(fila_datagrid).Cells(1).Value), "", grid_seleccion_2.Rows(fila_datagrid).Cells(1).Value)
 
                 End If
                 If cont_nombre < pos_inicial Then
@@ -469,7 +471,8 @@ sigue_pvp:
 
             Else
 
-                indice0_original += 1
+                ' Without the price row the whole row of slots is counted at once.
+                indice0_original += col_num
 
             End If
 

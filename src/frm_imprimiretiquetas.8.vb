@@ -14,8 +14,8 @@ Partial Public Class frm_imprimiretiquetas
     Private etiquetasCopias As Integer
     ''' <summary>
     ''' Count of labels already printed. It is a field so it survives between PrintPage calls.
-    ''' PageNomrmalB stops on it and sets HasMorePages from it, and PageNomrmalC/D use it to find
-    ''' the next grid row. Nothing in these methods resets it to 0.
+    ''' PageNomrmalB starts each page at it, stops on it and sets HasMorePages from it, and
+    ''' PageNomrmalC/D use it to find the next grid row. Nothing in these methods resets it to 0.
     ''' </summary>
     Private contador_etiquetas As Integer
 
@@ -97,9 +97,9 @@ Partial Public Class frm_imprimiretiquetas
         Dim Is_Tamfuente_P_n As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), Is_fuente_a, FontStyle.Bold)
         Dim Is_Tamfuente_Barras As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), ant_y, FontStyle.Regular)
         Dim Is_Tamfuente_Barrasb As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), ant_y, FontStyle.Bold)
-        ' cod is the running vertical position of the current band and is overwritten here with
-        ' one line height of the name font.
-        cod = Is_Tamfuente.GetHeight(e.Graphics)
+        ' cod is the running vertical position of the current band; the first band starts one
+        ' line height of the name font below the top margin added above.
+        cod += Is_Tamfuente.GetHeight(e.Graphics)
 
         Dim nombre, pvp, codigo, talla_txt, color_txt As String
         nombre = "" : pvp = "" : codigo = "" : talla_txt = "" : color_txt = ""
@@ -120,7 +120,8 @@ Partial Public Class frm_imprimiretiquetas
         topes = 0
         pvpstopes = 0
         tallastop = 0
-        posi = 0
+        ' A page starts at the first slot that the pages before it did not print.
+        posi = contador_etiquetas
 
         Dim buclemayor As Double
         Dim c2 As Integer = 0
@@ -150,7 +151,7 @@ Partial Public Class frm_imprimiretiquetas
                     If asi < 0 Then
                         nombre = ""
                     Else
-                        nombre = grid_seleccion_2.Rows(asi).Cells(1).Value
+                        nombre = IIf(IsNothing(grid_seleccion_2.Rows(asi).Cells(1).Value), "", grid_seleccion_2.Rows(asi).Cells(1).Value)
                     End If
 
                     ' Each band keeps its own drawn-count (pvpstopes, topes, tallastop), so no
@@ -280,8 +281,8 @@ salta:
                 Next
 
             Else
-                ' With prices off, each row adds only 1 to contador_etiquetas, whatever tipo_p is.
-                contador_etiquetas = contador_etiquetas + 1
+                ' With prices off, the whole row of tipo_p slots is counted at once.
+                contador_etiquetas = contador_etiquetas + tipo_p
 
             End If
             posi = cont_col

@@ -38,24 +38,24 @@ Partial Public Class frm_imprimiretiquetas
         Dim i5 As String = ""
 
         'Primero dividimos la secuencia de corte con codigo ascii que hemos obtenido de la base de datos
-        'Si hay mas de 1 dato expresamos a i1 su valor
+        'Si hay 1 dato o mas expresamos a i1 su valor
 
-        If UBound(Split(secuencia, "")) > 0 Then
+        If UBound(Split(secuencia, "")) >= 0 Then
             i1 = Split(secuencia, "")(0)
         End If
-        'Si hay mas de 2 datos expresamos a i2 su valor
+        'Si hay 2 datos o mas expresamos a i2 su valor
 
-        If UBound(Split(secuencia, "")) > 1 Then
+        If UBound(Split(secuencia, "")) >= 1 Then
             i2 = Split(secuencia, "")(1)
         End If
-        'Si hay mas de 3 datos expresamos a i3 su valor
+        'Si hay 3 datos o mas expresamos a i3 su valor
 
-        If UBound(Split(secuencia, "")) > 2 Then
+        If UBound(Split(secuencia, "")) >= 2 Then
             i3 = Split(secuencia, "")(2)
         End If
-        'Si hay mas de 4 datos expresamos a i4 su valor
+        'Si hay 4 datos o mas expresamos a i4 su valor
 
-        If UBound(Split(secuencia, "")) > 3 Then
+        If UBound(Split(secuencia, "")) >= 3 Then
             i4 = Split(secuencia, "")(3)
         End If
         'Si hay 5 datos o mas expresamos a i5 su valor
@@ -168,9 +168,8 @@ Partial Public Class frm_imprimiretiquetas
         Dim miFuentetalla0 As New System.Drawing.Font("Courier New", y_desplazado, FontStyle.Regular)
         Dim miFuentetalla As New System.Drawing.Font("Courier New", y_desplazado, FontStyle.Bold)
 
-        ' Replaces the offsets added above, so the first row always starts one text line below the
-        ' top.
-        y0_desplazado = miFuente0.GetHeight(e.Graphics)
+        ' The first row starts one text line below the top margin added above.
+        y0_desplazado += miFuente0.GetHeight(e.Graphics)
 
         Dim nombre_art As String = ""
         Dim cod_barras As String = ""
@@ -198,7 +197,8 @@ Partial Public Class frm_imprimiretiquetas
         iBarraCodigos = 0
         iBarridoNombre = 0
         ibarraTallaColor = 0
-        posRegistro = 0
+        ' A page starts at the first position that the pages before it did not print.
+        posRegistro = Me.indice0_original
         iBarridoEtiquetas = 0
         regnumber = 0
 
@@ -231,7 +231,7 @@ Partial Public Class frm_imprimiretiquetas
                         nombre_art = ""
                     Else
                         ' grid_seleccion_2 columns are 0 code, 1 name, 2 size, 3 colour, 4 price.
-                        nombre_art = Me.grid_seleccion_2.Rows(indiceFila).Cells(1).Value
+                        nombre_art = CStr(IIf(IsNothing(Me.grid_seleccion_2.Rows(indiceFila).Cells(1).Value), "", Me.grid_seleccion_2.Rows(indiceFila).Cells(1).Value))
                     End If
 
                     If iBarridoNombre < total_seleccionados Then
@@ -380,9 +380,8 @@ Partial Public Class frm_imprimiretiquetas
                 Next
 
             Else
-                ' With the price row hidden, the counter moves one per row of labels rather than
-                ' one per label, which changes when printing stops.
-                Me.indice0_original = Me.indice0_original + 1
+                ' With the price row hidden, the counter moves on by the whole row of labels.
+                Me.indice0_original = Me.indice0_original + iEtiquetasorizonal
             End If
 
             posRegistro = posInicioFila
@@ -507,7 +506,7 @@ Partial Public Class frm_imprimiretiquetas
         Dim registro As Integer = 1
         Dim y As Integer
 
-        Do While registro < registroModelo
+        Do While registro <= registroModelo
             ' Slots before comenzar, and every slot after the last grid row, are blanked so the
             ' report positions stay aligned.
             If comenzar > registro Or Me.registro_intervalo > Me.grid_seleccion.Rows.Count - 1 Then
@@ -530,7 +529,7 @@ Partial Public Class frm_imprimiretiquetas
 
                 Do Until y > veces_etiqueta
 
-                    nombre_art = Me.grid_seleccion.Rows(Me.registro_intervalo).Cells(1).Value
+                    nombre_art = CStr(IIf(IsNothing(Me.grid_seleccion.Rows(Me.registro_intervalo).Cells(1).Value), "", Me.grid_seleccion.Rows(Me.registro_intervalo).Cells(1).Value))
 
                     Dim nombreColocar As String = nombre_art
 
@@ -548,8 +547,8 @@ Partial Public Class frm_imprimiretiquetas
 
                     op = Chr(181) + cod_art + Chr(181)
 
-                    ' The price cell must hold a number, since CDbl converts it.
-                    pvp = CDbl(IIf(IsNothing(Me.grid_seleccion.Rows(Me.registro_intervalo).Cells(4).Value), "", Me.grid_seleccion.Rows(Me.registro_intervalo).Cells(4).Value))
+                    ' An empty price cell gives 0; any other must hold a number, since CDbl converts it.
+                    pvp = CDbl(IIf(CStr(Me.grid_seleccion.Rows(Me.registro_intervalo).Cells(4).Value) = "", 0, Me.grid_seleccion.Rows(Me.registro_intervalo).Cells(4).Value))
 
                     'cargamos en el objeto listado los datos y lo añadimos a la lista
                     datosAImprimir.texto(registro, nombreColocar)
