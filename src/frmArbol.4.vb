@@ -54,13 +54,13 @@ Partial Public Class frmArbol
                 Cadena = "6414297003"
             Case "LM" ' LIMON MAYER
                 Cadena = "6416168360"
-            Case "L = LIMON" ' LIMON
+            Case "L" ' LIMON
                 Cadena = "6414833372"
             Case "LMA" ' LIMA
                 Cadena = "6410204315"
             Case "N" ' NARANJA
                 Cadena = "6410661736"
-            Case "P" ' papaya
+            Case "PA" ' papaya
                 Cadena = "6414626093"
             Case "PI" ' piña
                 Cadena = "6414839783"
