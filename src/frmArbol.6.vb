@@ -312,7 +312,7 @@ Partial Public Class frmArbol
             ' Words of three letters or fewer are always dropped. Empty parts left by repeated
             ' spaces are dropped too. For example, "un codigo del producto" becomes "codigo
             ' producto".
-            If (strPart.Length > 3 And Not DelArtDet.Contains(strPart.ToLower)) Then
+            If (strPart.Length > 3 And Not DelArtDet.Contains(strPart.ToUpper)) Then
                 StringList.Add(strPart)
             End If
         Next
