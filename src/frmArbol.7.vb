@@ -253,8 +253,8 @@ Partial Public Class frmArbol
 
         If nod.Nodes.Count > 0 Then
 
-            'Probamos los hijos
-            For Each objNodoHijo As TreeNode In nod.Nodes
+            'Probamos los hijos, sobre una copia de la lista: quitar uno no hace saltar al siguiente
+            For Each objNodoHijo As TreeNode In nod.Nodes.Cast(Of TreeNode).ToList()
 
                 If objNodoHijo IsNot Nothing Then
 
