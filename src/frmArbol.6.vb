@@ -91,6 +91,7 @@ Partial Public Class frmArbol
 
             Dim N3 As Integer
             N3 = dataAdapterTEMA.Fill(DataSetTemas, "TEMAS")
+            conexiondatasets.Close()
         End If
 
     End Sub
@@ -229,6 +230,7 @@ Partial Public Class frmArbol
                 Explicacion = Explicacion & dR("TextoRes")
             End While
             dR.Close()
+            conexion.Close()
 
         End If
 
@@ -263,6 +265,7 @@ Partial Public Class frmArbol
                 Explicacion = Explicacion & dR("TextoRes")
             End While
             dR.Close()
+            conexion.Close()
 
         End If
 

@@ -73,6 +73,7 @@ Partial Public Class frmArbol
             End While
 
             drNov.Close()
+            ConnBD.Close()
 
         End If
     End Sub
@@ -95,6 +96,7 @@ Partial Public Class frmArbol
             If drNov.Read Then
                 Existe = True
             End If
+            ConnBD.Close()
 
         End If
         Return Existe
@@ -143,6 +145,7 @@ Partial Public Class frmArbol
 
             End If
             drNov.Close()
+            ConnBD.Close()
 
         End If
 
@@ -162,6 +165,7 @@ Partial Public Class frmArbol
             ds.Reset()
 
             Dim NumFilas As Integer = da.Fill(ds, uAPI_Cls("FromFamilias"))
+            ConnBD.Close()
 
         End If
 
