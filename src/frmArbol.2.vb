@@ -44,16 +44,17 @@ Partial Public Class frmArbol
 
         Dim _strConn = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & Application.StartupPath & "\GESTION.accdb"
         Try
-            Dim objConexion As New OleDbConnection(_strConn)
-            objConexion.Open()
+            Using objConexion As New OleDbConnection(_strConn)
+                objConexion.Open()
 
-            Dim bd As ConexionBD = New ConexionBD(objConexion)
-            Dim drDatos = bd.ConsultaBD_DataTableReader("SELECT * FROM Usuarios")
-            If drDatos.Read Then
-                disco = drDatos("Ide_Almacen")
-                procesador = drDatos("Nombre_Tienda")
-            End If
-            objConexion.Close()
+                Dim bd As ConexionBD = New ConexionBD(objConexion)
+                Dim drDatos = bd.ConsultaBD_DataTableReader("SELECT * FROM Usuarios")
+                If drDatos.Read Then
+                    disco = drDatos("Ide_Almacen")
+                    procesador = drDatos("Nombre_Tienda")
+                End If
+                objConexion.Close()
+            End Using
         Catch ex As Exception
             ' Any failure opening or querying the database starts the setup program instead.
             Dim foo As System.Diagnostics.Process = Process.Start(Application.StartupPath & "\GestionNueva.exe")

@@ -101,20 +101,21 @@ Public Class frmAsistente
         ' valid Data Source.
         conex = "Provider=Microsoft.Jet.OLEDB.4.0;Password='';User ID='Admin';Data Source=" & Chr(34) & Application.StartupPath & "\Gestion_BBDD.mdb" & Chr(34) & ";Persist Security Info=False"
         Try
-            Dim miConexionInterna As New System.Data.OleDb.OleDbConnection(conex)
-            miConexionInterna.Open()
-            Dim conectar As ConexionBD
-            conectar = New ConexionBD(miConexionInterna)
-            Dim myLector As DataTableReader
+            Using miConexionInterna As New System.Data.OleDb.OleDbConnection(conex)
+                miConexionInterna.Open()
+                Dim conectar As ConexionBD
+                conectar = New ConexionBD(miConexionInterna)
+                Dim myLector As DataTableReader
 
-            myLector = conectar.ConsultaBD_DataTableReader("select * from identif")
-            ' Only the first row of identif is used. An empty table leaves disco and procesador
-            ' empty.
-            If myLector.Read = True Then
-                disco = myLector.Item("disco")
-                procesador = myLector.Item("procesador")
-            End If
-            miConexionInterna.Close()
+                myLector = conectar.ConsultaBD_DataTableReader("select * from identif")
+                ' Only the first row of identif is used. An empty table leaves disco and procesador
+                ' empty.
+                If myLector.Read = True Then
+                    disco = myLector.Item("disco")
+                    procesador = myLector.Item("procesador")
+                End If
+                miConexionInterna.Close()
+            End Using
         Catch ex As Exception
             ' Any failure opening or reading the database starts the helper program instead of
             ' raising an error.

@@ -82,18 +82,19 @@ Public Class frmMenuAyuda
         Dim strDirectorioDatos As String = "PROVEEDOR=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" + Application.StartupPath + "\Datos\datos_visor.accdb"
         'Aquí establecemos la conexión en sí
         Try
-            Dim objConner As OleDbConnection = New OleDbConnection(strDirectorioDatos)
-            objConner.Open()
-            Dim _conexionBBDD As ConexionBD = New ConexionBD(objConner)
+            Using objConner As OleDbConnection = New OleDbConnection(strDirectorioDatos)
+                objConner.Open()
+                Dim _conexionBBDD As ConexionBD = New ConexionBD(objConner)
 
-            Dim reader As DataTableReader = _conexionBBDD.ConsultaBD_DataTableReader("Select * from consulta_disco_proc")
+                Dim reader As DataTableReader = _conexionBBDD.ConsultaBD_DataTableReader("Select * from consulta_disco_proc")
 
-            ' Only the first row is read. With no rows, disco and procesador stay "".
-            If (reader.Read()) Then
-                disco = CStr(reader.Item("disco"))
-                procesador = CStr(reader.Item("procesador"))
-            End If
-            objConner.Close()
+                ' Only the first row is read. With no rows, disco and procesador stay "".
+                If (reader.Read()) Then
+                    disco = CStr(reader.Item("disco"))
+                    procesador = CStr(reader.Item("procesador"))
+                End If
+                objConner.Close()
+            End Using
         Catch ex As Exception
             ' Any failure here launches Traza1.exe and leaves disco and procesador as "".
             Process.Start(Application.StartupPath + "\Traza1.exe")
