@@ -79,7 +79,7 @@ Public Class frmMenuAyuda
     Public Sub ObtenerDisco_Procesador(ByRef disco As String, ByRef procesador As String)
         disco = ""
         procesador = ""
-        Dim strDirectorioDatos As String = "PROVEEDOR=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" + Application.StartupPath + "\Datos\datos_visor.accdb"
+        Dim strDirectorioDatos As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" + Application.StartupPath + "\Datos\datos_visor.accdb"
         'Aquí establecemos la conexión en sí
         Try
             Using objConner As OleDbConnection = New OleDbConnection(strDirectorioDatos)
