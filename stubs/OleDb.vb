@@ -164,11 +164,18 @@ Namespace Global.System.Data.OleDb
         End Property
 
         Public Function Fill(tabla As DataTable) As Integer
-            Return OleDbException.Traducir(Function() Sqlite.Fill(tabla))
+            Return Soltar(OleDbException.Traducir(Function() Sqlite.Fill(tabla)))
         End Function
 
         Public Function Fill(ds As DataSet, Optional nombre As String = "Table") As Integer
-            Return OleDbException.Traducir(Function() Sqlite.Fill(ds, nombre))
+            Return Soltar(OleDbException.Traducir(Function() Sqlite.Fill(ds, nombre)))
+        End Function
+
+        ' SQLite keeps a run command's statement, and with it the file, open past the connection's
+        ' Close, which Jet does not: setting the command's connection again lets the statement go.
+        Private Function Soltar(filas As Integer) As Integer
+            Sqlite.SelectCommand.Connection = Sqlite.SelectCommand.Connection
+            Return filas
         End Function
 
         Public Function Update(tabla As DataTable) As Integer
