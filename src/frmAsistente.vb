@@ -185,10 +185,12 @@ Public Class frmAsistente
         End Using
     End Sub
 
-    Private Sub cmdBuscar_Click(sender As Object, e As EventArgs) Handles cmdBuscar.Click
-        ' Chr(13) & Chr(10) ends each question line. This is why two characters are subtracted
-        ' below.
+    Private Async Sub cmdBuscar_Click(sender As Object, e As EventArgs) Handles cmdBuscar.Click
+        ' Chr(13) & Chr(10) ends each question line, and the selection below leaves those two
+        ' characters out. The box may keep the break as one character, so the selection starts
+        ' where the text ended before the question, not counted back from the end.
         Dim pregunta = "Pregunta: " & txtBuscar.Text & Chr(13) & Chr(10)
+        Dim inicio = txtRespuestaTexto.TextLength
         txtRespuestaTexto.AppendText(pregunta)
 
         ' Situar el cursor al final del texto
@@ -198,7 +200,7 @@ Public Class frmAsistente
         Dim preguntaLongitud = pregunta.Length - 2
 
         ' Retroceder el inicio de la selección hasta la pregunta
-        txtRespuestaTexto.SelectionStart -= preguntaLongitud
+        txtRespuestaTexto.SelectionStart = inicio
 
         ' Establecer la longitud de la selección en la pregunta
         txtRespuestaTexto.SelectionLength = preguntaLongitud
@@ -210,8 +212,8 @@ Public Class frmAsistente
         ' Llamar a la función para obtener la respuesta del asistente
         Dim respuesta As Task(Of String) = EnviarPreguntaAsistente(txtBuscar.Text)
 
-        ' Escribir la respuesta en la pantalla
-        txtRespuestaTexto.AppendText("Respuesta: " & respuesta.Result & Chr(13) & Chr(10))
+        ' Escribir la respuesta en la pantalla; la ventana sigue atendiendo mientras llega
+        txtRespuestaTexto.AppendText("Respuesta: " & Await respuesta & Chr(13) & Chr(10))
         ' Putting the caret at the end makes ScrollToCaret show the newest answer.
         txtRespuestaTexto.SelectionStart = txtRespuestaTexto.TextLength
 
@@ -235,21 +237,26 @@ Public Class frmAsistente
         Dim requestJson As String = JsonConvert.SerializeObject(request)
         Dim requestContent As New StringContent(requestJson, Encoding.UTF8, "application/json")
 
-        ' ConfigureAwait(False) is required because cmdBuscar_Click blocks the UI thread on
-        ' .Result. If the continuation tried to resume on the UI thread, it would wait forever.
-        Dim response As HttpResponseMessage = Await client.PostAsync(My.Settings.DireccionAsistente, requestContent).ConfigureAwait(False)
+        ' ConfigureAwait(False): nothing below touches the window, so the rest need not wait
+        ' for the UI thread; cmdBuscar_Click awaits the result there.
+        Try
+            Dim response As HttpResponseMessage = Await client.PostAsync(My.Settings.DireccionAsistente, requestContent).ConfigureAwait(False)
 
-        If response.IsSuccessStatusCode Then
-            Dim responseJson As String = Await response.Content.ReadAsStringAsync().ConfigureAwait(False)
-            Dim responseObj As CompletionResponse = JsonConvert.DeserializeObject(Of CompletionResponse)(responseJson)
-            ' Only the first choice is shown. An empty or missing choices list makes this line
-            ' throw.
-            respuesta = responseObj.choices(0).text
-        Else
-            ' A non-success status is returned as text, so it appears in the conversation box
-            ' instead of raising an exception.
-            respuesta = "Error: " & response.ReasonPhrase
-        End If
+            If response.IsSuccessStatusCode Then
+                Dim responseJson As String = Await response.Content.ReadAsStringAsync().ConfigureAwait(False)
+                Dim responseObj As CompletionResponse = JsonConvert.DeserializeObject(Of CompletionResponse)(responseJson)
+                ' Only the first choice is shown. An empty or missing choices list makes this line
+                ' throw, and the Catch below shows that as an error.
+                respuesta = responseObj.choices(0).text
+            Else
+                ' A non-success status is returned as text, so it appears in the conversation box
+                ' instead of raising an exception.
+                respuesta = "Error: " & response.ReasonPhrase
+            End If
+        Catch ex As Exception
+            ' So is a failure to reach the server or to read its reply.
+            respuesta = "Error: " & ex.Message
+        End Try
 
         Return respuesta
     End Function
