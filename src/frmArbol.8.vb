@@ -24,6 +24,7 @@ Partial Public Class frmArbol
                 Catch ex As Exception
                     ' Se ignoran los errores si no se puede terminar el proceso
                 End Try
+                proceso.Dispose()
             Next
 
             Threading.Thread.Sleep(1000)
@@ -34,6 +35,7 @@ Partial Public Class frmArbol
             proc.StartInfo.FileName = rutaEjecutable
             proc.StartInfo.Arguments = argumentos
             proc.Start()
+            proc.Dispose()
         End If
     End Sub
 
