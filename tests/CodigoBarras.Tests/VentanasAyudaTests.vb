@@ -72,6 +72,91 @@ Public Class VentanasAyudaTests
         arbol.Close()
     End Sub
 
+    ' The open files of this process that are the given file.
+    Private Shared Function VecesAbierto(ruta As String) As Integer
+        Dim find As New Process With {.StartInfo = New ProcessStartInfo("find", "/proc/" & Process.GetCurrentProcess().Id & "/fd -lname " & ruta) With {.UseShellExecute = False, .RedirectStandardOutput = True}}
+        find.Start()
+        Dim salida As String = find.StandardOutput.ReadToEnd()
+        find.WaitForExit()
+        Return salida.Split({vbLf}, StringSplitOptions.RemoveEmptyEntries).Length
+    End Function
+
+    ' Loading the tree and choosing topics reads Datos.accdb and leaves no connection to it open.
+    <Fact>
+    Public Sub ElArbolCierraSusConexionesAlLeerTemas()
+        CarpetaConDatosDeAyuda()
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim arbol As Form = frmArbol.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        arbol.Show()
+        Dim temas As TreeView = Control(Of TreeView)(arbol, "trvEnlaces")
+        temas.SelectedNode = temas.Nodes(0).Nodes(0)
+        temas.SelectedNode = temas.Nodes(0).Nodes(1)
+        Dim respuesta As String = Control(Of TextBox)(arbol, "txtRespuestaCliente").Text
+        Dim abiertos As Integer = VecesAbierto(IO.Path.Combine(Environment.CurrentDirectory, "Datos.accdb"))
+        arbol.Close()
+        Assert.Equal("Abra el diseño de góndola.", respuesta)
+        Assert.Equal(0, abiertos)
+    End Sub
+
+    ' The search drops the listed prepositions as well as the short words.
+    <Fact>
+    Public Sub LaBusquedaQuitaLasPreposiciones()
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim arbol As frmArbol = frmArbol.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        Dim palabras As String = arbol.QuitarArticulosYDeterminantes("etiquetas para los productos desde el almacén")
+        arbol.Dispose()
+        Assert.Equal("etiquetas productos almacén", palabras)
+    End Sub
+
+    ' Filtering keeps the matching topic and prunes every child that does not match, each one.
+    <Fact>
+    Public Sub FiltrarQuitaTodasLasHojasQueNoCumplen()
+        CarpetaConDatosDeAyuda()
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim arbol As Form = frmArbol.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        arbol.Show()
+        GetType(frmArbol).GetMethod("FiltrarCategorias", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(arbol, {"etiquetas"})
+        Dim raiz As TreeNode = Control(Of TreeView)(arbol, "trvEnlaces").Nodes.Cast(Of TreeNode)().Single()
+        arbol.Close()
+        Assert.Equal("Etiquetas", raiz.Text)
+        Assert.Empty(raiz.Nodes)
+    End Sub
+
+    ' Each fruit code gives its own barcode: "L" lemon, "P" poro poro and "PA" papaya.
+    <Fact>
+    Public Sub CadaCodigoDeFrutaDaSuCodigoDeBarras()
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim arbol As frmArbol = frmArbol.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        Dim dato As Reflection.FieldInfo = GetType(frmArbol).GetField("cDato", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim codigos As New List(Of String)
+        For Each fruta As String In {"l", "p", "pa"}
+            dato.SetValue(arbol, fruta)
+            codigos.Add(arbol.ComprobarProducto())
+        Next
+        arbol.Dispose()
+        Assert.Equal({"6414833372", "6425356573", "6414626093"}, codigos)
+    End Sub
+
+    ' A study keeps its category whether written with or without accent, in singular or plural.
+    <Fact>
+    Public Sub CadaEstudioTieneSuCategoriaConOSinAcento()
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim arbol As frmArbol = frmArbol.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        Dim dato As Reflection.FieldInfo = GetType(frmArbol).GetField("diagnostico", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim categoria = Function(estudio As String)
+                            dato.SetValue(arbol, estudio)
+                            Return arbol.TraduccionTipoOperacionServicios()
+                        End Function
+        Dim estudios() As String = {"radiografia", "radiografía", "radiografías", "tomografia", "tomografía", "sonografia", "sonografía", "sono", "sonografias", "sonografías"}
+        Dim categorias() As String = estudios.Select(categoria).ToArray()
+        Dim sinAcento() As String = {"gammagrafia", "mamografia", "genetico", "universo grafia", "histopatologico", "espirometria"}.Select(categoria).ToArray()
+        Dim conAcento() As String = {"gammagrafía", "mamografía", "genético", "universo grafía", "histopatológico", "espirometría"}.Select(categoria).ToArray()
+        arbol.Dispose()
+        Assert.Equal({"ESTUDIO DE RADIOLOGIA", "ESTUDIO DE RADIOLOGIA", "ESTUDIOS DE RADIOLOGIA", "ESTUDIO CON TOMOGRAFIA", "ESTUDIO CON TOMOGRAFIA",
+                      "ESTUDIO DE ULTRASONIDO", "ESTUDIO DE ULTRASONIDO", "ESTUDIO DE ULTRASONIDO", "ESTUDIOS DE ULTRASONIDO", "ESTUDIOS DE ULTRASONIDO"}, categorias)
+        Assert.Equal(sinAcento, conAcento)
+    End Sub
+
     ' Mono (6.8) finds no browser for an address handed to Process.Start: it runs a program of that
     ' name from the current folder. Here that program notes the path it was started under.
     <Fact>
@@ -106,19 +191,57 @@ Public Class VentanasAyudaTests
         otro.Dispose()
     End Sub
 
+    ' Asks the assistant as a user does, in a window whose messages are handled as Application.Run does:
+    ' the click gives back the window at once, with the question shown, and the answer follows.
+    Private Shared Function Preguntar(direccion As String, pregunta As String) As String
+        Global.CodigoBarras.My.MySettings.Default.DireccionAsistente = direccion
+        Threading.SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim asistente As Form = frmAsistente.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        asistente.Show()
+        Dim conversacion As RichTextBox = Control(Of RichTextBox)(asistente, "txtRespuestaTexto")
+        Control(Of TextBox)(asistente, "txtBuscar").Text = pregunta
+        Control(Of Button)(asistente, "cmdBuscar").PerformClick()
+        Dim alVolver As String = conversacion.Text.Replace(vbCr, "")
+        Dim limite As Date = Now.AddSeconds(10)
+        While Not conversacion.Text.Contains("Respuesta: ") And Now < limite
+            Application.DoEvents()
+        End While
+        Dim texto As String = conversacion.Text.Replace(vbCr, "")
+        asistente.Close()
+        Assert.Equal("Pregunta: " & pregunta & vbLf, alVolver)
+        Return texto
+    End Function
+
     <Fact>
     Public Sub ElAsistenteAñadeLaRespuestaDelServidor()
         Using servidor As New ServidorAsistente()
-            Global.CodigoBarras.My.MySettings.Default.DireccionAsistente = servidor.Direccion
-            Dim conexion As Object = BaseDatos.Crear()
-            Dim asistente As Form = frmAsistente.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
-            asistente.Show()
-            Control(Of TextBox)(asistente, "txtBuscar").Text = "¿Cómo imprimo etiquetas?"
-            Control(Of Button)(asistente, "cmdBuscar").PerformClick()
             Assert.Equal("Pregunta: ¿Cómo imprimo etiquetas?" & vbLf & "Respuesta: " & ServidorAsistente.Responder("¿Cómo imprimo etiquetas?") & vbLf,
-                         Control(Of RichTextBox)(asistente, "txtRespuestaTexto").Text.Replace(vbCr, ""))
-            asistente.Close()
+                         Preguntar(servidor.Direccion, "¿Cómo imprimo etiquetas?"))
         End Using
+    End Sub
+
+    ' With no server at the address, or a reply that holds no choice, the answer is an error line.
+    <Fact>
+    Public Sub ElAsistenteMuestraElErrorSinServidorOSinRespuesta()
+        Dim libre As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        libre.Start()
+        Dim puerto As Integer = CType(libre.LocalEndpoint, Net.IPEndPoint).Port
+        libre.Stop()
+        Assert.StartsWith("Pregunta: ¿Hay alguien?" & vbLf & "Respuesta: Error: ", Preguntar("http://127.0.0.1:" & puerto & "/v1/completions", "¿Hay alguien?"))
+        Dim escucha As New Net.HttpListener()
+        escucha.Prefixes.Add("http://127.0.0.1:" & puerto & "/")
+        escucha.Start()
+        escucha.BeginGetContext(Sub(r)
+                                    Dim contexto As Net.HttpListenerContext = escucha.EndGetContext(r)
+                                    Dim vacio() As Byte = Text.Encoding.UTF8.GetBytes("{""choices"":[]}")
+                                    contexto.Response.OutputStream.Write(vacio, 0, vacio.Length)
+                                    contexto.Response.Close()
+                                End Sub, Nothing)
+        Dim texto As String = Preguntar("http://127.0.0.1:" & puerto & "/v1/completions", "¿Hay alguien?")
+        escucha.Close()
+        Assert.StartsWith("Pregunta: ¿Hay alguien?" & vbLf & "Respuesta: Error: ", texto)
+        Assert.EndsWith(vbLf, texto)
     End Sub
 
     <Fact>
