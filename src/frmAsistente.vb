@@ -186,9 +186,10 @@ Public Class frmAsistente
     End Sub
 
     Private Async Sub cmdBuscar_Click(sender As Object, e As EventArgs) Handles cmdBuscar.Click
-        ' Chr(13) & Chr(10) ends each question line, and the selection below leaves those two
-        ' characters out. The box may keep the break as one character, so the selection starts
-        ' where the text ended before the question, not counted back from the end.
+        ' Chr(13) & Chr(10) ends each question line. The box may keep the break as one character,
+        ' so the question's length is taken from the box itself. The red bold runs on over the
+        ' line break, so the answer appended next is red bold too and shows on the black that
+        ' Colorear gives this box.
         Dim pregunta = "Pregunta: " & txtBuscar.Text & Chr(13) & Chr(10)
         Dim inicio = txtRespuestaTexto.TextLength
         txtRespuestaTexto.AppendText(pregunta)
@@ -196,11 +197,11 @@ Public Class frmAsistente
         ' Situar el cursor al final del texto
         txtRespuestaTexto.SelectionStart = txtRespuestaTexto.TextLength
 
-        ' Obtener la longitud de la pregunta sin el salto de línea
-        Dim preguntaLongitud = pregunta.Length - 2
+        ' Obtener la longitud de la pregunta con el salto de línea, tal como la guarda el cuadro
+        Dim preguntaLongitud = txtRespuestaTexto.TextLength - inicio
 
         ' Retroceder el inicio de la selección hasta la pregunta
-        txtRespuestaTexto.SelectionStart = inicio
+        txtRespuestaTexto.SelectionStart -= preguntaLongitud
 
         ' Establecer la longitud de la selección en la pregunta
         txtRespuestaTexto.SelectionLength = preguntaLongitud
