@@ -91,6 +91,7 @@ Partial Public Class frmArbol
 
             Dim N3 As Integer
             N3 = dataAdapterTEMA.Fill(DataSetTemas, "TEMAS")
+            conexiondatasets.Close()
         End If
 
     End Sub
@@ -229,6 +230,7 @@ Partial Public Class frmArbol
                 Explicacion = Explicacion & dR("TextoRes")
             End While
             dR.Close()
+            conexion.Close()
 
         End If
 
@@ -263,6 +265,7 @@ Partial Public Class frmArbol
                 Explicacion = Explicacion & dR("TextoRes")
             End While
             dR.Close()
+            conexion.Close()
 
         End If
 
@@ -312,7 +315,7 @@ Partial Public Class frmArbol
             ' Words of three letters or fewer are always dropped. Empty parts left by repeated
             ' spaces are dropped too. For example, "un codigo del producto" becomes "codigo
             ' producto".
-            If (strPart.Length > 3 And Not DelArtDet.Contains(strPart.ToLower)) Then
+            If (strPart.Length > 3 And Not DelArtDet.Contains(strPart.ToUpper)) Then
                 StringList.Add(strPart)
             End If
         Next

@@ -101,20 +101,21 @@ Public Class frmAsistente
         ' valid Data Source.
         conex = "Provider=Microsoft.Jet.OLEDB.4.0;Password='';User ID='Admin';Data Source=" & Chr(34) & Application.StartupPath & "\Gestion_BBDD.mdb" & Chr(34) & ";Persist Security Info=False"
         Try
-            Dim miConexionInterna As New System.Data.OleDb.OleDbConnection(conex)
-            miConexionInterna.Open()
-            Dim conectar As ConexionBD
-            conectar = New ConexionBD(miConexionInterna)
-            Dim myLector As DataTableReader
+            Using miConexionInterna As New System.Data.OleDb.OleDbConnection(conex)
+                miConexionInterna.Open()
+                Dim conectar As ConexionBD
+                conectar = New ConexionBD(miConexionInterna)
+                Dim myLector As DataTableReader
 
-            myLector = conectar.ConsultaBD_DataTableReader("select * from identif")
-            ' Only the first row of identif is used. An empty table leaves disco and procesador
-            ' empty.
-            If myLector.Read = True Then
-                disco = myLector.Item("disco")
-                procesador = myLector.Item("procesador")
-            End If
-            miConexionInterna.Close()
+                myLector = conectar.ConsultaBD_DataTableReader("select * from identif")
+                ' Only the first row of identif is used. An empty table leaves disco and procesador
+                ' empty.
+                If myLector.Read = True Then
+                    disco = myLector.Item("disco")
+                    procesador = myLector.Item("procesador")
+                End If
+                miConexionInterna.Close()
+            End Using
         Catch ex As Exception
             ' Any failure opening or reading the database starts the helper program instead of
             ' raising an error.
@@ -184,17 +185,20 @@ Public Class frmAsistente
         End Using
     End Sub
 
-    Private Sub cmdBuscar_Click(sender As Object, e As EventArgs) Handles cmdBuscar.Click
-        ' Chr(13) & Chr(10) ends each question line. This is why two characters are subtracted
-        ' below.
+    Private Async Sub cmdBuscar_Click(sender As Object, e As EventArgs) Handles cmdBuscar.Click
+        ' Chr(13) & Chr(10) ends each question line. The box may keep the break as one character,
+        ' so the question's length is taken from the box itself. The red bold runs on over the
+        ' line break, so the answer appended next is red bold too and shows on the black that
+        ' Colorear gives this box.
         Dim pregunta = "Pregunta: " & txtBuscar.Text & Chr(13) & Chr(10)
+        Dim inicio = txtRespuestaTexto.TextLength
         txtRespuestaTexto.AppendText(pregunta)
 
         ' Situar el cursor al final del texto
         txtRespuestaTexto.SelectionStart = txtRespuestaTexto.TextLength
 
-        ' Obtener la longitud de la pregunta sin el salto de línea
-        Dim preguntaLongitud = pregunta.Length - 2
+        ' Obtener la longitud de la pregunta con el salto de línea, tal como la guarda el cuadro
+        Dim preguntaLongitud = txtRespuestaTexto.TextLength - inicio
 
         ' Retroceder el inicio de la selección hasta la pregunta
         txtRespuestaTexto.SelectionStart -= preguntaLongitud
@@ -209,8 +213,8 @@ Public Class frmAsistente
         ' Llamar a la función para obtener la respuesta del asistente
         Dim respuesta As Task(Of String) = EnviarPreguntaAsistente(txtBuscar.Text)
 
-        ' Escribir la respuesta en la pantalla
-        txtRespuestaTexto.AppendText("Respuesta: " & respuesta.Result & Chr(13) & Chr(10))
+        ' Escribir la respuesta en la pantalla; la ventana sigue atendiendo mientras llega
+        txtRespuestaTexto.AppendText("Respuesta: " & Await respuesta & Chr(13) & Chr(10))
         ' Putting the caret at the end makes ScrollToCaret show the newest answer.
         txtRespuestaTexto.SelectionStart = txtRespuestaTexto.TextLength
 
@@ -234,21 +238,26 @@ Public Class frmAsistente
         Dim requestJson As String = JsonConvert.SerializeObject(request)
         Dim requestContent As New StringContent(requestJson, Encoding.UTF8, "application/json")
 
-        ' ConfigureAwait(False) is required because cmdBuscar_Click blocks the UI thread on
-        ' .Result. If the continuation tried to resume on the UI thread, it would wait forever.
-        Dim response As HttpResponseMessage = Await client.PostAsync(My.Settings.DireccionAsistente, requestContent).ConfigureAwait(False)
+        ' ConfigureAwait(False): nothing below touches the window, so the rest need not wait
+        ' for the UI thread; cmdBuscar_Click awaits the result there.
+        Try
+            Dim response As HttpResponseMessage = Await client.PostAsync(My.Settings.DireccionAsistente, requestContent).ConfigureAwait(False)
 
-        If response.IsSuccessStatusCode Then
-            Dim responseJson As String = Await response.Content.ReadAsStringAsync().ConfigureAwait(False)
-            Dim responseObj As CompletionResponse = JsonConvert.DeserializeObject(Of CompletionResponse)(responseJson)
-            ' Only the first choice is shown. An empty or missing choices list makes this line
-            ' throw.
-            respuesta = responseObj.choices(0).text
-        Else
-            ' A non-success status is returned as text, so it appears in the conversation box
-            ' instead of raising an exception.
-            respuesta = "Error: " & response.ReasonPhrase
-        End If
+            If response.IsSuccessStatusCode Then
+                Dim responseJson As String = Await response.Content.ReadAsStringAsync().ConfigureAwait(False)
+                Dim responseObj As CompletionResponse = JsonConvert.DeserializeObject(Of CompletionResponse)(responseJson)
+                ' Only the first choice is shown. An empty or missing choices list makes this line
+                ' throw, and the Catch below shows that as an error.
+                respuesta = responseObj.choices(0).text
+            Else
+                ' A non-success status is returned as text, so it appears in the conversation box
+                ' instead of raising an exception.
+                respuesta = "Error: " & response.ReasonPhrase
+            End If
+        Catch ex As Exception
+            ' So is a failure to reach the server or to read its reply.
+            respuesta = "Error: " & ex.Message
+        End Try
 
         Return respuesta
     End Function

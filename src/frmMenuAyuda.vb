@@ -79,21 +79,22 @@ Public Class frmMenuAyuda
     Public Sub ObtenerDisco_Procesador(ByRef disco As String, ByRef procesador As String)
         disco = ""
         procesador = ""
-        Dim strDirectorioDatos As String = "PROVEEDOR=Microsoft.Jet.OLEDB.4.0;DATA SOURCE=" + Application.StartupPath + "\Datos\datos_visor.accdb"
+        Dim strDirectorioDatos As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" + Application.StartupPath + "\Datos\datos_visor.accdb"
         'Aquí establecemos la conexión en sí
         Try
-            Dim objConner As OleDbConnection = New OleDbConnection(strDirectorioDatos)
-            objConner.Open()
-            Dim _conexionBBDD As ConexionBD = New ConexionBD(objConner)
+            Using objConner As OleDbConnection = New OleDbConnection(strDirectorioDatos)
+                objConner.Open()
+                Dim _conexionBBDD As ConexionBD = New ConexionBD(objConner)
 
-            Dim reader As DataTableReader = _conexionBBDD.ConsultaBD_DataTableReader("Select * from consulta_disco_proc")
+                Dim reader As DataTableReader = _conexionBBDD.ConsultaBD_DataTableReader("Select * from consulta_disco_proc")
 
-            ' Only the first row is read. With no rows, disco and procesador stay "".
-            If (reader.Read()) Then
-                disco = CStr(reader.Item("disco"))
-                procesador = CStr(reader.Item("procesador"))
-            End If
-            objConner.Close()
+                ' Only the first row is read. With no rows, disco and procesador stay "".
+                If (reader.Read()) Then
+                    disco = CStr(reader.Item("disco"))
+                    procesador = CStr(reader.Item("procesador"))
+                End If
+                objConner.Close()
+            End Using
         Catch ex As Exception
             ' Any failure here launches Traza1.exe and leaves disco and procesador as "".
             Process.Start(Application.StartupPath + "\Traza1.exe")
