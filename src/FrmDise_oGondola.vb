@@ -91,14 +91,14 @@ Public Class frmDiseñoGondola
 #Region "Funciones de la Cabecera"
 
     ''' <summary>
-    ''' A single form per process. The arguments are used only on the first call; later calls just
-    ''' bring the existing form forward. cmd_Salir_Click clears it so the next call builds a fresh
-    ''' form.
+    ''' A single form on screen per process. The arguments build a new form; while it is on screen,
+    ''' later calls just bring it forward. Once it is closed (Salir, a save or its close box) the next
+    ''' call builds a fresh form.
     ''' </summary>
     Private Shared _instance As frmDiseñoGondola
     Public Shared ReadOnly Property Instance(ByVal conexion As OleDbConnection, ByVal disco As String, ByVal proc As String, ByVal tamaño As Redimensionar, ByVal idiomaTrad As String, ByVal codigolista As Integer, Optional _Gondola_40 As Boolean = False) As frmDiseñoGondola
         Get
-            If _instance Is Nothing Then
+            If _instance Is Nothing OrElse Not _instance.Visible Then
                 _instance = New frmDiseñoGondola(conexion, disco, proc, tamaño, idiomaTrad, codigolista, _Gondola_40)
             Else
                 _instance.Activate()

@@ -123,12 +123,12 @@ Partial Public Class frmDiseñoFolio
 
 
     ''' <summary>
-    ''' Only the first call uses these arguments to build the form; later calls ignore them and just
-    ''' activate the existing instance, until Salir or a save clears Instancia.
+    ''' The arguments build a new form; while it is on screen, later calls ignore them and just
+    ''' activate it. Once it is closed (Salir, a save or its close box) the next call builds a new one.
     ''' </summary>
     Public Shared ReadOnly Property Instance(ByVal conexion As OleDb.OleDbConnection, ByVal disco As String, ByVal proc As String, ByVal tamaño As Redimensionar, ByVal idiomaTrad As String, ByVal codigolista As Int32) As frmDiseñoFolio
         Get
-            If Instancia Is Nothing Then
+            If Instancia Is Nothing OrElse Not Instancia.Visible Then
                 Instancia = New frmDiseñoFolio(conexion, disco, proc, tamaño, idiomaTrad, codigolista)
             Else
                 Instancia.Activate()

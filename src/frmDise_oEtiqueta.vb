@@ -85,7 +85,7 @@ Public Class frmDiseñoEtiqueta
 
     Public Shared ReadOnly Property Instance(ByVal conexion As OleDb.OleDbConnection, ByVal disco As String, ByVal proc As String, ByVal tamaño As Redimensionar, ByVal idiomaTrad As String, ByVal codigolista As Integer) As frmDiseñoEtiqueta
         Get
-            If _Instance Is Nothing Then
+            If _Instance Is Nothing OrElse Not _Instance.Visible Then 'cerrada (salir, guardar o la cruz): otra nueva
                 _Instance = New frmDiseñoEtiqueta(conexion, disco, proc, tamaño, idiomaTrad, codigolista)
             Else
                 _Instance.Activate()
