@@ -934,9 +934,9 @@ Public Class frmDiseñoGondola
 #Region "Cortar Ticket"
 
     ''' <summary>
-    ''' Each comma-separated field is read with Val and sent as one character. A field that is not
-    ''' read stays empty, and Val of an empty string is 0, so it goes out as Chr(0). Five characters
-    ''' are always sent, whatever the length of secuencia.
+    ''' Each comma-separated field is read with Val and sent as one character. A field missing from
+    ''' secuencia stays empty, and Val of an empty string is 0, so it goes out as Chr(0). Five
+    ''' characters are always sent, whatever the length of secuencia.
     ''' </summary>
     Public Sub CortarTicket(ByVal impresora As String, ByVal secuencia As String, ByVal puerto As String)
 
@@ -948,19 +948,19 @@ Public Class frmDiseñoGondola
         codigo4 = ""
         codigo5 = ""
 
-        If UBound(Split(secuencia, ",")) > 0 Then
+        If UBound(Split(secuencia, ",")) >= 0 Then
             codigo1 = Split(secuencia, ",")(0)
         End If
 
-        If UBound(Split(secuencia, ",")) > 1 Then
+        If UBound(Split(secuencia, ",")) >= 1 Then
             codigo2 = Split(secuencia, ",")(1)
         End If
 
-        If UBound(Split(secuencia, ",")) > 2 Then
+        If UBound(Split(secuencia, ",")) >= 2 Then
             codigo3 = Split(secuencia, ",")(2)
         End If
 
-        If UBound(Split(secuencia, ",")) > 3 Then
+        If UBound(Split(secuencia, ",")) >= 3 Then
             codigo4 = Split(secuencia, ",")(3)
         End If
 

@@ -876,10 +876,10 @@ Public Class frmDiseñoEtiqueta
         a4 = ""
         a5 = ""
 
-        If UBound(Split(secuencia, Diccionario.Traducir(5522))) > 0 Then a1 = Split(secuencia, Diccionario.Traducir(5522))(0)
-        If UBound(Split(secuencia, Diccionario.Traducir(5522))) > 1 Then a2 = Split(secuencia, Diccionario.Traducir(5522))(1)
-        If UBound(Split(secuencia, Diccionario.Traducir(5522))) > 2 Then a3 = Split(secuencia, Diccionario.Traducir(5522))(2)
-        If UBound(Split(secuencia, Diccionario.Traducir(5522))) > 3 Then a4 = Split(secuencia, Diccionario.Traducir(5522))(3)
+        If UBound(Split(secuencia, Diccionario.Traducir(5522))) >= 0 Then a1 = Split(secuencia, Diccionario.Traducir(5522))(0)
+        If UBound(Split(secuencia, Diccionario.Traducir(5522))) >= 1 Then a2 = Split(secuencia, Diccionario.Traducir(5522))(1)
+        If UBound(Split(secuencia, Diccionario.Traducir(5522))) >= 2 Then a3 = Split(secuencia, Diccionario.Traducir(5522))(2)
+        If UBound(Split(secuencia, Diccionario.Traducir(5522))) >= 3 Then a4 = Split(secuencia, Diccionario.Traducir(5522))(3)
         If UBound(Split(secuencia, Diccionario.Traducir(5522))) >= 4 Then a5 = Split(secuencia, Diccionario.Traducir(5522))(4)
         RawPrinterHelper.SendStringToPrinter(impresora, Chr(Val(a1)) & Chr(Val(a2)) & Chr(Val(a3)) & Chr(Val(a4)) & Chr(Val(a5)))
     End Sub
