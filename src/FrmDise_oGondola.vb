@@ -317,6 +317,9 @@ Public Class frmDiseñoGondola
             Else
                 check_nombre_neg.Checked = False
             End If
+            ' The centring flags may be empty; only "1" checks them, so a modify writes them back.
+            check_nombre_cen.Checked = (recEtiquetas.Item("NOMBRELARGOCENTRADO").ToString = "1")
+            check_codigo_cen.Checked = (recEtiquetas.Item("CODIGOALEMBALAJECENTRADO").ToString = "1")
             '----corte
             encontrado = recEtiquetas.Item("CortaLinea")
             If encontrado = 1 Then
@@ -766,7 +769,8 @@ Public Class frmDiseñoGondola
                 check_nombre_negrita = "0"
             End If
 
-            check_nombre_centrado = "0"
+            check_nombre_centrado = IIf(check_nombre_cen.Checked, "1", "0")
+            codigoCentrado = IIf(check_codigo_cen.Checked, 1, 0)
             check_nombre_corto = "0"
             check_nombre_corto_neg = "0"
             check_nombre_corto_cen = "0"
