@@ -720,6 +720,7 @@ Public Class frmDiseñoEtiqueta
             objcmdbuilAlbaran.Dispose()
             DA.Dispose()
             _BD.GrabacionBD(Diccionario.Traducir(20393))
+            lb_codigoetiqueta.Text = ul 'la plantilla nueva se modifica por su codigo
             cmdGuardarDiseño.Visible = False
         ElseIf modoEditar = Diccionario.Traducir(19378) Then 'modificar
             If bt_on_nombre.Valor = CBool(Diccionario.Traducir(5360)) Then
