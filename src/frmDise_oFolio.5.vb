@@ -262,21 +262,20 @@ Partial Public Class frmDiseñoFolio
                     neg_codigoBarra = sSQLFALSE
                 End If
 
-                ' Assigning text to an Integer converts it implicitly. Empty or non-numeric text
-                ' throws InvalidCastException, and a value like "2.5" is rounded to even, giving
-                ' 2.
-                altopapel = txt_altopapel.Text
-                anchopapel = txt_anchopapel.Text
-                etixcol = txt_etixcol.Text
-                etiqxfila = txt_etiqxfila.Text
-                altoetiqueta = txt_altoetiqueta.Text
-                anchoetiqueta = txt_anchoetiqueta.Text
-                pos_nombre_a = txt_a.Text
-                pos_nombre_b = txt_b.Text
-                pos_nombre_c = txt_c.Text
-                pos_nombre_d = txt_d.Text
-                pos_nombre_e = txt_e.Text
-                pos_nombre_f = txt_f.Text
+                ' Val reads the leading number, as the insert does: empty or non-numeric text gives
+                ' 0. The Integer rounds a value like 2.5 to even, giving 2.
+                altopapel = Val(txt_altopapel.Text)
+                anchopapel = Val(txt_anchopapel.Text)
+                etixcol = Val(txt_etixcol.Text)
+                etiqxfila = Val(txt_etiqxfila.Text)
+                altoetiqueta = Val(txt_altoetiqueta.Text)
+                anchoetiqueta = Val(txt_anchoetiqueta.Text)
+                pos_nombre_a = Val(txt_a.Text)
+                pos_nombre_b = Val(txt_b.Text)
+                pos_nombre_c = Val(txt_c.Text)
+                pos_nombre_d = Val(txt_d.Text)
+                pos_nombre_e = Val(txt_e.Text)
+                pos_nombre_f = Val(txt_f.Text)
 
 
                 ' Update_BD_Local takes "campo = valor;" pairs and writes each value as its
