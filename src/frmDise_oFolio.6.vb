@@ -7,6 +7,8 @@ Partial Public Class frmDiseñoFolio
     Dim columna1 As Long
     Dim impresora As String
     Dim accion As String
+    ' Labels already printed on the earlier pages of the sample sheet; back to 0 when it ends.
+    Dim etiquetas_impresas As Integer
 
 #Region "Metodos Privados"
 
@@ -71,7 +73,8 @@ Partial Public Class frmDiseñoFolio
 
 
     ''' <summary>
-    ''' Prints one page on the printer named in impresora, drawn by document_PrintPage.
+    ''' Prints the sample sheet on the printer named in impresora, drawn by document_PrintPage
+    ''' over as many pages as its rows need.
     ''' </summary>
     Private Sub miImpresion(sender As Object, e As EventArgs)
         Dim document As New PrintDocument()
@@ -82,16 +85,16 @@ Partial Public Class frmDiseñoFolio
 
     Private Sub document_PrintPage(sender As Object, e As PrintPageEventArgs)
         Dim pos_columna, ancho_posicion, pos_etiquetas, pos_fila, desp_row_linea, desp_col_linea As Integer
-        Dim contador As Integer = 0
-        Dim fila_de_impresion As Integer = 0
-        Dim columna_de_impres As Integer = 0
-        Dim columna_de_impres_talla As Integer = 0
+        Dim contador As Integer = etiquetas_impresas
+        Dim fila_de_impresion As Integer = etiquetas_impresas
+        Dim columna_de_impres As Integer = etiquetas_impresas
+        Dim columna_de_impres_talla As Integer = etiquetas_impresas
         Dim columna_de_impres_color As Integer = 0
         Dim mi_codigo_barras As String
         Dim etiq_por_fila As Integer = Val(txt_etiqxfila.Text)
         Dim pos_fila_print As Single = 0.0F
-        Dim lineas_talla = True
-        Dim lineas_color = True
+        Dim lineas_talla = bt_on_talla.Valor
+        Dim lineas_color = bt_on_color.Valor
         Dim fuente_total As Single
         Dim desplazamiento As Single = 10
         Dim desplazamiento2 As Single = 25
@@ -147,11 +150,12 @@ Partial Public Class frmDiseñoFolio
 
 
         ' Each pass draws one row of up to Etiq_X_fila labels, stepping down through the name,
-        ' barcode, price and size/colour lines. The loop ends only when the price counter reaches
-        ' etiq_por_fila, so Etiq_X_fila must be at least 1 or the price loop never runs. With 10
+        ' barcode, price and size/colour lines. The loop ends when the price counter reaches
+        ' etiq_por_fila; with no labels across (Etiq_X_fila 0) nothing is printed. With 10
         ' labels and 2 across this takes 5 passes.
-        While columna_de_impres < etiq_por_fila
+        While columna_de_impres < etiq_por_fila And Etiq_X_fila > 0
 
+            Dim inicio_fila As Single = fuente_total
             pos_fila_print = 0 + ancho_posicion
             For i = 1 To Etiq_X_fila
                 If contador < etiq_por_fila Then
@@ -216,10 +220,12 @@ Partial Public Class frmDiseñoFolio
 
 
                 If columna_de_impres < etiq_por_fila Then
-                    If check_pvp_neg.Checked Then
-                        e.Graphics.DrawString("PVP: 00 €", fb, Brushes.Black, pos_fila_print, fuente_total)
-                    Else
-                        e.Graphics.DrawString("PVP: 00 €", f, Brushes.Black, pos_fila_print, fuente_total)
+                    If bt_on_pvp.Valor = True Then
+                        If check_pvp_neg.Checked Then
+                            e.Graphics.DrawString("PVP: 00 €", fb, Brushes.Black, pos_fila_print, fuente_total)
+                        Else
+                            e.Graphics.DrawString("PVP: 00 €", f, Brushes.Black, pos_fila_print, fuente_total)
+                        End If
                     End If
                     pos_fila_print = pos_fila_print + anchoEtiq + 10 + (pos_fila)
                     columna_de_impres = columna_de_impres + 1
@@ -263,10 +269,16 @@ Partial Public Class frmDiseñoFolio
                 fuente_total = fuente_total + 20 + desp_row_linea
             End If
 
+            ' A next row as tall as this one that would pass the bottom margin starts a new page.
+            If columna_de_impres < etiq_por_fila And fuente_total + (fuente_total - inicio_fila) > e.MarginBounds.Bottom Then
+                etiquetas_impresas = columna_de_impres
+                e.HasMorePages = True
+                Exit Sub
+            End If
+
         End While
 
-        ' Everything is drawn on a single page; rows that run past the bottom edge are not carried
-        ' to another page.
+        etiquetas_impresas = 0
         e.HasMorePages = False
 
 
