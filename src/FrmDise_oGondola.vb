@@ -138,19 +138,22 @@ Public Class frmDiseñoGondola
         Dim BDAccess As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source= " & Application.StartupPath & "\Datos.mdb"
         Dim ConexionAcceso As New OleDbConnection(BDAccess)
         ConexionAcceso.Open()
-        Dim BD As New ConexionBD(ConexionAcceso)
+        Try
+            Dim BD As New ConexionBD(ConexionAcceso)
 
-        'Nos traemos el registro del discos y procesador
-        Dim rRegistros As DataTableReader
-        rRegistros = BD.ConsultaBD_DataTableReader("Select * From Parametros")
+            'Nos traemos el registro del discos y procesador
+            Dim rRegistros As DataTableReader
+            rRegistros = BD.ConsultaBD_DataTableReader("Select * From Parametros")
 
-        ' Only the first row of Parametros is read. If the table is empty, disco and procesador
-        ' stay "".
-        If rRegistros.Read Then
-            disco = rRegistros.Item("DiscoDuro")
-            procesador = rRegistros.Item("Procesador")
-        End If
-        ConexionAcceso.Close()
+            ' Only the first row of Parametros is read. If the table is empty, disco and procesador
+            ' stay "".
+            If rRegistros.Read Then
+                disco = rRegistros.Item("DiscoDuro")
+                procesador = rRegistros.Item("Procesador")
+            End If
+        Finally
+            ConexionAcceso.Close()
+        End Try
     End Sub
     Private Sub CambiarIdioma()
         If idioma <> "Castellano" Then

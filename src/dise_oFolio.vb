@@ -197,15 +197,18 @@ Partial Public Class frmDiseñoFolio
         conexint = "Provider=Microsoft.ACE.OLEDB.12.0 ;Persist Security Info=False;Data Source=" & Application.StartupPath & "\informesLorritro.mdb"
         conectadoInt = New OleDb.OleDbConnection(conexint)
         conectadoInt.Open()
-        ConexionAux = New ConexionBD(conectadoInt)
-        Dim dtr As DataTableReader = ConexionAux.ConsultaBD_DataTableReader("SELECT * FROM PARAMETROS")
+        Try
+            ConexionAux = New ConexionBD(conectadoInt)
+            Dim dtr As DataTableReader = ConexionAux.ConsultaBD_DataTableReader("SELECT * FROM PARAMETROS")
 
-        ' Solo cogemos el primer registro.
-        If dtr.Read Then
-            disco = dtr.Item("DISCO_EMPRESA")
-            procesador = dtr.Item("PROCESADOR")
-        End If
-        conectadoInt.Close()
+            ' Solo cogemos el primer registro.
+            If dtr.Read Then
+                disco = dtr.Item("DISCO_EMPRESA")
+                procesador = dtr.Item("PROCESADOR")
+            End If
+        Finally
+            conectadoInt.Close()
+        End Try
     End Sub
 
     Public Function obtenerNombreBD() As String

@@ -1017,13 +1017,16 @@ Public Class frmDiseñoEtiqueta
         Dim conexion As String = Diccionario.Traducir(5247) & Application.StartupPath & Diccionario.Traducir(7489)
         Dim con As New OleDb.OleDbConnection(conexion)
         con.Open()
-        Dim BD As New ConexionBD(con)
-        Dim dr As DataTableReader = BD.ConsultaBD_DataTableReader(Diccionario.Traducir(7520))
-        If dr.Read() Then
-            disco = dr.Item(Diccionario.Traducir(7581)) 'Rutadisco
-            procesador = dr.Item(Diccionario.Traducir(7592)) 'ProcesoBD
-        End If
-        con.Close()
+        Try
+            Dim BD As New ConexionBD(con)
+            Dim dr As DataTableReader = BD.ConsultaBD_DataTableReader(Diccionario.Traducir(7520))
+            If dr.Read() Then
+                disco = dr.Item(Diccionario.Traducir(7581)) 'Rutadisco
+                procesador = dr.Item(Diccionario.Traducir(7592)) 'ProcesoBD
+            End If
+        Finally
+            con.Close()
+        End Try
     End Sub
 
     Private Sub PoneIdioma()
