@@ -25,3 +25,17 @@ Friend Module Dialogos
         Return c.Controls.OfType(Of Button).Concat(c.Controls.Cast(Of Control).SelectMany(Function(h) Botones(h)))
     End Function
 End Module
+
+' Closes a window with its close box while it is shown as the main window shows it (ShowDialog).
+Friend Module Cruz
+    Friend Sub CerrarConLaCruz(form As Form)
+        Dim reloj As New Timer With {.Interval = 50}
+        AddHandler reloj.Tick, Sub()
+                                   reloj.Stop()
+                                   form.Close()
+                               End Sub
+        reloj.Start()
+        form.ShowDialog()
+        reloj.Dispose()
+    End Sub
+End Module

@@ -1,3 +1,5 @@
+Imports System.Drawing.Printing
+
 ' The folio sheet design window (frmDiseñoFolio), built as frm_principal builds it.
 Public Class FolioTests
     ' A saved design 7: name on, 12 labels in 3 columns of 50x25 mm on A4, printer "PDF".
@@ -74,12 +76,14 @@ Public Class FolioTests
         form.txt_nombreetiqueta.Text = "Folio C"
         form.bt_on_pvp.cmdOff.PerformClick()
         form.cmd40.PerformClick()
+        form.txt_f.Text = ""
         form.cmdGuardarDiseño.PerformClick()
         Dim diseno As DataRow = Fila(conexion, "SELECT * FROM Tbl_Posiciones_Impresion_Etiqueta")
         Assert.Equal("Folio C", diseno("col_s_nombre"))
         Assert.Equal("0", diseno("col_s_visible_pvp"))
         Assert.Equal(4, diseno("col_n_numero_etiq_x_columna"))
         Assert.Equal(55, diseno("col_n_ancho_etiq_mm"))
+        Assert.Equal(0, diseno("col_n_posicion_nombre_f"))
         Assert.Equal("Folio C", Fila(conexion, "SELECT * FROM codigos_barras WHERE ID_CODIGO_BARRAS = 7")("NOMBRE_CODIGO_BARRAS"))
     End Sub
 
@@ -95,5 +99,87 @@ Public Class FolioTests
         Dim otra As frmDiseñoFolio = Abrir(conexion, 0)
         Assert.NotSame(siguiente, otra)
         otra.cmd_Salir.PerformClick()
+        ' So does its close box: the next call opens the design asked for.
+        Dim cerrada As frmDiseñoFolio = frmDiseñoFolio.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español", 0)
+        Cruz.CerrarConLaCruz(cerrada)
+        Dim ultima As frmDiseñoFolio = Abrir(conexion, 1)
+        Assert.NotSame(cerrada, ultima)
+        Assert.Equal("Folio A", ultima.txt_nombreetiqueta.Text)
+        ultima.cmd_Salir.PerformClick()
+    End Sub
+
+    ' A new design, named, with the name line on, a printer tile and the preset given, not saved.
+    Private Function SinGuardar(preset As Func(Of frmDiseñoFolio, Button)) As frmDiseñoFolio
+        Dim form As frmDiseñoFolio = Abrir(BaseDatos.Crear(), 0)
+        form.txt_nombreetiqueta.Text = "Muestra"
+        form.bt_on_nombre.cmdOn.PerformClick()
+        CType(form.panel_impresoras.Controls(0).Controls(0), ObjetoPanel).cmdBoton.PerformClick()
+        preset(form).PerformClick()
+        Return form
+    End Function
+
+    ' The sample sheet's page handler printed to a preview: the number of pages.
+    Private Shared Function Paginas(form As frmDiseñoFolio) As Integer
+        Dim documento As New PrintDocument With {.PrintController = New PreviewPrintController()}
+        Dim n As Integer = 0
+        AddHandler documento.PrintPage, Sub(s, e) n += 1
+        AddHandler documento.PrintPage, CType([Delegate].CreateDelegate(GetType(PrintPageEventHandler), form, Hoja), PrintPageEventHandler)
+        documento.Print()
+        Return n
+    End Function
+
+    Private Shared ReadOnly Property Hoja As Reflection.MethodInfo
+        Get
+            Return GetType(frmDiseñoFolio).GetMethod("document_PrintPage", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        End Get
+    End Property
+
+    ' The top of the sheet's first page drawn on white: the number of dark pixels.
+    Private Shared Function Tinta(form As frmDiseñoFolio) As Integer
+        Dim oscuros As Integer = 0
+        Using dibujo As New Bitmap(827, 300), g As Graphics = Graphics.FromImage(dibujo)
+            g.Clear(Color.White)
+            Hoja.Invoke(form, {Nothing, New PrintPageEventArgs(g, New Rectangle(100, 100, 627, 969), New Rectangle(0, 0, 827, 1169), New PageSettings())})
+            For x As Integer = 0 To dibujo.Width - 1
+                For y As Integer = 0 To dibujo.Height - 1
+                    If dibujo.GetPixel(x, y).GetBrightness() < 0.5 Then oscuros += 1
+                Next
+            Next
+        End Using
+        Return oscuros
+    End Function
+
+    <Fact>
+    Public Sub HojaDeMuestraSigueEnOtraPaginaLoQueNoCabe()
+        Dim form As frmDiseñoFolio = SinGuardar(Function(f) f.cmd27)
+        Assert.Equal("65", form.txt_etiqxfila.Text)
+        ' 65 labels three across need more than one page; a second print starts again from the first label.
+        Dim primera As Integer = Paginas(form)
+        Assert.True(primera > 1, primera & " página(s)")
+        Assert.Equal(primera, Paginas(form))
+        ' Ten labels two across fit on one.
+        form.cmd80.PerformClick()
+        Assert.Equal(1, Paginas(form))
+        form.cmd_Salir.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub SinEtiquetasPorFilaLaImpresionTermina()
+        Dim form As frmDiseñoFolio = SinGuardar(Function(f) f.cmd80)
+        Assert.Equal("2", form.txt_etixcol.Text)
+        form.txt_etixcol.Text = ""
+        Assert.True(Threading.Tasks.Task.Run(Function() Paginas(form)).Wait(20000))
+        form.cmd_Salir.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub SoloSeImprimenLasLineasEncendidas()
+        Dim form As frmDiseñoFolio = SinGuardar(Function(f) f.cmd80)
+        Assert.True(Tinta(form) > 0)
+        form.bt_on_nombre.cmdOff.PerformClick()
+        Assert.Equal(0, Tinta(form))
+        form.bt_on_talla.cmdOn.PerformClick()
+        Assert.True(Tinta(form) > 0)
+        form.cmd_Salir.PerformClick()
     End Sub
 End Class

@@ -47,11 +47,14 @@ Public Class GondolaTests
         form.cmd_Salir.PerformClick()
     End Sub
 
+    ' A stored design 7 with its list row: price and code on, name and code centred, printer "Otra".
+    Private Shared ReadOnly Fila7() As String = {
+        "INSERT INTO CODIGOS_ETIQUETAS (IDETIQUETA, NOMBREETIQUETA, NOMBRELARGO, NOMBRELARGONEGRITA, NOMBRELARGOCENTRADO, CortaLinea, PVP, PVPNEGRITA, PVPCENTRADO, CODIGOBARRAS, CODIGOALEMBALAJENEGRITA, CODIGOALEMBALAJECENTRADO, IMPRESORADOS, DistanciaEtiquetas, BUNDADORA) VALUES (7, 'Vieja', '0', '0', '1', '1', '1', '0', '0', '1', '0', '1', 'Otra', 0, 'NO')",
+        "INSERT INTO codigos_barras VALUES (7, 'Vieja', '2026-01-01', '2', NULL)"}
+
     <Fact>
     Public Sub AbreBloqueadaYModificaLaFila()
-        Dim conexion As Object = BaseDatos.Crear(
-            "INSERT INTO CODIGOS_ETIQUETAS (IDETIQUETA, NOMBREETIQUETA, NOMBRELARGO, NOMBRELARGONEGRITA, CortaLinea, PVP, PVPNEGRITA, CODIGOBARRAS, CODIGOALEMBALAJENEGRITA, IMPRESORADOS, DistanciaEtiquetas, BUNDADORA) VALUES (7, 'Vieja', '0', '0', '1', '1', '0', '1', '0', 'Otra', 0, 'NO')",
-            "INSERT INTO codigos_barras VALUES (7, 'Vieja', '2026-01-01', '2', NULL)")
+        Dim conexion As Object = BaseDatos.Crear(Fila7)
         Dim form As frmDiseñoGondola = Abrir(conexion, 7, False)
         Assert.Equal("Vieja", form.txt_nombreetiqueta.Text)
         Assert.True(form.bt_on_pvp.Valor)
@@ -71,5 +74,29 @@ Public Class GondolaTests
         Assert.Equal("Nueva", fila("NOMBREETIQUETA"))
         Assert.Equal("1", fila("NOMBRELARGO"))
         Assert.Equal("Nueva", Leer(conexion, "SELECT * FROM codigos_barras")("NOMBRE_CODIGO_BARRAS"))
+        ' The centring that the row holds is kept.
+        Assert.Equal("1", fila("NOMBRELARGOCENTRADO"))
+        Assert.Equal("1", fila("CODIGOALEMBALAJECENTRADO"))
+    End Sub
+
+    <Fact>
+    Public Sub CerradaConLaCruzOtraFilaAbreEsaFila()
+        Dim conexion As Object = BaseDatos.Crear(Fila7)
+        Dim primera As frmDiseñoGondola = frmDiseñoGondola.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español", 0, False)
+        Cruz.CerrarConLaCruz(primera)
+        Dim siguiente As frmDiseñoGondola = Abrir(conexion, 7, False)
+        Assert.NotSame(primera, siguiente)
+        Assert.Equal("Vieja", siguiente.txt_nombreetiqueta.Text)
+        siguiente.cmd_Salir.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub CorteEnviaCadaCodigoDeLaSecuencia()
+        Dim conexion As Object = BaseDatos.Crear()
+        Dim form As New frmDiseñoGondola(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español", 0)
+        Assert.Equal(New Byte() {27, 0, 0, 0, 0}, ImpresoraCruda.Enviado(Sub() form.CortarTicket("PDF", "27", "")))
+        Assert.Equal(New Byte() {27, 105, 48, 0, 0}, ImpresoraCruda.Enviado(Sub() form.CortarTicket("PDF", "27,105,48", "")))
+        Assert.Equal(New Byte() {29, 86, 65, 66, 3}, ImpresoraCruda.Enviado(Sub() form.CortarTicket("PDF", "29,86,65,66,3", "")))
+        form.Dispose()
     End Sub
 End Class
