@@ -91,14 +91,14 @@ Public Class frmDiseñoGondola
 #Region "Funciones de la Cabecera"
 
     ''' <summary>
-    ''' A single form per process. The arguments are used only on the first call; later calls just
-    ''' bring the existing form forward. cmd_Salir_Click clears it so the next call builds a fresh
-    ''' form.
+    ''' A single form on screen per process. The arguments build a new form; while it is on screen,
+    ''' later calls just bring it forward. Once it is closed (Salir, a save or its close box) the next
+    ''' call builds a fresh form.
     ''' </summary>
     Private Shared _instance As frmDiseñoGondola
     Public Shared ReadOnly Property Instance(ByVal conexion As OleDbConnection, ByVal disco As String, ByVal proc As String, ByVal tamaño As Redimensionar, ByVal idiomaTrad As String, ByVal codigolista As Integer, Optional _Gondola_40 As Boolean = False) As frmDiseñoGondola
         Get
-            If _instance Is Nothing Then
+            If _instance Is Nothing OrElse Not _instance.Visible Then
                 _instance = New frmDiseñoGondola(conexion, disco, proc, tamaño, idiomaTrad, codigolista, _Gondola_40)
             Else
                 _instance.Activate()
@@ -138,19 +138,22 @@ Public Class frmDiseñoGondola
         Dim BDAccess As String = "Provider=Microsoft.Jet.OLEDB.4.0;Data Source= " & Application.StartupPath & "\Datos.mdb"
         Dim ConexionAcceso As New OleDbConnection(BDAccess)
         ConexionAcceso.Open()
-        Dim BD As New ConexionBD(ConexionAcceso)
+        Try
+            Dim BD As New ConexionBD(ConexionAcceso)
 
-        'Nos traemos el registro del discos y procesador
-        Dim rRegistros As DataTableReader
-        rRegistros = BD.ConsultaBD_DataTableReader("Select * From Parametros")
+            'Nos traemos el registro del discos y procesador
+            Dim rRegistros As DataTableReader
+            rRegistros = BD.ConsultaBD_DataTableReader("Select * From Parametros")
 
-        ' Only the first row of Parametros is read. If the table is empty, disco and procesador
-        ' stay "".
-        If rRegistros.Read Then
-            disco = rRegistros.Item("DiscoDuro")
-            procesador = rRegistros.Item("Procesador")
-        End If
-        ConexionAcceso.Close()
+            ' Only the first row of Parametros is read. If the table is empty, disco and procesador
+            ' stay "".
+            If rRegistros.Read Then
+                disco = rRegistros.Item("DiscoDuro")
+                procesador = rRegistros.Item("Procesador")
+            End If
+        Finally
+            ConexionAcceso.Close()
+        End Try
     End Sub
     Private Sub CambiarIdioma()
         If idioma <> "Castellano" Then
@@ -317,6 +320,9 @@ Public Class frmDiseñoGondola
             Else
                 check_nombre_neg.Checked = False
             End If
+            ' The centring flags may be empty; only "1" checks them, so a modify writes them back.
+            check_nombre_cen.Checked = (recEtiquetas.Item("NOMBRELARGOCENTRADO").ToString = "1")
+            check_codigo_cen.Checked = (recEtiquetas.Item("CODIGOALEMBALAJECENTRADO").ToString = "1")
             '----corte
             encontrado = recEtiquetas.Item("CortaLinea")
             If encontrado = 1 Then
@@ -766,7 +772,8 @@ Public Class frmDiseñoGondola
                 check_nombre_negrita = "0"
             End If
 
-            check_nombre_centrado = "0"
+            check_nombre_centrado = IIf(check_nombre_cen.Checked, "1", "0")
+            codigoCentrado = IIf(check_codigo_cen.Checked, 1, 0)
             check_nombre_corto = "0"
             check_nombre_corto_neg = "0"
             check_nombre_corto_cen = "0"
@@ -934,9 +941,9 @@ Public Class frmDiseñoGondola
 #Region "Cortar Ticket"
 
     ''' <summary>
-    ''' Each comma-separated field is read with Val and sent as one character. A field that is not
-    ''' read stays empty, and Val of an empty string is 0, so it goes out as Chr(0). Five characters
-    ''' are always sent, whatever the length of secuencia.
+    ''' Each comma-separated field is read with Val and sent as one character. A field missing from
+    ''' secuencia stays empty, and Val of an empty string is 0, so it goes out as Chr(0). Five
+    ''' characters are always sent, whatever the length of secuencia.
     ''' </summary>
     Public Sub CortarTicket(ByVal impresora As String, ByVal secuencia As String, ByVal puerto As String)
 
@@ -948,19 +955,19 @@ Public Class frmDiseñoGondola
         codigo4 = ""
         codigo5 = ""
 
-        If UBound(Split(secuencia, ",")) > 0 Then
+        If UBound(Split(secuencia, ",")) >= 0 Then
             codigo1 = Split(secuencia, ",")(0)
         End If
 
-        If UBound(Split(secuencia, ",")) > 1 Then
+        If UBound(Split(secuencia, ",")) >= 1 Then
             codigo2 = Split(secuencia, ",")(1)
         End If
 
-        If UBound(Split(secuencia, ",")) > 2 Then
+        If UBound(Split(secuencia, ",")) >= 2 Then
             codigo3 = Split(secuencia, ",")(2)
         End If
 
-        If UBound(Split(secuencia, ",")) > 3 Then
+        If UBound(Split(secuencia, ",")) >= 3 Then
             codigo4 = Split(secuencia, ",")(3)
         End If
 

@@ -123,12 +123,12 @@ Partial Public Class frmDiseñoFolio
 
 
     ''' <summary>
-    ''' Only the first call uses these arguments to build the form; later calls ignore them and just
-    ''' activate the existing instance, until Salir or a save clears Instancia.
+    ''' The arguments build a new form; while it is on screen, later calls ignore them and just
+    ''' activate it. Once it is closed (Salir, a save or its close box) the next call builds a new one.
     ''' </summary>
     Public Shared ReadOnly Property Instance(ByVal conexion As OleDb.OleDbConnection, ByVal disco As String, ByVal proc As String, ByVal tamaño As Redimensionar, ByVal idiomaTrad As String, ByVal codigolista As Int32) As frmDiseñoFolio
         Get
-            If Instancia Is Nothing Then
+            If Instancia Is Nothing OrElse Not Instancia.Visible Then
                 Instancia = New frmDiseñoFolio(conexion, disco, proc, tamaño, idiomaTrad, codigolista)
             Else
                 Instancia.Activate()
@@ -197,15 +197,18 @@ Partial Public Class frmDiseñoFolio
         conexint = "Provider=Microsoft.ACE.OLEDB.12.0 ;Persist Security Info=False;Data Source=" & Application.StartupPath & "\informesLorritro.mdb"
         conectadoInt = New OleDb.OleDbConnection(conexint)
         conectadoInt.Open()
-        ConexionAux = New ConexionBD(conectadoInt)
-        Dim dtr As DataTableReader = ConexionAux.ConsultaBD_DataTableReader("SELECT * FROM PARAMETROS")
+        Try
+            ConexionAux = New ConexionBD(conectadoInt)
+            Dim dtr As DataTableReader = ConexionAux.ConsultaBD_DataTableReader("SELECT * FROM PARAMETROS")
 
-        ' Solo cogemos el primer registro.
-        If dtr.Read Then
-            disco = dtr.Item("DISCO_EMPRESA")
-            procesador = dtr.Item("PROCESADOR")
-        End If
-        conectadoInt.Close()
+            ' Solo cogemos el primer registro.
+            If dtr.Read Then
+                disco = dtr.Item("DISCO_EMPRESA")
+                procesador = dtr.Item("PROCESADOR")
+            End If
+        Finally
+            conectadoInt.Close()
+        End Try
     End Sub
 
     Public Function obtenerNombreBD() As String

@@ -85,7 +85,7 @@ Public Class frmDiseñoEtiqueta
 
     Public Shared ReadOnly Property Instance(ByVal conexion As OleDb.OleDbConnection, ByVal disco As String, ByVal proc As String, ByVal tamaño As Redimensionar, ByVal idiomaTrad As String, ByVal codigolista As Integer) As frmDiseñoEtiqueta
         Get
-            If _Instance Is Nothing Then
+            If _Instance Is Nothing OrElse Not _Instance.Visible Then 'cerrada (salir, guardar o la cruz): otra nueva
                 _Instance = New frmDiseñoEtiqueta(conexion, disco, proc, tamaño, idiomaTrad, codigolista)
             Else
                 _Instance.Activate()
@@ -720,6 +720,7 @@ Public Class frmDiseñoEtiqueta
             objcmdbuilAlbaran.Dispose()
             DA.Dispose()
             _BD.GrabacionBD(Diccionario.Traducir(20393))
+            lb_codigoetiqueta.Text = ul 'la plantilla nueva se modifica por su codigo
             cmdGuardarDiseño.Visible = False
         ElseIf modoEditar = Diccionario.Traducir(19378) Then 'modificar
             If bt_on_nombre.Valor = CBool(Diccionario.Traducir(5360)) Then
@@ -876,10 +877,10 @@ Public Class frmDiseñoEtiqueta
         a4 = ""
         a5 = ""
 
-        If UBound(Split(secuencia, Diccionario.Traducir(5522))) > 0 Then a1 = Split(secuencia, Diccionario.Traducir(5522))(0)
-        If UBound(Split(secuencia, Diccionario.Traducir(5522))) > 1 Then a2 = Split(secuencia, Diccionario.Traducir(5522))(1)
-        If UBound(Split(secuencia, Diccionario.Traducir(5522))) > 2 Then a3 = Split(secuencia, Diccionario.Traducir(5522))(2)
-        If UBound(Split(secuencia, Diccionario.Traducir(5522))) > 3 Then a4 = Split(secuencia, Diccionario.Traducir(5522))(3)
+        If UBound(Split(secuencia, Diccionario.Traducir(5522))) >= 0 Then a1 = Split(secuencia, Diccionario.Traducir(5522))(0)
+        If UBound(Split(secuencia, Diccionario.Traducir(5522))) >= 1 Then a2 = Split(secuencia, Diccionario.Traducir(5522))(1)
+        If UBound(Split(secuencia, Diccionario.Traducir(5522))) >= 2 Then a3 = Split(secuencia, Diccionario.Traducir(5522))(2)
+        If UBound(Split(secuencia, Diccionario.Traducir(5522))) >= 3 Then a4 = Split(secuencia, Diccionario.Traducir(5522))(3)
         If UBound(Split(secuencia, Diccionario.Traducir(5522))) >= 4 Then a5 = Split(secuencia, Diccionario.Traducir(5522))(4)
         RawPrinterHelper.SendStringToPrinter(impresora, Chr(Val(a1)) & Chr(Val(a2)) & Chr(Val(a3)) & Chr(Val(a4)) & Chr(Val(a5)))
     End Sub
@@ -1016,13 +1017,16 @@ Public Class frmDiseñoEtiqueta
         Dim conexion As String = Diccionario.Traducir(5247) & Application.StartupPath & Diccionario.Traducir(7489)
         Dim con As New OleDb.OleDbConnection(conexion)
         con.Open()
-        Dim BD As New ConexionBD(con)
-        Dim dr As DataTableReader = BD.ConsultaBD_DataTableReader(Diccionario.Traducir(7520))
-        If dr.Read() Then
-            disco = dr.Item(Diccionario.Traducir(7581)) 'Rutadisco
-            procesador = dr.Item(Diccionario.Traducir(7592)) 'ProcesoBD
-        End If
-        con.Close()
+        Try
+            Dim BD As New ConexionBD(con)
+            Dim dr As DataTableReader = BD.ConsultaBD_DataTableReader(Diccionario.Traducir(7520))
+            If dr.Read() Then
+                disco = dr.Item(Diccionario.Traducir(7581)) 'Rutadisco
+                procesador = dr.Item(Diccionario.Traducir(7592)) 'ProcesoBD
+            End If
+        Finally
+            con.Close()
+        End Try
     End Sub
 
     Private Sub PoneIdioma()
