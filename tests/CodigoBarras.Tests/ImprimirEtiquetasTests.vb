@@ -173,14 +173,7 @@ Public Class ImprimirEtiquetasTests
     Public Sub EncolaConCantidadYBorraLaFila()
         Dim form = Abrir("INSERT INTO products VALUES (1, 'Gorra', '8400099', 4.5, 'a', 'a', '1'), (2, 'Bolso', '8400077', 20, 'a', 'a', '1')")
         Try
-            Dim grid = form.grid_productos
-            For Each fila In {Tuple.Create(1, "2"), Tuple.Create(0, "3")}
-                form.bt_buscarcodigo.PerformClick()
-                grid.CurrentCell = grid.Rows(fila.Item1).Cells(1)
-                Lanzar(grid, "OnCellClick", New DataGridViewCellEventArgs(1, fila.Item1))
-                form.txt_cantidadetiquetas.Text = fila.Item2
-                form.bt_confirmarcantidad.PerformClick()
-            Next
+            Encolar(form, Tuple.Create(1, "2"), Tuple.Create(0, "3"))
             Assert.Equal({"Gorra", "Bolso"}, form.grid_seleccion.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(1).Value).ToArray())
             Assert.Equal({"Gorra", "Gorra", "Bolso", "Bolso", "Bolso"}, form.grid_seleccion_2.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(1).Value).ToArray())
 
