@@ -21,6 +21,12 @@ Public Class VentanasAyudaTests
         Environment.CurrentDirectory = carpeta
     End Sub
 
+    ' The help tree, built as the help menu builds it, on a temporary shop database.
+    Private Shared Function AbrirArbol() As frmArbol
+        Dim conexion As Object = BaseDatos.Crear()
+        Return frmArbol.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+    End Function
+
     <Fact>
     Public Sub ManualDeUsuarioAbreElArbolDeTemas()
         CarpetaConDatosDeAyuda()
@@ -38,8 +44,7 @@ Public Class VentanasAyudaTests
     <Fact>
     Public Sub ElegirUnTemaMuestraSuRespuestaYSuLectura()
         CarpetaConDatosDeAyuda()
-        Dim conexion As Object = BaseDatos.Crear()
-        Dim arbol As Form = frmArbol.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        Dim arbol As Form = AbrirArbol()
         arbol.Show()
         Dim temas As TreeView = Control(Of TreeView)(arbol, "trvEnlaces")
         temas.SelectedNode = temas.Nodes(0).Nodes(0)
@@ -59,8 +64,7 @@ Public Class VentanasAyudaTests
     <Fact>
     Public Sub ElTecladoEscribeUnEspacioYBorra()
         CarpetaConDatosDeAyuda()
-        Dim conexion As Object = BaseDatos.Crear()
-        Dim arbol As Form = frmArbol.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        Dim arbol As Form = AbrirArbol()
         arbol.Show()
         Control(Of Button)(arbol, "btnMostrarTeclado").PerformClick()
         Dim caja As TextBox = Control(Of TextBox)(arbol, "txtBuscar")
@@ -85,8 +89,7 @@ Public Class VentanasAyudaTests
     <Fact>
     Public Sub ElArbolCierraSusConexionesAlLeerTemas()
         CarpetaConDatosDeAyuda()
-        Dim conexion As Object = BaseDatos.Crear()
-        Dim arbol As Form = frmArbol.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        Dim arbol As Form = AbrirArbol()
         arbol.Show()
         Dim temas As TreeView = Control(Of TreeView)(arbol, "trvEnlaces")
         temas.SelectedNode = temas.Nodes(0).Nodes(0)
@@ -101,8 +104,7 @@ Public Class VentanasAyudaTests
     ' The search drops the listed prepositions as well as the short words.
     <Fact>
     Public Sub LaBusquedaQuitaLasPreposiciones()
-        Dim conexion As Object = BaseDatos.Crear()
-        Dim arbol As frmArbol = frmArbol.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        Dim arbol As frmArbol = AbrirArbol()
         Dim palabras As String = arbol.QuitarArticulosYDeterminantes("etiquetas para los productos desde el almacén")
         arbol.Dispose()
         Assert.Equal("etiquetas productos almacén", palabras)
@@ -112,8 +114,7 @@ Public Class VentanasAyudaTests
     <Fact>
     Public Sub FiltrarQuitaTodasLasHojasQueNoCumplen()
         CarpetaConDatosDeAyuda()
-        Dim conexion As Object = BaseDatos.Crear()
-        Dim arbol As Form = frmArbol.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        Dim arbol As Form = AbrirArbol()
         arbol.Show()
         GetType(frmArbol).GetMethod("FiltrarCategorias", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(arbol, {"etiquetas"})
         Dim raiz As TreeNode = Control(Of TreeView)(arbol, "trvEnlaces").Nodes.Cast(Of TreeNode)().Single()
@@ -125,8 +126,7 @@ Public Class VentanasAyudaTests
     ' Each fruit code gives its own barcode: "L" lemon, "P" poro poro and "PA" papaya.
     <Fact>
     Public Sub CadaCodigoDeFrutaDaSuCodigoDeBarras()
-        Dim conexion As Object = BaseDatos.Crear()
-        Dim arbol As frmArbol = frmArbol.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        Dim arbol As frmArbol = AbrirArbol()
         Dim dato As Reflection.FieldInfo = GetType(frmArbol).GetField("cDato", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         Dim codigos As New List(Of String)
         For Each fruta As String In {"l", "p", "pa"}
@@ -140,8 +140,7 @@ Public Class VentanasAyudaTests
     ' A study keeps its category whether written with or without accent, in singular or plural.
     <Fact>
     Public Sub CadaEstudioTieneSuCategoriaConOSinAcento()
-        Dim conexion As Object = BaseDatos.Crear()
-        Dim arbol As frmArbol = frmArbol.Instance(conexion, "HD", "PRO", New Redimensionar(conexion, "HD", "PRO"), "Español")
+        Dim arbol As frmArbol = AbrirArbol()
         Dim dato As Reflection.FieldInfo = GetType(frmArbol).GetField("diagnostico", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         Dim categoria = Function(estudio As String)
                             dato.SetValue(arbol, estudio)
