@@ -45,7 +45,7 @@ Public Class Colorear
     ''' Set by ColorearFormulario before any recursion. ColorearCOntroles reads it, so it must not
     ''' run first.
     ''' </summary>
-    Dim formularoEnColor As List(Of String)
+    Dim controlesDesactivados As List(Of String)
 
     ''' <summary>
     ''' The connection is shared, and this class never opens or closes it.
@@ -557,7 +557,7 @@ Public Class Colorear
         ' The list of controls to disable must be loaded before the walk, since buttons and date
         ' pickers at every level are checked against it. ColorFormPadre then loads the scheme for
         ' the current index.
-        formularoEnColor = Me.ColoresFormularioNULO(Nombre_Formulario)
+        controlesDesactivados = Me.ColoresFormularioNULO(Nombre_Formulario)
 
         ColorFormPadre(Me.ObtenerIndicecol)
 
@@ -625,7 +625,7 @@ Public Class Colorear
                                     ' for unlisted buttons. Date pickers below are only ever
                                     ' disabled.
                                     control.Enabled = True
-                                    If formularoEnColor.Contains(control.Name) Then
+                                    If controlesDesactivados.Contains(control.Name) Then
                                         control.Enabled = False
                                     End If
                                 End If
@@ -635,7 +635,7 @@ Public Class Colorear
                 End If
 
                 If TypeOf (control) Is DateTimePicker Then
-                    If formularoEnColor.Contains(control.Name) Then
+                    If controlesDesactivados.Contains(control.Name) Then
                         control.Enabled = False
                     End If
                 End If
@@ -796,7 +796,7 @@ Public Class Colorear
                                         End If
                                     End If
                                     control.Enabled = True
-                                    If formularoEnColor.Contains(control.Name) Then
+                                    If controlesDesactivados.Contains(control.Name) Then
                                         control.Enabled = False
                                     End If
                                 End If
@@ -806,7 +806,7 @@ Public Class Colorear
                 End If
 
                 If TypeOf (control) Is DateTimePicker Then
-                    If formularoEnColor.Contains(control.Name) Then
+                    If controlesDesactivados.Contains(control.Name) Then
                         control.Enabled = False
                     End If
                 End If
