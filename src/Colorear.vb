@@ -42,7 +42,7 @@ Public Class Colorear
     Dim ContadorBusquedas_Spool As Long
 
     ''' <summary>
-    ''' Set by ColorearFormulario before any recursion. ColorearCOntroles reads it, so it must not
+    ''' Set by ColorearFormulario before any recursion. ColorearControles reads it, so it must not
     ''' run first.
     ''' </summary>
     Dim controlesDesactivados As List(Of String)
@@ -578,7 +578,7 @@ Public Class Colorear
                 If CBool(control.HasChildren) Then
                     ' Direct children of the form start at level 2, so their panels take
                     ' Var_ColorHijo rather than Var_ColorPadre.
-                    ColorearCOntroles(control, 2)
+                    ColorearControles(control, 2)
                 End If
             End If
             If Not control.Tag.ToString.Contains("NOCOLOREO") Then
@@ -729,7 +729,7 @@ Public Class Colorear
 
     End Sub
 
-    Private Sub ColorearCOntroles(ByRef padre As Control, ByVal nivel As Integer)
+    Private Sub ColorearControles(ByRef padre As Control, ByVal nivel As Integer)
         Dim control As Control
         Dim datosColor(3) As String
         Dim datosColor_bordeBoton(3) As String
@@ -756,7 +756,7 @@ Public Class Colorear
                 If control.HasChildren Then
                     ' Each nesting level moves one step down the Padre, Hijo, Nieto and BisNieto
                     ' colours.
-                    ColorearCOntroles(control, nivel + 1)
+                    ColorearControles(control, nivel + 1)
                 End If
             End If
             If Not control.Tag.ToString.Contains("NOCOLOREO") Then
