@@ -407,7 +407,7 @@ Public Class Colorear
 
             Dim da As New OleDb.OleDbDataAdapter(sql, Me.Conexion)
             Dim dt As New DataTable()
-            Dim filas As Integer = da.Fill(dt)
+            da.Fill(dt)
             dbR = dt.CreateDataReader
             ' A stored indicecol for this disco and proc overrides the data-source default. Any
             ' failure, including a NULL value, leaves the default in place.
@@ -441,7 +441,7 @@ Public Class Colorear
 
             Dim da As New OleDb.OleDbDataAdapter(sql, Me.Conexion)
             Dim dt As New DataTable()
-            Dim filas As Integer = da.Fill(dt)
+            da.Fill(dt)
             dbR = dt.CreateDataReader
             ' When no row has this codigo, the fields keep whatever an earlier call loaded, or
             ' stay unset on the first call.
@@ -575,7 +575,7 @@ Public Class Colorear
             ' Children of these three menus are not recursed into, although the menu control
             ' itself is still coloured below.
             If Not control.Name = "mnuxProcesos" And Not control.Name = "MenuPrincipal" And Not control.Name = "Menu_Secundario" Then
-                If CBool(control.HasChildren) Then
+                If control.HasChildren Then
                     ' Direct children of the form start at level 2, so their panels take
                     ' Var_ColorHijo rather than Var_ColorPadre.
                     ColorearControles(control, 2)
@@ -883,7 +883,7 @@ Public Class Colorear
 
             Dim da As New OleDb.OleDbDataAdapter(sql, Me.Conexion)
             Dim dt As New DataTable()
-            Dim filas As Integer = da.Fill(dt)
+            da.Fill(dt)
             dbR = dt.CreateDataReader
             If dbR.Read Then
                 ' On an empty colores table max(codigo) is NULL, so CInt throws and the catch
@@ -908,7 +908,7 @@ Public Class Colorear
             ' needs Conexion already open. If it is closed, the exception is swallowed and nothing
             ' is stored.
             cm = New OleDb.OleDbCommand(sql, Me.Conexion)
-            Dim FIlasAfectadas As Integer = cm.ExecuteNonQuery
+            cm.ExecuteNonQuery
 
         Catch ex As Exception
 
@@ -923,8 +923,7 @@ Public Class Colorear
         ' Controls with these names are never recorded.
         If control.Name = "LabelTitulo" Or control.Name = "LabelTItuloCerrar" Or control.Name = "lblSeleccionado" Or control.Name = "lblNumeroRegPosicionado" Or control.Name = "txtNumRegistros" Then Exit Sub
         If TypeOf control Is DataGridView Then
-            Dim Grid As New DataGridView
-            Grid = control
+            Dim Grid As DataGridView = control
             ' Grids contribute their column header texts instead of their Text.
             For Each columna As DataGridViewColumn In Grid.Columns
                 If columna.HeaderText.Length > 0 Then AddNombreFormularioAcumulador(columna.HeaderText)
@@ -1000,7 +999,7 @@ Public Class Colorear
         If dB.Read Then
             AdjudicarIndice = False
         Else
-            Dim Ret As Integer = Conex.GrabacionBD("Insert into usu_conectados (proceso) values ('" & Me.formularioLlamador & "')")
+            Conex.GrabacionBD("Insert into usu_conectados (proceso) values ('" & Me.formularioLlamador & "')")
         End If
 
         dB.Close()
