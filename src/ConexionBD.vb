@@ -129,7 +129,7 @@ Public Class ConexionBD
         Try
             Dim dataAdapter As New OleDbDataAdapter(consulta, _conexion)
             Dim dataTable As New DataTable
-            Dim num As Integer = dataAdapter.Fill(dataTable)
+            dataAdapter.Fill(dataTable)
             Result = dataTable.CreateDataReader
         Catch ex As OleDbException
             If esGrupoTrabajo Then
@@ -151,7 +151,7 @@ Public Class ConexionBD
         Try
             Dim dataAdapter As New OleDbDataAdapter(consulta, _conexion)
             Result = New DataTable
-            Dim num As Integer = dataAdapter.Fill(Result)
+            dataAdapter.Fill(Result)
         Catch ex As OleDbException
             Throw
         Catch ex As Exception
@@ -261,28 +261,23 @@ Public Class ConexionBD
             If tienda.Length > 0 Then valores_general = valores_general & ", [Tienda] ='" & tienda & "'"
 
             If condicion = "" Then
-                Dim senTabla As String
-                senTabla = Tabla
-                consulta = "UPDATE " & senTabla & " SET " & valores_general
+                consulta = "UPDATE " & Tabla & " SET " & valores_general
             Else
-                Dim senTabla As String
-                senTabla = Tabla
-                consulta = "UPDATE " & senTabla & " SET " & valores_general
+                consulta = "UPDATE " & Tabla & " SET " & valores_general
 
                 If LCase(condicion).Contains("[select ") Then
                     Dim separadores(0) As String
                     separadores(0) = "[select "
                     'condicion =  "nombre_tabla = "+[select codigo_Barras from tabla_x where id ='3']"
 
-                    Dim TD As String = condicion
-                    Dim ContenidoTDBD = TD.Split(separadores, System.StringSplitOptions.None)
+                    Dim partesCondicion = condicion.Split(separadores, System.StringSplitOptions.None)
                     Dim dameCadena As String = ""
 
-                    For x As Integer = 0 To ContenidoTDBD.Count - 1
+                    For x As Integer = 0 To partesCondicion.Count - 1
                         If x = 0 Then
-                            dameCadena = dameCadena & ContenidoTDBD(x).ToString()
+                            dameCadena = dameCadena & partesCondicion(x).ToString()
                         Else
-                            dameCadena = dameCadena & separadores(0) & ContenidoTDBD(x).ToString()
+                            dameCadena = dameCadena & separadores(0) & partesCondicion(x).ToString()
                         End If
 
                     Next
@@ -296,7 +291,7 @@ Public Class ConexionBD
             GenerarIncidencia(Tabla, condicion, valores_general, DetalleModificacion,
                                 CodIncidencia, codEmpleado_autor, textolibreincidencia)
         End If
-        Dim resultado As Integer = GrabacionBD(consulta)
+        GrabacionBD(consulta)
         If Migracion Then
             Moldeo_consulta(consulta, tienda)
         End If
@@ -311,7 +306,7 @@ Public Class ConexionBD
         Else
             consulta = "DELETE FROM " & Tabla & " WHERE " & condicion
         End If
-        Dim resultado As Integer = GrabacionBD(consulta)
+        GrabacionBD(consulta)
         If Migracion Then
             Moldeo_consulta(consulta, tienda)
         End If
@@ -322,9 +317,9 @@ Public Class ConexionBD
         Dim Ds As New DataSet
 
         Dim Da As New OleDbDataAdapter("SELECT * FROM " & Tabla, _conexion)
-        Dim indice, nregs As Integer
+        Dim indice As Integer
         Ds.Reset()
-        nregs = Da.Fill(Ds, "Tabla")
+        Da.Fill(Ds, "Tabla")
 
         For indice = 0 To UBound(columnas) - 1
             If columnas(indice) <> "" Then
@@ -377,9 +372,9 @@ Public Class ConexionBD
         Dim Ds As New DataSet
 
         Dim Da As New OleDbDataAdapter("SELECT * FROM " & Tabla, _conexion)
-        Dim indice, nregs As Integer
+        Dim indice As Integer
         Ds.Reset()
-        nregs = Da.Fill(Ds, "Tabla")
+        Da.Fill(Ds, "Tabla")
 
 
         For indice = 0 To UBound(columnas) - 1
