@@ -22,14 +22,14 @@ Public Class ConexionBD
     '*************************************
 
     Public Shared Function AbrirConexion() As ConexionBD
-        Dim error_ As Boolean = False
+        Dim sinCarpetaBBDD As Boolean = False
         Dim tipoPrograma As String = ""
         Dim cadenaconexion, Resultado As String
         Resultado = InputBox("Inserte el Proyecto que desea abrir: ", "Abra su BMC", "")
         Select Case Trim(Resultado)
             Case "camiseria_peldafen"
                 tipoPrograma = "camiseria"
-                error_ = True
+                sinCarpetaBBDD = True
             Case "velnoren_peldafen"
                 tipoPrograma = "velnoren"
             Case "raldenor_peldafen"
@@ -63,7 +63,7 @@ Public Class ConexionBD
         End Select
         If tipoPrograma.Length > 0 Then
             cadenaconexion = "provider=microsoft.jet.oledb.4.0;data source=\BBDD\" & tipoPrograma & ".mdb"
-            If error_ Then
+            If sinCarpetaBBDD Then
                 cadenaconexion = "provider=microsoft.jet.oledb.4.0;data source=" & tipoPrograma & ".mdb"
             End If
             Dim conn As New OleDbConnection(cadenaconexion)
@@ -614,14 +614,14 @@ Public Class ConexionBD
 
 
     Private Function Obtener_Datos_Guardar_2_3(cadenaValores As String, cadenaBuscada As String) As String
-        Dim ArrayValores() As String, triga As Integer
+        Dim ArrayValores() As String, posicion As Integer
         Dim Sw_Esta As Boolean = False, subCadena As String = ""
         ArrayValores = Split(cadenaValores, ",")
-        triga = 0
+        posicion = 0
         If UBound(ArrayValores) > 0 Then
-            While triga <= UBound(ArrayValores) And Sw_Esta = False
-                If Trim(UCase(Split(ArrayValores(triga), "=")(0))) = UCase(cadenaBuscada) Then
-                    subCadena = UCase(Split(ArrayValores(triga), "=")(1))
+            While posicion <= UBound(ArrayValores) And Sw_Esta = False
+                If Trim(UCase(Split(ArrayValores(posicion), "=")(0))) = UCase(cadenaBuscada) Then
+                    subCadena = UCase(Split(ArrayValores(posicion), "=")(1))
                     subCadena = Trim(subCadena)
                     If Left(subCadena, 1) = "'" Then
                         subCadena = Mid(subCadena, 2)
@@ -631,12 +631,12 @@ Public Class ConexionBD
                     End If
                     Sw_Esta = True
                 Else
-                    triga = triga + 1
+                    posicion = posicion + 1
                 End If
             End While
         Else
-            If Trim(UCase(Split(ArrayValores(triga), "=")(0))) = UCase(cadenaBuscada) Then
-                subCadena = UCase(Split(ArrayValores(triga), "=")(1))
+            If Trim(UCase(Split(ArrayValores(posicion), "=")(0))) = UCase(cadenaBuscada) Then
+                subCadena = UCase(Split(ArrayValores(posicion), "=")(1))
                 subCadena = Trim(subCadena)
                 If Left(subCadena, 1) = "'" Then
                     subCadena = Mid(subCadena, 2)
