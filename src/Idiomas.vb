@@ -53,9 +53,8 @@ Public Class Idiomas
             c.Name = "txtFuncion9" Or
             c.Name = "TextTotal" Then
         ElseIf TypeOf c Is DataGridView Then
-            Dim dt As New DataGridView
-            dt = CType(c, DataGridView)
-            For Each ct As DataGridViewColumn In dt.Columns
+            Dim grid As DataGridView = CType(c, DataGridView)
+            For Each ct As DataGridViewColumn In grid.Columns
                 If ct.HeaderText.Length > 0 Then
                     ct.HeaderText = BuscarIdioma(ct.HeaderText)
                 End If
