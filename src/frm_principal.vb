@@ -194,8 +194,7 @@ Public Class frm_principal
         Dim id_codigo As Integer
         Dim nombre As String
         Dim fecha As Date
-        Dim axac As Integer
-        Dim tipo_etiqueta_HIJO As String
+        Dim fila As Integer
         Dim tip_etiqueta As String = "SELECT ID_CODIGO_BARRAS,NOMBRE_CODIGO_BARRAS,FECHA_CREACION_ETIQUETA,tipo_etiqueta_HIJO,tamano_etiqueta FROM codigos_barras"
         Dim REGISTRO As DataTableReader
         REGISTRO = ConBD.ConsultaBD_DataTableReader(tip_etiqueta)
@@ -207,10 +206,10 @@ Public Class frm_principal
             ' creation date.
             fecha = CDate(REGISTRO.Item("FECHA_CREACION_ETIQUETA"))
             ' The round trip through "yyyy-MM-dd" drops the time part of the stored date.
-            fecha = CDate(Format(CStr(fecha.ToString("yyyy-MM-dd")), "yyyy-MM-dd"))
+            fecha = CDate(Format(fecha.ToString("yyyy-MM-dd"), "yyyy-MM-dd"))
             ' AllowUserToAddRows is False, so RowCount holds only real rows and the count taken
-            ' before Rows.Add is the index the new row gets, the same value as num_fila.
-            axac = CInt(grid_etiquetas.RowCount)
+            ' before Rows.Add is the index the new row gets.
+            fila = grid_etiquetas.RowCount
 
             Dim tipo_etiqueta As String = CStr(IIf(IsDBNull(REGISTRO.Item("tipo_etiqueta_HIJO")) = True, "", REGISTRO.Item("tipo_etiqueta_HIJO")))
 
@@ -226,11 +225,11 @@ Public Class frm_principal
             End If
 
 
-            Dim num_fila As Integer = Me.grid_etiquetas.Rows.Add()
-            Me.grid_etiquetas.Rows.Item(axac).Cells(0).Value = id_codigo
-            Me.grid_etiquetas.Rows.Item(axac).Cells(1).Value = nombre
-            Me.grid_etiquetas.Rows.Item(axac).Cells(2).Value = descripcion_capa
-            Me.grid_etiquetas.Rows.Item(axac).Cells(3).Value = fecha.ToString("yyyy-MM-dd")
+            Me.grid_etiquetas.Rows.Add()
+            Me.grid_etiquetas.Rows.Item(fila).Cells(0).Value = id_codigo
+            Me.grid_etiquetas.Rows.Item(fila).Cells(1).Value = nombre
+            Me.grid_etiquetas.Rows.Item(fila).Cells(2).Value = descripcion_capa
+            Me.grid_etiquetas.Rows.Item(fila).Cells(3).Value = fecha.ToString("yyyy-MM-dd")
         End While
         REGISTRO.Close()
 
@@ -305,7 +304,7 @@ Public Class frm_principal
         Me.frOpcion.Top = bt_diseno.Top
         ' The panel sits 10 px right of the shrunk button, e.g. left 49 plus width 182 plus 10
         ' gives 241.
-        Me.frOpcion.Left = CInt(nombrebotonactivo.Left + nombrebotonactivo.Width + 10)
+        Me.frOpcion.Left = nombrebotonactivo.Left + nombrebotonactivo.Width + 10
         Me.frOpcion.Visible = True
     End Sub
 
@@ -362,7 +361,7 @@ Public Class frm_principal
                     Case MsgBoxResult.Yes
                         ' The id is an Integer parsed from hidden column 0, so the filter text
                         ' holds only digits.
-                        Me.ConBD.Delete_BD_Local("codigos_barras", "", False, "id_codigo_barras=" & CStr(Me.codigolista))
+                        Me.ConBD.Delete_BD_Local("codigos_barras", "", False, "id_codigo_barras=" & Me.codigolista)
                         Me.pantallainicial()
                     Case Else
                 End Select
