@@ -42,10 +42,10 @@ Public Class Colorear
     Dim ContadorBusquedas_Spool As Long
 
     ''' <summary>
-    ''' Set by ColorearFormulario before any recursion. ColorearCOntroles reads it, so it must not
+    ''' Set by ColorearFormulario before any recursion. ColorearControles reads it, so it must not
     ''' run first.
     ''' </summary>
-    Dim formularoEnColor As List(Of String)
+    Dim controlesDesactivados As List(Of String)
 
     ''' <summary>
     ''' The connection is shared, and this class never opens or closes it.
@@ -407,7 +407,7 @@ Public Class Colorear
 
             Dim da As New OleDb.OleDbDataAdapter(sql, Me.Conexion)
             Dim dt As New DataTable()
-            Dim filas As Integer = da.Fill(dt)
+            da.Fill(dt)
             dbR = dt.CreateDataReader
             ' A stored indicecol for this disco and proc overrides the data-source default. Any
             ' failure, including a NULL value, leaves the default in place.
@@ -441,7 +441,7 @@ Public Class Colorear
 
             Dim da As New OleDb.OleDbDataAdapter(sql, Me.Conexion)
             Dim dt As New DataTable()
-            Dim filas As Integer = da.Fill(dt)
+            da.Fill(dt)
             dbR = dt.CreateDataReader
             ' When no row has this codigo, the fields keep whatever an earlier call loaded, or
             ' stay unset on the first call.
@@ -557,7 +557,7 @@ Public Class Colorear
         ' The list of controls to disable must be loaded before the walk, since buttons and date
         ' pickers at every level are checked against it. ColorFormPadre then loads the scheme for
         ' the current index.
-        formularoEnColor = Me.ColoresFormularioNULO(Nombre_Formulario)
+        controlesDesactivados = Me.ColoresFormularioNULO(Nombre_Formulario)
 
         ColorFormPadre(Me.ObtenerIndicecol)
 
@@ -575,10 +575,10 @@ Public Class Colorear
             ' Children of these three menus are not recursed into, although the menu control
             ' itself is still coloured below.
             If Not control.Name = "mnuxProcesos" And Not control.Name = "MenuPrincipal" And Not control.Name = "Menu_Secundario" Then
-                If CBool(control.HasChildren) Then
+                If control.HasChildren Then
                     ' Direct children of the form start at level 2, so their panels take
                     ' Var_ColorHijo rather than Var_ColorPadre.
-                    ColorearCOntroles(control, 2)
+                    ColorearControles(control, 2)
                 End If
             End If
             If Not control.Tag.ToString.Contains("NOCOLOREO") Then
@@ -625,7 +625,7 @@ Public Class Colorear
                                     ' for unlisted buttons. Date pickers below are only ever
                                     ' disabled.
                                     control.Enabled = True
-                                    If formularoEnColor.Contains(control.Name) Then
+                                    If controlesDesactivados.Contains(control.Name) Then
                                         control.Enabled = False
                                     End If
                                 End If
@@ -635,7 +635,7 @@ Public Class Colorear
                 End If
 
                 If TypeOf (control) Is DateTimePicker Then
-                    If formularoEnColor.Contains(control.Name) Then
+                    If controlesDesactivados.Contains(control.Name) Then
                         control.Enabled = False
                     End If
                 End If
@@ -729,7 +729,7 @@ Public Class Colorear
 
     End Sub
 
-    Private Sub ColorearCOntroles(ByRef padre As Control, ByVal nivel As Integer)
+    Private Sub ColorearControles(ByRef padre As Control, ByVal nivel As Integer)
         Dim control As Control
         Dim datosColor(3) As String
         Dim datosColor_bordeBoton(3) As String
@@ -756,7 +756,7 @@ Public Class Colorear
                 If control.HasChildren Then
                     ' Each nesting level moves one step down the Padre, Hijo, Nieto and BisNieto
                     ' colours.
-                    ColorearCOntroles(control, nivel + 1)
+                    ColorearControles(control, nivel + 1)
                 End If
             End If
             If Not control.Tag.ToString.Contains("NOCOLOREO") Then
@@ -796,7 +796,7 @@ Public Class Colorear
                                         End If
                                     End If
                                     control.Enabled = True
-                                    If formularoEnColor.Contains(control.Name) Then
+                                    If controlesDesactivados.Contains(control.Name) Then
                                         control.Enabled = False
                                     End If
                                 End If
@@ -806,7 +806,7 @@ Public Class Colorear
                 End If
 
                 If TypeOf (control) Is DateTimePicker Then
-                    If formularoEnColor.Contains(control.Name) Then
+                    If controlesDesactivados.Contains(control.Name) Then
                         control.Enabled = False
                     End If
                 End If
@@ -883,7 +883,7 @@ Public Class Colorear
 
             Dim da As New OleDb.OleDbDataAdapter(sql, Me.Conexion)
             Dim dt As New DataTable()
-            Dim filas As Integer = da.Fill(dt)
+            da.Fill(dt)
             dbR = dt.CreateDataReader
             If dbR.Read Then
                 ' On an empty colores table max(codigo) is NULL, so CInt throws and the catch
@@ -908,7 +908,7 @@ Public Class Colorear
             ' needs Conexion already open. If it is closed, the exception is swallowed and nothing
             ' is stored.
             cm = New OleDb.OleDbCommand(sql, Me.Conexion)
-            Dim FIlasAfectadas As Integer = cm.ExecuteNonQuery
+            cm.ExecuteNonQuery
 
         Catch ex As Exception
 
@@ -923,8 +923,7 @@ Public Class Colorear
         ' Controls with these names are never recorded.
         If control.Name = "LabelTitulo" Or control.Name = "LabelTItuloCerrar" Or control.Name = "lblSeleccionado" Or control.Name = "lblNumeroRegPosicionado" Or control.Name = "txtNumRegistros" Then Exit Sub
         If TypeOf control Is DataGridView Then
-            Dim Grid As New DataGridView
-            Grid = control
+            Dim Grid As DataGridView = control
             ' Grids contribute their column header texts instead of their Text.
             For Each columna As DataGridViewColumn In Grid.Columns
                 If columna.HeaderText.Length > 0 Then AddNombreFormularioAcumulador(columna.HeaderText)
@@ -1000,7 +999,7 @@ Public Class Colorear
         If dB.Read Then
             AdjudicarIndice = False
         Else
-            Dim Ret As Integer = Conex.GrabacionBD("Insert into usu_conectados (proceso) values ('" & Me.formularioLlamador & "')")
+            Conex.GrabacionBD("Insert into usu_conectados (proceso) values ('" & Me.formularioLlamador & "')")
         End If
 
         dB.Close()

@@ -22,14 +22,14 @@ Public Class ConexionBD
     '*************************************
 
     Public Shared Function AbrirConexion() As ConexionBD
-        Dim error_ As Boolean = False
+        Dim sinCarpetaBBDD As Boolean = False
         Dim tipoPrograma As String = ""
         Dim cadenaconexion, Resultado As String
         Resultado = InputBox("Inserte el Proyecto que desea abrir: ", "Abra su BMC", "")
         Select Case Trim(Resultado)
             Case "camiseria_peldafen"
                 tipoPrograma = "camiseria"
-                error_ = True
+                sinCarpetaBBDD = True
             Case "velnoren_peldafen"
                 tipoPrograma = "velnoren"
             Case "raldenor_peldafen"
@@ -63,7 +63,7 @@ Public Class ConexionBD
         End Select
         If tipoPrograma.Length > 0 Then
             cadenaconexion = "provider=microsoft.jet.oledb.4.0;data source=\BBDD\" & tipoPrograma & ".mdb"
-            If error_ Then
+            If sinCarpetaBBDD Then
                 cadenaconexion = "provider=microsoft.jet.oledb.4.0;data source=" & tipoPrograma & ".mdb"
             End If
             Dim conn As New OleDbConnection(cadenaconexion)
@@ -129,7 +129,7 @@ Public Class ConexionBD
         Try
             Dim dataAdapter As New OleDbDataAdapter(consulta, _conexion)
             Dim dataTable As New DataTable
-            Dim num As Integer = dataAdapter.Fill(dataTable)
+            dataAdapter.Fill(dataTable)
             Result = dataTable.CreateDataReader
         Catch ex As OleDbException
             If esGrupoTrabajo Then
@@ -151,7 +151,7 @@ Public Class ConexionBD
         Try
             Dim dataAdapter As New OleDbDataAdapter(consulta, _conexion)
             Result = New DataTable
-            Dim num As Integer = dataAdapter.Fill(Result)
+            dataAdapter.Fill(Result)
         Catch ex As OleDbException
             Throw
         Catch ex As Exception
@@ -261,28 +261,23 @@ Public Class ConexionBD
             If tienda.Length > 0 Then valores_general = valores_general & ", [Tienda] ='" & tienda & "'"
 
             If condicion = "" Then
-                Dim senTabla As String
-                senTabla = Tabla
-                consulta = "UPDATE " & senTabla & " SET " & valores_general
+                consulta = "UPDATE " & Tabla & " SET " & valores_general
             Else
-                Dim senTabla As String
-                senTabla = Tabla
-                consulta = "UPDATE " & senTabla & " SET " & valores_general
+                consulta = "UPDATE " & Tabla & " SET " & valores_general
 
                 If LCase(condicion).Contains("[select ") Then
                     Dim separadores(0) As String
                     separadores(0) = "[select "
                     'condicion =  "nombre_tabla = "+[select codigo_Barras from tabla_x where id ='3']"
 
-                    Dim TD As String = condicion
-                    Dim ContenidoTDBD = TD.Split(separadores, System.StringSplitOptions.None)
+                    Dim partesCondicion = condicion.Split(separadores, System.StringSplitOptions.None)
                     Dim dameCadena As String = ""
 
-                    For x As Integer = 0 To ContenidoTDBD.Count - 1
+                    For x As Integer = 0 To partesCondicion.Count - 1
                         If x = 0 Then
-                            dameCadena = dameCadena & ContenidoTDBD(x).ToString()
+                            dameCadena = dameCadena & partesCondicion(x).ToString()
                         Else
-                            dameCadena = dameCadena & separadores(0) & ContenidoTDBD(x).ToString()
+                            dameCadena = dameCadena & separadores(0) & partesCondicion(x).ToString()
                         End If
 
                     Next
@@ -296,7 +291,7 @@ Public Class ConexionBD
             GenerarIncidencia(Tabla, condicion, valores_general, DetalleModificacion,
                                 CodIncidencia, codEmpleado_autor, textolibreincidencia)
         End If
-        Dim resultado As Integer = GrabacionBD(consulta)
+        GrabacionBD(consulta)
         If Migracion Then
             Moldeo_consulta(consulta, tienda)
         End If
@@ -311,7 +306,7 @@ Public Class ConexionBD
         Else
             consulta = "DELETE FROM " & Tabla & " WHERE " & condicion
         End If
-        Dim resultado As Integer = GrabacionBD(consulta)
+        GrabacionBD(consulta)
         If Migracion Then
             Moldeo_consulta(consulta, tienda)
         End If
@@ -322,9 +317,9 @@ Public Class ConexionBD
         Dim Ds As New DataSet
 
         Dim Da As New OleDbDataAdapter("SELECT * FROM " & Tabla, _conexion)
-        Dim indice, nregs As Integer
+        Dim indice As Integer
         Ds.Reset()
-        nregs = Da.Fill(Ds, "Tabla")
+        Da.Fill(Ds, "Tabla")
 
         For indice = 0 To UBound(columnas) - 1
             If columnas(indice) <> "" Then
@@ -377,9 +372,9 @@ Public Class ConexionBD
         Dim Ds As New DataSet
 
         Dim Da As New OleDbDataAdapter("SELECT * FROM " & Tabla, _conexion)
-        Dim indice, nregs As Integer
+        Dim indice As Integer
         Ds.Reset()
-        nregs = Da.Fill(Ds, "Tabla")
+        Da.Fill(Ds, "Tabla")
 
 
         For indice = 0 To UBound(columnas) - 1
@@ -619,14 +614,14 @@ Public Class ConexionBD
 
 
     Private Function Obtener_Datos_Guardar_2_3(cadenaValores As String, cadenaBuscada As String) As String
-        Dim ArrayValores() As String, triga As Integer
+        Dim ArrayValores() As String, posicion As Integer
         Dim Sw_Esta As Boolean = False, subCadena As String = ""
         ArrayValores = Split(cadenaValores, ",")
-        triga = 0
+        posicion = 0
         If UBound(ArrayValores) > 0 Then
-            While triga <= UBound(ArrayValores) And Sw_Esta = False
-                If Trim(UCase(Split(ArrayValores(triga), "=")(0))) = UCase(cadenaBuscada) Then
-                    subCadena = UCase(Split(ArrayValores(triga), "=")(1))
+            While posicion <= UBound(ArrayValores) And Sw_Esta = False
+                If Trim(UCase(Split(ArrayValores(posicion), "=")(0))) = UCase(cadenaBuscada) Then
+                    subCadena = UCase(Split(ArrayValores(posicion), "=")(1))
                     subCadena = Trim(subCadena)
                     If Left(subCadena, 1) = "'" Then
                         subCadena = Mid(subCadena, 2)
@@ -636,12 +631,12 @@ Public Class ConexionBD
                     End If
                     Sw_Esta = True
                 Else
-                    triga = triga + 1
+                    posicion = posicion + 1
                 End If
             End While
         Else
-            If Trim(UCase(Split(ArrayValores(triga), "=")(0))) = UCase(cadenaBuscada) Then
-                subCadena = UCase(Split(ArrayValores(triga), "=")(1))
+            If Trim(UCase(Split(ArrayValores(posicion), "=")(0))) = UCase(cadenaBuscada) Then
+                subCadena = UCase(Split(ArrayValores(posicion), "=")(1))
                 subCadena = Trim(subCadena)
                 If Left(subCadena, 1) = "'" Then
                     subCadena = Mid(subCadena, 2)
