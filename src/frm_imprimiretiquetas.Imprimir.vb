@@ -31,10 +31,10 @@ Partial Public Class frm_imprimiretiquetas
                     ' just as 0 does.
                     If Val(myCustomString1) = 0 Then
 
-                        Dim o As MsgBoxResult = MsgBox(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(44836), MsgBoxStyle.OkOnly)
+                        Dim o As MsgBoxResult = MsgBox(TextosOcultos.Obtener(44836), MsgBoxStyle.OkOnly)
                         Exit Sub
                     End If
-                    If nombrecortado = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(9011) Then
+                    If nombrecortado = TextosOcultos.Obtener(9011) Then
                         If IsNothing(ETQ) = False Then
                             ' VB's And binds tighter than Or, so this accepts exactly 4x11, 3x11
                             ' and 3x9.
@@ -49,7 +49,7 @@ Partial Public Class frm_imprimiretiquetas
                                 total_albaran = 0
                                 For Each fila As DataGridViewRow In grid_seleccion.Rows
                                     ' CType turns an empty (Nothing) quantity cell into 0.
-                                    prueba = CType(fila.Cells(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(31528)).Value, Integer)
+                                    prueba = CType(fila.Cells(TextosOcultos.Obtener(31528)).Value, Integer)
                                     total_albaran = total_albaran + prueba
                                 Next
 
@@ -97,15 +97,15 @@ Partial Public Class frm_imprimiretiquetas
 
                             End If
                         Else
-                            Dim o As MsgBoxResult = MsgBox(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29471), MsgBoxStyle.Information, A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20903))
+                            Dim o As MsgBoxResult = MsgBox(TextosOcultos.Obtener(29471), MsgBoxStyle.Information, TextosOcultos.Obtener(20903))
                         End If
 
-                    ElseIf nombrecortado = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(9031) Then 'TICKET
+                    ElseIf nombrecortado = TextosOcultos.Obtener(9031) Then 'TICKET
                         For Each fila As DataGridViewRow In grid_seleccion.Rows
-                            Dim prueba As Integer = CType(fila.Cells(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(31528)).Value, Integer)
+                            Dim prueba As Integer = CType(fila.Cells(TextosOcultos.Obtener(31528)).Value, Integer)
                             total = total + prueba
                         Next
-                        secuenciaCorte = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29329)
+                        secuenciaCorte = TextosOcultos.Obtener(29329)
                         Dim documento = New PrintDocument
                         documento.PrinterSettings.PrinterName = ETQ.Impresora
 
@@ -123,12 +123,12 @@ Partial Public Class frm_imprimiretiquetas
                         _Instance = Nothing
                         columna = 0
                         Me.Close()
-                    ElseIf nombrecortado = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(26525) Then ' Precio por referencia
+                    ElseIf nombrecortado = TextosOcultos.Obtener(26525) Then ' Precio por referencia
                         For Each fila As DataGridViewRow In grid_seleccion.Rows
-                            Dim prueba As Integer = CType(fila.Cells(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(31528)).Value, Integer)
+                            Dim prueba As Integer = CType(fila.Cells(TextosOcultos.Obtener(31528)).Value, Integer)
                             total = total + prueba
                         Next
-                        secuenciaCorte = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29329)
+                        secuenciaCorte = TextosOcultos.Obtener(29329)
                         Dim documento = New PrintDocument
                         documento.PrinterSettings.PrinterName = ETQ.Impresora
 
@@ -148,7 +148,7 @@ Partial Public Class frm_imprimiretiquetas
                         Dim documento = New PrintDocument
 
                         For Each fila As DataGridViewRow In grid_seleccion.Rows
-                            Dim prueba As Integer = CType(fila.Cells(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(31528)).Value, Integer)
+                            Dim prueba As Integer = CType(fila.Cells(TextosOcultos.Obtener(31528)).Value, Integer)
                             total = total + prueba
                         Next
                         etiquetasimprimir = total
@@ -165,8 +165,8 @@ Partial Public Class frm_imprimiretiquetas
                         End If
 
                         If nombrecortado.Length > 0 Then
-                            If nombrecortado = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4383) Then
-                                secuenciaCorte = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29329)
+                            If nombrecortado = TextosOcultos.Obtener(4383) Then
+                                secuenciaCorte = TextosOcultos.Obtener(29329)
                             End If
                         End If
                         documento.PrinterSettings.PrinterName = ETQ.Impresora
@@ -184,7 +184,7 @@ Partial Public Class frm_imprimiretiquetas
                         If nombrecortado.Length > 0 Then
                             ' This is the same test that assigned secuenciaCorte above. Without
                             ' it, Length would be read from a string that may never have been set.
-                            If nombrecortado = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4383) Then
+                            If nombrecortado = TextosOcultos.Obtener(4383) Then
                                 If secuenciaCorte.Length > 0 Then
                                     CortarTicket(ETQ.Impresora, secuenciaCorte, "")
                                 End If
@@ -198,13 +198,13 @@ Partial Public Class frm_imprimiretiquetas
                         Me.Close()
                     End If
                 Else
-                    Dim o As MsgBoxResult = MsgBox(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29350), MsgBoxStyle.Information, A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20903))
+                    Dim o As MsgBoxResult = MsgBox(TextosOcultos.Obtener(29350), MsgBoxStyle.Information, TextosOcultos.Obtener(20903))
                 End If
             Else
-                Dim o As MsgBoxResult = MsgBox(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29471), MsgBoxStyle.Information, A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20903))
+                Dim o As MsgBoxResult = MsgBox(TextosOcultos.Obtener(29471), MsgBoxStyle.Information, TextosOcultos.Obtener(20903))
             End If
         Else
-            Dim o As MsgBoxResult = MsgBox(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(44919), MsgBoxStyle.Information, A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20903))
+            Dim o As MsgBoxResult = MsgBox(TextosOcultos.Obtener(44919), MsgBoxStyle.Information, TextosOcultos.Obtener(20903))
         End If
     End Sub
 #Enable Warning CC0021 ' Avoid overloading
@@ -274,12 +274,12 @@ Partial Public Class frm_imprimiretiquetas
         Dim fuente_ref As Font
         Dim fuente_refn As Font
         Dim tamano_letra As Single = 8.0
-        fuente = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), tamano_letra, FontStyle.Regular)
-        fuente_VS = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), tamano_letra - 2.0F, FontStyle.Regular) 'mas pequeña las letras
-        fuente_VSn = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), tamano_letra - 2.0F, FontStyle.Bold)
-        fuente_n = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), tamano_letra, FontStyle.Bold)
-        fuente_ref = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), tamano_letra_cd_ref, FontStyle.Regular) 'codigo barras pag 5
-        fuente_refn = New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), tamano_letra_cd_ref, FontStyle.Bold)
+        fuente = New Font(TextosOcultos.Obtener(21090), tamano_letra, FontStyle.Regular)
+        fuente_VS = New Font(TextosOcultos.Obtener(21090), tamano_letra - 2.0F, FontStyle.Regular) 'mas pequeña las letras
+        fuente_VSn = New Font(TextosOcultos.Obtener(21090), tamano_letra - 2.0F, FontStyle.Bold)
+        fuente_n = New Font(TextosOcultos.Obtener(21090), tamano_letra, FontStyle.Bold)
+        fuente_ref = New Font(TextosOcultos.Obtener(21105), tamano_letra_cd_ref, FontStyle.Regular) 'codigo barras pag 5
+        fuente_refn = New Font(TextosOcultos.Obtener(21105), tamano_letra_cd_ref, FontStyle.Bold)
         ' The first row starts one text line below the top margin added above.
         py += fuente.GetHeight(e.Graphics)
         Dim nombre_unidad_embalaje As String = ""
@@ -294,7 +294,7 @@ Partial Public Class frm_imprimiretiquetas
         Dim lin_num As Integer
         Dim total_filas As Double
         For Each fila As DataGridViewRow In grid_seleccion.Rows
-            Dim prueba As Integer = CType(fila.Cells(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(31528)).Value, Integer)
+            Dim prueba As Integer = CType(fila.Cells(TextosOcultos.Obtener(31528)).Value, Integer)
             Tproductos += prueba
         Next
 
@@ -387,7 +387,7 @@ sigue_nombre:
                         ' Transliterar, so the cap applies to the raw code,
                         ' not to its result.
                         n_codigobarras = Transliterar(n_codigobarras)
-                        c_barras = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29631) & n_codigobarras & A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29631)
+                        c_barras = TextosOcultos.Obtener(29631) & n_codigobarras & TextosOcultos.Obtener(29631)
 
                     End If
                     If cont_codigo < pos_inicial Then

@@ -80,10 +80,10 @@ Partial Public Class frm_imprimiretiquetas
         ' The base font size depends on whether a column is at least 150 units wide.
         If col_max >= 150 Then
             cod = cod + derper
-            Is_fuente_a = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4410)
+            Is_fuente_a = TextosOcultos.Obtener(4410)
         ElseIf col_max < 150 Then
             cod = cod + derper
-            Is_fuente_a = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4404)
+            Is_fuente_a = TextosOcultos.Obtener(4404)
         End If
         If col_max > 300 Then
             cod = cod + derper
@@ -91,12 +91,12 @@ Partial Public Class frm_imprimiretiquetas
         End If
 
 
-        Dim Is_Tamfuente As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), Is_fuente_a, FontStyle.Regular)
-        Dim Is_Tamfuente_peq As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), Is_fuente_a - 2, FontStyle.Regular)
-        Dim Is_Tamfuente_pequeb As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), Is_fuente_a - 2, FontStyle.Bold)
-        Dim Is_Tamfuente_P_n As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), Is_fuente_a, FontStyle.Bold)
-        Dim Is_Tamfuente_Barras As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), ant_y, FontStyle.Regular)
-        Dim Is_Tamfuente_Barrasb As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), ant_y, FontStyle.Bold)
+        Dim Is_Tamfuente As New Font(TextosOcultos.Obtener(21090), Is_fuente_a, FontStyle.Regular)
+        Dim Is_Tamfuente_peq As New Font(TextosOcultos.Obtener(21090), Is_fuente_a - 2, FontStyle.Regular)
+        Dim Is_Tamfuente_pequeb As New Font(TextosOcultos.Obtener(21090), Is_fuente_a - 2, FontStyle.Bold)
+        Dim Is_Tamfuente_P_n As New Font(TextosOcultos.Obtener(21090), Is_fuente_a, FontStyle.Bold)
+        Dim Is_Tamfuente_Barras As New Font(TextosOcultos.Obtener(21105), ant_y, FontStyle.Regular)
+        Dim Is_Tamfuente_Barrasb As New Font(TextosOcultos.Obtener(21105), ant_y, FontStyle.Bold)
         ' cod is the running vertical position of the current band; the first band starts one
         ' line height of the name font below the top margin added above.
         cod += Is_Tamfuente.GetHeight(e.Graphics)
@@ -112,7 +112,7 @@ Partial Public Class frm_imprimiretiquetas
         ' blank.
         For Each dr As DataGridViewRow In grid_seleccion.Rows
             Dim buscar As Integer
-            buscar = dr.Cells(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(31528)).Value
+            buscar = dr.Cells(TextosOcultos.Obtener(31528)).Value
             posrow = posrow + buscar
 
         Next
@@ -324,7 +324,7 @@ salta:
                                 If color_txt.Length > 0 Then
                                     ' Colour is appended after the size with a separator. With
                                     ' size off or empty, the text starts with the separator.
-                                    tem = tem + A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(45000) + color_txt
+                                    tem = tem + TextosOcultos.Obtener(45000) + color_txt
                                 End If
                             End If
                         Else
@@ -373,14 +373,14 @@ salta:
     Private Sub PageNomrmalC(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
         Dim asi As Integer = 0
 
-        Dim Is_Tamfuente As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 10, FontStyle.Regular)
-        Dim Is_Tamfuente_Barras As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 20, FontStyle.Regular)
-        Dim Is_Tamfuente_Barrasb As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 20, FontStyle.Bold)
-        Dim Is_Tamfuente_Pvp As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 30, FontStyle.Bold)
-        Dim Is_Tamfuente_peq As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 10, FontStyle.Regular)
-        Dim Is_Tamfuente_pequeb As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 10, FontStyle.Bold)
-        Dim Is_Tamfuente_Barras_mini As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), 20, FontStyle.Regular)
-        Dim Is_Tamfuente_Barras_miniB As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), 20, FontStyle.Bold)
+        Dim Is_Tamfuente As New Font(TextosOcultos.Obtener(21090), 10, FontStyle.Regular)
+        Dim Is_Tamfuente_Barras As New Font(TextosOcultos.Obtener(21090), 20, FontStyle.Regular)
+        Dim Is_Tamfuente_Barrasb As New Font(TextosOcultos.Obtener(21090), 20, FontStyle.Bold)
+        Dim Is_Tamfuente_Pvp As New Font(TextosOcultos.Obtener(21090), 30, FontStyle.Bold)
+        Dim Is_Tamfuente_peq As New Font(TextosOcultos.Obtener(21090), 10, FontStyle.Regular)
+        Dim Is_Tamfuente_pequeb As New Font(TextosOcultos.Obtener(21090), 10, FontStyle.Bold)
+        Dim Is_Tamfuente_Barras_mini As New Font(TextosOcultos.Obtener(21105), 20, FontStyle.Regular)
+        Dim Is_Tamfuente_Barras_miniB As New Font(TextosOcultos.Obtener(21105), 20, FontStyle.Bold)
 
         Dim ant_y As Single = 5
         Dim nom_left As Single = 0
@@ -393,7 +393,7 @@ salta:
             Dim pos As Integer = 0
             For Each dr As DataGridViewRow In grid_seleccion.Rows
                 Dim buscar As Integer
-                buscar = dr.Cells(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(31528)).Value
+                buscar = dr.Cells(TextosOcultos.Obtener(31528)).Value
 
                 posrow = posrow + buscar
                 ' Example: with quantities 2 and 3, counter values 0 and 1 pick row 0 and values 2
@@ -413,7 +413,7 @@ salta:
             Dim pvp As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(4).Value), "", grid_seleccion.Rows(pos_grid).Cells(4).Value)
             ' An empty price is replaced before formatting, because FormatNumber needs a number.
             If pvp.Length = 0 Then
-                pvp = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(3437)
+                pvp = TextosOcultos.Obtener(3437)
             End If
 
             pvp = FormatNumber(pvp, 2) & " " & moneda
@@ -437,7 +437,7 @@ salta:
 
 
             If ETQ.Nombre = False And ETQ.Pvp = False And ETQ.Codigobarras Then
-                Dim txt As String = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29634)
+                Dim txt As String = TextosOcultos.Obtener(29634)
                 e.Graphics.DrawString(txt, Is_Tamfuente, Brushes.Black, 0, ant_y)
                 ant_y = ant_y + e.Graphics.MeasureString(txt, Is_Tamfuente).Height
             End If
@@ -451,7 +451,7 @@ salta:
 
 
         ' HasMorePages is never set in this method, so the print job ends after this page.
-        e.Graphics.DrawString(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(6152), Is_Tamfuente_Barras_mini, Brushes.Black, 0, ant_y + 60)
+        e.Graphics.DrawString(TextosOcultos.Obtener(6152), Is_Tamfuente_Barras_mini, Brushes.Black, 0, ant_y + 60)
 
     End Sub
     ''' <summary>
@@ -459,14 +459,14 @@ salta:
     ''' </summary>
     Private Sub PageNomrmalD(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
         Dim asi As Integer = 0
-        Dim Is_Tamfuente As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 10, FontStyle.Regular)
-        Dim Is_Tamfuente_Barras As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 15, FontStyle.Regular)
-        Dim Is_Tamfuente_Barrasb As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 15, FontStyle.Bold)
-        Dim Is_Tamfuente_Pvp As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 30, FontStyle.Bold)
-        Dim Is_Tamfuente_peq As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 10, FontStyle.Regular)
-        Dim Is_Tamfuente_pequeb As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 10, FontStyle.Bold)
-        Dim Is_Tamfuente_Barras_mini As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), 20, FontStyle.Regular)
-        Dim Is_Tamfuente_Barras_miniB As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), 20, FontStyle.Bold)
+        Dim Is_Tamfuente As New Font(TextosOcultos.Obtener(21090), 10, FontStyle.Regular)
+        Dim Is_Tamfuente_Barras As New Font(TextosOcultos.Obtener(21090), 15, FontStyle.Regular)
+        Dim Is_Tamfuente_Barrasb As New Font(TextosOcultos.Obtener(21090), 15, FontStyle.Bold)
+        Dim Is_Tamfuente_Pvp As New Font(TextosOcultos.Obtener(21090), 30, FontStyle.Bold)
+        Dim Is_Tamfuente_peq As New Font(TextosOcultos.Obtener(21090), 10, FontStyle.Regular)
+        Dim Is_Tamfuente_pequeb As New Font(TextosOcultos.Obtener(21090), 10, FontStyle.Bold)
+        Dim Is_Tamfuente_Barras_mini As New Font(TextosOcultos.Obtener(21105), 20, FontStyle.Regular)
+        Dim Is_Tamfuente_Barras_miniB As New Font(TextosOcultos.Obtener(21105), 20, FontStyle.Bold)
 
         Dim ant_y As Single = 5
         Dim nom_left As Single = 0
@@ -479,7 +479,7 @@ salta:
             Dim pos As Integer = 0
             For Each dr As DataGridViewRow In grid_seleccion.Rows
                 Dim buscar As Integer
-                buscar = dr.Cells(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(31528)).Value
+                buscar = dr.Cells(TextosOcultos.Obtener(31528)).Value
 
                 posrow = posrow + buscar
                 If posrow > contador_etiquetas Then
@@ -495,7 +495,7 @@ salta:
             Dim referencia As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(1).Value), "", grid_seleccion.Rows(pos_grid).Cells(1).Value)
             Dim pvp As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(4).Value), "", grid_seleccion.Rows(pos_grid).Cells(4).Value)
             If pvp.Length = 0 Then
-                pvp = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(3437)
+                pvp = TextosOcultos.Obtener(3437)
             End If
 
             pvp = FormatNumber(pvp, 2) & " " & moneda
@@ -517,7 +517,7 @@ salta:
 
 
             If ETQ.Nombre = False And ETQ.Pvp = False And ETQ.Codigobarras Then
-                Dim txt As String = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29634)
+                Dim txt As String = TextosOcultos.Obtener(29634)
                 e.Graphics.DrawString(txt, Is_Tamfuente, Brushes.Black, 0, ant_y)
                 ant_y = ant_y + e.Graphics.MeasureString(txt, Is_Tamfuente).Height
             End If
@@ -530,7 +530,7 @@ salta:
         End While
 
 
-        e.Graphics.DrawString(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(6152), Is_Tamfuente_Barras_mini, Brushes.Black, 0, ant_y + 60)
+        e.Graphics.DrawString(TextosOcultos.Obtener(6152), Is_Tamfuente_Barras_mini, Brushes.Black, 0, ant_y + 60)
 
     End Sub
 

@@ -100,12 +100,12 @@ Partial Public Class frm_imprimiretiquetas
         ' panel visibility all keep their previous values.
         If dtr_etiquetas.Read Then
 
-            nombrecortado = IIf(IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29280))), "", dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29280)))
+            nombrecortado = IIf(IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(29280))), "", dtr_etiquetas(TextosOcultos.Obtener(29280)))
             ' An empty or null value leaves frImprimirAPartir as it was; only a non-empty value
             ' changes it.
             If nombrecortado.Length > 0 Then
                 ' These three values hide the panel; any other non-empty value shows it.
-                If nombrecortado = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4383) Or nombrecortado = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(9031) Or nombrecortado = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(26525) Then
+                If nombrecortado = TextosOcultos.Obtener(4383) Or nombrecortado = TextosOcultos.Obtener(9031) Or nombrecortado = TextosOcultos.Obtener(26525) Then
                     frImprimirAPartir.Visible = False
                 Else
                     frImprimirAPartir.Visible = True
@@ -113,7 +113,7 @@ Partial Public Class frm_imprimiretiquetas
             End If
 
             'cargo los valores que me llegan en el datareader
-            Dim tamano_etiq As Integer = IIf(IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20057))), 0, dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29267)))
+            Dim tamano_etiq As Integer = IIf(IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(20057))), 0, dtr_etiquetas(TextosOcultos.Obtener(29267)))
             ' The same pattern holds for every field below: a null column yields the default in
             ' the first IIf branch. IIf evaluates both branches, so each column is read twice.
             Dim nombre_etiqueta As String = IIf(IsDBNull(dtr_etiquetas("NOMBRE_ETQ")), "", dtr_etiquetas("NOMBRE_ETQ"))
@@ -121,127 +121,127 @@ Partial Public Class frm_imprimiretiquetas
             ' the same lookup value; null or any other value keeps it False.
             Dim codigo_producto As Boolean = False
             If IsDBNull(dtr_etiquetas("CODIGO_PRODUCTO_ETQ")) = False Then
-                If dtr_etiquetas("CODIGO_PRODUCTO_ETQ") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+                If dtr_etiquetas("CODIGO_PRODUCTO_ETQ") = TextosOcultos.Obtener(4389) Then
                     codigo_producto = True
                 End If
             End If
             Dim nombre_producto As Boolean = False
             If IsDBNull(dtr_etiquetas("NOMBRE_PRODUCTO_ETQ")) = False Then
-                If dtr_etiquetas("NOMBRE_PRODUCTO_ETQ") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+                If dtr_etiquetas("NOMBRE_PRODUCTO_ETQ") = TextosOcultos.Obtener(4389) Then
                     nombre_producto = True
                 End If
             End If
             Dim pvp As Boolean = False
             If IsDBNull(dtr_etiquetas("PVP_ETQ")) = False Then
-                If dtr_etiquetas("PVP_ETQ") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+                If dtr_etiquetas("PVP_ETQ") = TextosOcultos.Obtener(4389) Then
                     pvp = True
                 End If
             End If
 
             Dim referencia_producto As Boolean = False
             If IsDBNull(dtr_etiquetas("REFERENCIA_ETQ")) = False Then
-                If dtr_etiquetas("REFERENCIA_ETQ") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+                If dtr_etiquetas("REFERENCIA_ETQ") = TextosOcultos.Obtener(4389) Then
                     referencia_producto = True
                 End If
             End If
             Dim PROVEEDOR_ETQ As Boolean = False
             If IsDBNull(dtr_etiquetas("PROVEEDOR_ETQ")) = False Then
-                If dtr_etiquetas("PROVEEDOR_ETQ") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+                If dtr_etiquetas("PROVEEDOR_ETQ") = TextosOcultos.Obtener(4389) Then
                     PROVEEDOR_ETQ = True
                 End If
             End If
             Dim PRECIO_COSTO_ETQ As Boolean = False
             If IsDBNull(dtr_etiquetas("PRECIO_COSTO_ETQ")) = False Then
-                If dtr_etiquetas("PRECIO_COSTO_ETQ") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+                If dtr_etiquetas("PRECIO_COSTO_ETQ") = TextosOcultos.Obtener(4389) Then
                     PRECIO_COSTO_ETQ = True
                 End If
             End If
             Dim FECHA_ADQUISICION_ETQ As Boolean = False
             If IsDBNull(dtr_etiquetas("FECHA_ADQUISICION_ETQ")) = False Then
-                If dtr_etiquetas("FECHA_ADQUISICION_ETQ") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+                If dtr_etiquetas("FECHA_ADQUISICION_ETQ") = TextosOcultos.Obtener(4389) Then
                     FECHA_ADQUISICION_ETQ = True
                 End If
             End If
             Dim DESCUENTO1_ETQ As Boolean = False
             If IsDBNull(dtr_etiquetas("DESCUENTO_PVP_ETQ")) = False Then
-                If dtr_etiquetas("DESCUENTO_PVP_ETQ") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+                If dtr_etiquetas("DESCUENTO_PVP_ETQ") = TextosOcultos.Obtener(4389) Then
                     DESCUENTO1_ETQ = True
                 End If
             End If
             Dim DESCUENTO2_ETQ As Boolean = False
             If IsDBNull(dtr_etiquetas("DESCUENTO_PVP_ETQ_2")) = False Then
-                If dtr_etiquetas("DESCUENTO_PVP_ETQ_2") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+                If dtr_etiquetas("DESCUENTO_PVP_ETQ_2") = TextosOcultos.Obtener(4389) Then
                     DESCUENTO2_ETQ = True
                 End If
             End If
 
             Dim MARCA_PRODUCTO_ETQ As Boolean = False
             If IsDBNull(dtr_etiquetas("MARCA_PRODUCTO_ETQ")) = False Then
-                If dtr_etiquetas("MARCA_PRODUCTO_ETQ") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+                If dtr_etiquetas("MARCA_PRODUCTO_ETQ") = TextosOcultos.Obtener(4389) Then
                     MARCA_PRODUCTO_ETQ = True
                 End If
             End If
             Dim CODIGO_BARRAS_ETQ As Boolean = False
             If IsDBNull(dtr_etiquetas("CODIGO_BARRAS_ETQ")) = False Then
-                If dtr_etiquetas("CODIGO_BARRAS_ETQ") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+                If dtr_etiquetas("CODIGO_BARRAS_ETQ") = TextosOcultos.Obtener(4389) Then
                     CODIGO_BARRAS_ETQ = True
                 End If
             End If
             Dim PRECIO_TARIFA_1 As Boolean = False
             If IsDBNull(dtr_etiquetas("PRECIO_TARIFA_1")) = False Then
-                If dtr_etiquetas("PRECIO_TARIFA_1") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+                If dtr_etiquetas("PRECIO_TARIFA_1") = TextosOcultos.Obtener(4389) Then
                     PRECIO_TARIFA_1 = True
                 End If
             End If
             Dim PRECIO_TARIFA_2 As Boolean = False
             If IsDBNull(dtr_etiquetas("PRECIO_TARIFA_2")) = False Then
-                If dtr_etiquetas("PRECIO_TARIFA_2") = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+                If dtr_etiquetas("PRECIO_TARIFA_2") = TextosOcultos.Obtener(4389) Then
                     PRECIO_TARIFA_2 = True
                 End If
             End If
             ' A null column leaves textvistaprevia at the value from an earlier load, not at a
             ' default.
-            If IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(19556))) = False Then
-                If dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(19556)) = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
-                    textvistaprevia = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389)
+            If IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(19556))) = False Then
+                If dtr_etiquetas(TextosOcultos.Obtener(19556)) = TextosOcultos.Obtener(4389) Then
+                    textvistaprevia = TextosOcultos.Obtener(4389)
                 Else
-                    textvistaprevia = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(3437)
+                    textvistaprevia = TextosOcultos.Obtener(3437)
                 End If
             End If
             Dim opcion_etiqueta_1 As Boolean = False
-            If IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(19690))) = False Then
-                If dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(19690)) = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+            If IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(19690))) = False Then
+                If dtr_etiquetas(TextosOcultos.Obtener(19690)) = TextosOcultos.Obtener(4389) Then
                     opcion_etiqueta_1 = True
                 End If
             End If
             Dim opcion_etiqueta_2 As Boolean = False
-            If IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20184))) = False Then
-                If dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20184)) = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4389) Then
+            If IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(20184))) = False Then
+                If dtr_etiquetas(TextosOcultos.Obtener(20184)) = TextosOcultos.Obtener(4389) Then
                     opcion_etiqueta_2 = True
                 End If
             End If
 
             ' Null sizes, counts and margins become 0, and the Object from IIf is converted to
             ' Integer on assignment.
-            Dim altura As Integer = IIf(IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20227))), 0, dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20227)))
-            Dim anchura As Integer = IIf(IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20230))), 0, dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20230)))
-            Dim filas As Integer = IIf(IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20233))), 0, dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20233)))
-            Dim columnas As Integer = IIf(IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20236))), 0, dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20236)))
-            Dim fuente_tamano As Integer = IIf(IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(19567))), 0, dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(19567)))
-            Dim fuente_letra As Integer = IIf(IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20239))), 0, dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20239)))
-            Dim fuente_texto As Integer = IIf(IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20242))), 0, dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20242)))
+            Dim altura As Integer = IIf(IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(20227))), 0, dtr_etiquetas(TextosOcultos.Obtener(20227)))
+            Dim anchura As Integer = IIf(IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(20230))), 0, dtr_etiquetas(TextosOcultos.Obtener(20230)))
+            Dim filas As Integer = IIf(IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(20233))), 0, dtr_etiquetas(TextosOcultos.Obtener(20233)))
+            Dim columnas As Integer = IIf(IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(20236))), 0, dtr_etiquetas(TextosOcultos.Obtener(20236)))
+            Dim fuente_tamano As Integer = IIf(IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(19567))), 0, dtr_etiquetas(TextosOcultos.Obtener(19567)))
+            Dim fuente_letra As Integer = IIf(IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(20239))), 0, dtr_etiquetas(TextosOcultos.Obtener(20239)))
+            Dim fuente_texto As Integer = IIf(IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(20242))), 0, dtr_etiquetas(TextosOcultos.Obtener(20242)))
             ' Unlike the other numeric fields, tipoletra falls back to 1 when null.
-            Dim tipoletra As Integer = IIf(IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(19793))), 1, dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(19793)))
-            Dim margen_superior As Integer = IIf(IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20253))), 0, dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20253)))
-            Dim margen_inferior As Integer = IIf(IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20283))), 0, dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20283)))
-            Dim margen_izquierda As Integer = IIf(IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20315))), 0, dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20315)))
-            Dim margen_derecha As Integer = IIf(IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20334))), 0, dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20334)))
+            Dim tipoletra As Integer = IIf(IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(19793))), 1, dtr_etiquetas(TextosOcultos.Obtener(19793)))
+            Dim margen_superior As Integer = IIf(IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(20253))), 0, dtr_etiquetas(TextosOcultos.Obtener(20253)))
+            Dim margen_inferior As Integer = IIf(IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(20283))), 0, dtr_etiquetas(TextosOcultos.Obtener(20283)))
+            Dim margen_izquierda As Integer = IIf(IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(20315))), 0, dtr_etiquetas(TextosOcultos.Obtener(20315)))
+            Dim margen_derecha As Integer = IIf(IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(20334))), 0, dtr_etiquetas(TextosOcultos.Obtener(20334)))
 
             ' A null column yields the string "0", because the Integer 0 is converted on
             ' assignment to a String.
-            Dim dato_texto As String = IIf(IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(19774))), 0, dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(19774)))
+            Dim dato_texto As String = IIf(IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(19774))), 0, dtr_etiquetas(TextosOcultos.Obtener(19774)))
             ' A null date falls back to the moment the layout is loaded.
-            Dim fecha_etiqueta As Date = IIf(IsDBNull(dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20355))), Now, dtr_etiquetas(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(20355)))
+            Dim fecha_etiqueta As Date = IIf(IsDBNull(dtr_etiquetas(TextosOcultos.Obtener(20355))), Now, dtr_etiquetas(TextosOcultos.Obtener(20355)))
 
             ' cargo las propiedades de la etiqueta
             ETQ = New Etiqueta(CStr(tamano_etiq), nombre_etiqueta, codigo_producto, nombre_producto, pvp, referencia_producto, PROVEEDOR_ETQ, PRECIO_COSTO_ETQ, FECHA_ADQUISICION_ETQ, DESCUENTO1_ETQ, DESCUENTO2_ETQ, MARCA_PRODUCTO_ETQ, CODIGO_BARRAS_ETQ, PRECIO_TARIFA_1, PRECIO_TARIFA_2,

@@ -36,10 +36,8 @@ Public Module CadenasOcultas
     End Function
 End Module
 
-Namespace A
-    Public Class c3197ab54b7bfe1e86420a0d10b49d78c
-        Public Shared Function c45d298c34e0b3f0b46fd4acbfe65949c(ByVal numero As Integer) As String
-            Return ""
-        End Function
-    End Class
-End Namespace
+Public Class TextosOcultos
+    Public Shared Function Obtener(ByVal numero As Integer) As String
+        Return ""
+    End Function
+End Class
