@@ -3,19 +3,6 @@ Imports System.Drawing.Printing
 Partial Public Class frm_imprimiretiquetas
     Inherits System.Windows.Forms.Form
 
-    Private ce36b2911be6aae7d46f7e25244ddcdb0 As Integer
-    Private Shared ccca406f114f327e874bec600f2194ec9 As frm_imprimiretiquetas
-    Private cdf182cf6666e9cb21970b765581bd610 As Etiqueta
-    Dim c751f952646890ea71850a474f0b0ed50 As Integer
-    Dim c04997dee90118f02f9a19c5b69d9ec8e As Integer
-    Private c0ba16aeadc2c28cbefef82635795b601 As String
-    Private c4a9a9ede4805c3fcebf4aad07595cf5f As String
-    Private c1834b4e8f5a8ab023520a27ed38fc890 As Integer
-    Private c1bea777ac8735b66495b8da43ec92d95 As String
-    Private caab5e71079e7ed4371f740bcc2305af9 As Integer
-    Private c5761ef9f141b18677a36850e15958c18 As Integer
-
-
 #Disable Warning CC0021 ' Avoid overloading
     ''' <summary>
     ''' Checks that something is selected, a printer is set and myCustomString1 is
