@@ -11,7 +11,7 @@ Partial Public Class frm_imprimiretiquetas
     Dim _conexionBD As ConexionBD
     Dim product_id As Long
 
-    Dim myCustomString1 As String ' declaration for custom string 1
+    Dim idImpresora As String
     Friend punto As Point
     Friend tamano As Size
     Dim Moneda As String
@@ -213,7 +213,7 @@ Partial Public Class frm_imprimiretiquetas
         Dim id_imp As Integer = obj_panel.Valor
 
         ' The printer id is kept here as text through implicit conversion.
-        myCustomString1 = id_imp
+        idImpresora = id_imp
 
         ' The label shows the button text built from the type and model, not imp_nombre.
         lblNomEtiqueta.Text = obj_panel.TextoBoton

@@ -5,7 +5,7 @@ Partial Public Class frm_imprimiretiquetas
 
 #Disable Warning CC0021 ' Avoid overloading
     ''' <summary>
-    ''' Checks that something is selected, a printer is set and myCustomString1 is
+    ''' Checks that something is selected, a printer is set and idImpresora is
     ''' non-zero, then prints in the mode held by nombrecortado. The
     ''' PrintDocument branches close the form afterwards; the 4x11, 3x11 and 3x9 loop leaves it
     ''' open.
@@ -16,7 +16,7 @@ Partial Public Class frm_imprimiretiquetas
                 If ETQ.Impresora.Length > 0 Then
                     ' Val gives 0 for empty or non-numeric text, so those values block printing
                     ' just as 0 does.
-                    If Val(myCustomString1) = 0 Then
+                    If Val(idImpresora) = 0 Then
 
                         Dim o As MsgBoxResult = MsgBox(TextosOcultos.Obtener(44836), MsgBoxStyle.OkOnly)
                         Exit Sub
