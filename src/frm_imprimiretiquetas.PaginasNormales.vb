@@ -421,7 +421,7 @@ salta:
             If ETQ.Nombre Then
                 ' ant_y keeps growing across all copies, so each label is drawn below the previous
                 ' one.
-                ant_y = Prueba_nombre(e.Graphics, referencia, Is_Tamfuente, nom_left, ant_y, 35)
+                ant_y = DibujarNombre(e.Graphics, referencia, Is_Tamfuente, nom_left, ant_y, 35)
             End If
             If ETQ.Pvp Then
                 e.Graphics.DrawString(pvp, Is_Tamfuente_Pvp, Brushes.Black, nom_left + 70, ant_y) 'pvp
@@ -501,7 +501,7 @@ salta:
             pvp = FormatNumber(pvp, 2) & " " & moneda
 
             If ETQ.Nombre Then
-                ant_y = Prueba_nombre(e.Graphics, referencia, Is_Tamfuente, nom_left, ant_y, 37)
+                ant_y = DibujarNombre(e.Graphics, referencia, Is_Tamfuente, nom_left, ant_y, 37)
             End If
             If ETQ.Pvp Then
                 e.Graphics.DrawString(pvp, Is_Tamfuente_Pvp, Brushes.Black, nom_left + 70, ant_y) 'pvp
@@ -538,7 +538,7 @@ salta:
     ''' Word-wraps texto to at most limite_caracteres per line and draws only the first two lines.
     ''' It returns the y just below the last drawn line.
     ''' </summary>
-    Private Function Prueba_nombre(ByVal gra As Graphics, ByVal texto As String, ByVal FuenteN As Font, ByVal posX As Single, ByVal posY As Single, ByVal limite_caracteres As Integer) As Single
+    Private Function DibujarNombre(ByVal gra As Graphics, ByVal texto As String, ByVal FuenteN As Font, ByVal posX As Single, ByVal posY As Single, ByVal limite_caracteres As Integer) As Single
         ' VB accepts typographic quotes as string delimiters, so this splits on a single space.
         ' Consecutive spaces produce empty words.
         Dim palabras() As String = texto.Split(” ”)
