@@ -174,8 +174,8 @@ Partial Public Class frm_imprimiretiquetas
 			' The euro sign is always added and Moneda follows it. For example, "9.95" becomes
 			' "PVP: 9.95€" followed by Moneda.
 			pvp = "PVP: " & pvp & "€" & Moneda
-			Dim texto_color As String = IIf(IsNothing(grid_seleccion.Rows(j).Cells(2).Value), "", grid_seleccion.Rows(j).Cells(2).Value)
-			Dim texto_talla As String = IIf(IsNothing(grid_seleccion.Rows(j).Cells(3).Value), "", grid_seleccion.Rows(j).Cells(3).Value)
+			Dim texto_talla As String = IIf(IsNothing(grid_seleccion.Rows(j).Cells(2).Value), "", grid_seleccion.Rows(j).Cells(2).Value)
+			Dim texto_color As String = IIf(IsNothing(grid_seleccion.Rows(j).Cells(3).Value), "", grid_seleccion.Rows(j).Cells(3).Value)
 
 			' Labels go in two columns. Odd i goes on the left at x = 0 and even i on the right at
 			' half the paper width. Each column keeps its own running height, so both columns
@@ -222,29 +222,29 @@ Partial Public Class frm_imprimiretiquetas
 					separacion_y_izquierda += e.Graphics.MeasureString(nombre, fuente_codigob).Height
 				End If
 			End If
-			' The Talla flag draws the colour text. When Color is also set, the size text shares
+			' The Talla flag draws the size text. When Color is also set, the colour text shares
 			' this line, so the height is added only once, in the Color block.
 			If (etq.Talla) Then
-				e.Graphics.DrawString(texto_color, fuente_nombre, Brushes.Black, x, y)
+				e.Graphics.DrawString(texto_talla, fuente_nombre, Brushes.Black, x, y)
 				If (Not etq.Color) Then
-					y += e.Graphics.MeasureString(texto_color, fuente_nombre).Height
+					y += e.Graphics.MeasureString(texto_talla, fuente_nombre).Height
 					If i Mod 2 = 0 Then
-						separacion_y_derecha += e.Graphics.MeasureString(texto_color, fuente_nombre).Height
+						separacion_y_derecha += e.Graphics.MeasureString(texto_talla, fuente_nombre).Height
 					Else
-						separacion_y_izquierda += e.Graphics.MeasureString(texto_color, fuente_nombre).Height
+						separacion_y_izquierda += e.Graphics.MeasureString(texto_talla, fuente_nombre).Height
 					End If
 				End If
 			End If
 			If (etq.Color) Then
-				' The size text is placed after the measured width of the colour text plus 5, so
+				' The colour text is placed after the measured width of the size text plus 5, so
 				' both sit on one line.
-				x += e.Graphics.MeasureString(texto_color, fuente_nombre).Width
-				e.Graphics.DrawString(texto_talla, fuente_nombre, Brushes.Black, x + 5, y)
-				y += e.Graphics.MeasureString(texto_color, fuente_nombre).Height
+				x += e.Graphics.MeasureString(texto_talla, fuente_nombre).Width
+				e.Graphics.DrawString(texto_color, fuente_nombre, Brushes.Black, x + 5, y)
+				y += e.Graphics.MeasureString(texto_talla, fuente_nombre).Height
 				If i Mod 2 = 0 Then
-					separacion_y_derecha += e.Graphics.MeasureString(texto_color, fuente_nombre).Height
+					separacion_y_derecha += e.Graphics.MeasureString(texto_talla, fuente_nombre).Height
 				Else
-					separacion_y_izquierda += e.Graphics.MeasureString(texto_color, fuente_nombre).Height
+					separacion_y_izquierda += e.Graphics.MeasureString(texto_talla, fuente_nombre).Height
 				End If
 			End If
 			' A blank line after each label is the gap between consecutive labels in the same
@@ -310,8 +310,8 @@ Partial Public Class frm_imprimiretiquetas
 			End If
 			Dim pvp As String = IIf(IsNothing(grid_seleccion.Rows(j).Cells(4).Value), "", grid_seleccion.Rows(j).Cells(4).Value)
 			pvp = "PVP: " & pvp & "€" & Moneda
-			Dim texto_color As String = IIf(IsNothing(grid_seleccion.Rows(j).Cells(2).Value), "", grid_seleccion.Rows(j).Cells(2).Value)
-			Dim texto_talla As String = IIf(IsNothing(grid_seleccion.Rows(j).Cells(3).Value), "", grid_seleccion.Rows(j).Cells(3).Value)
+			Dim texto_talla As String = IIf(IsNothing(grid_seleccion.Rows(j).Cells(2).Value), "", grid_seleccion.Rows(j).Cells(2).Value)
+			Dim texto_color As String = IIf(IsNothing(grid_seleccion.Rows(j).Cells(3).Value), "", grid_seleccion.Rows(j).Cells(3).Value)
 			'CENTRADO ETIQUETA
 			If etq.Nombre Then
 				x = e.PageSettings.PrintableArea.Width / 2
@@ -337,24 +337,24 @@ Partial Public Class frm_imprimiretiquetas
 				x = 0
 			End If
 			If (etq.Talla) Then
-				' Colour is centred on the first quarter of the width and size on the third
+				' Size is centred on the first quarter of the width and colour on the third
 				' quarter, so they share one line.
 				x = e.PageSettings.PrintableArea.Width / 4
 
-				e.Graphics.DrawString(texto_color, fuente_talla, Brushes.Black, x + 30, y, centrar_format)
+				e.Graphics.DrawString(texto_talla, fuente_talla, Brushes.Black, x + 30, y, centrar_format)
 				If Not etq.Color Then
 					' The line only advances when there is colour or size text, so an article with
 					' neither leaves no empty gap.
-					If texto_color.Length > 0 Or texto_talla.Length > 0 Then
-						y += e.Graphics.MeasureString(texto_color, fuente_talla).Height
+					If texto_talla.Length > 0 Or texto_color.Length > 0 Then
+						y += e.Graphics.MeasureString(texto_talla, fuente_talla).Height
 					End If
 				End If
 			End If
 			If (etq.Color) Then
 				x = e.PageSettings.PrintableArea.Width * 0.75
-				e.Graphics.DrawString(texto_talla, fuente_nombre_bold, Brushes.Black, x, y, centrar_format)
-				If texto_color.Length > 0 Or texto_talla.Length > 0 Then
-					y += e.Graphics.MeasureString(texto_color, fuente_talla).Height
+				e.Graphics.DrawString(texto_color, fuente_nombre_bold, Brushes.Black, x, y, centrar_format)
+				If texto_talla.Length > 0 Or texto_color.Length > 0 Then
+					y += e.Graphics.MeasureString(texto_talla, fuente_talla).Height
 				End If
 			End If
 			e.Graphics.DrawString(" ", fuente_nombre, Brushes.Black, 0, y)
