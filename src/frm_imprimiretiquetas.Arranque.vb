@@ -11,10 +11,10 @@ Partial Public Class frm_imprimiretiquetas
 
     Dim R As Redimensionar
     Dim C As Colorear
-    Dim NOMBRETABLAPUNTEROBBDD As String
-    Dim NOMBREELEMENTOBBDD As String
-    Dim SELECTACTUAL As Double
-    Dim SELECTANTERIOR As Double
+    Dim discoEquipo As String
+    Dim procesadorEquipo As String
+    Dim anchoFormulario As Double
+    Dim altoFormulario As Double
     Dim NOMBRETABLA As String
     Dim I As Idiomas
     Dim _Loaded As Boolean
@@ -23,15 +23,15 @@ Partial Public Class frm_imprimiretiquetas
     Public Sub lanzarPrincipal()
         _Loaded = False
         InicializarDatos()
-        ' C is built from conexion and the two names as they stand after InicializarDatos, so that
+        ' C is built from conexion and the two ids as they stand after InicializarDatos, so that
         ' call must come first.
-        C = New Colorear(conexion, NOMBRETABLAPUNTEROBBDD, NOMBREELEMENTOBBDD, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name & "" & Me.GetType().ToString())
+        C = New Colorear(conexion, discoEquipo, procesadorEquipo, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name & "" & Me.GetType().ToString())
         _Loaded = True
         C.ColorearFormulario(Me)
         R.CambiarTamaño(Me, Me.Width, Me.Height, Screen.PrimaryScreen.WorkingArea.Width, Screen.PrimaryScreen.WorkingArea.Height, True)
         ' Records the form's size after scaling.
-        SELECTACTUAL = Me.Width
-        SELECTANTERIOR = Me.Height
+        anchoFormulario = Me.Width
+        altoFormulario = Me.Height
         restriccionModificar = C.ObtenerRestriccionModificar(Me.Name)
     End Sub
 
@@ -41,8 +41,8 @@ Partial Public Class frm_imprimiretiquetas
     ''' </summary>
     Private Sub InicializarDatos()
         conexion = conexBD_LeerDatos
-        NOMBRETABLAPUNTEROBBDD = discoActivo
-        NOMBREELEMENTOBBDD = procesadorActivo
+        discoEquipo = discoActivo
+        procesadorEquipo = procesadorActivo
         R = reDimension
     End Sub
 
