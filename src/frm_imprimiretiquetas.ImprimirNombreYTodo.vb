@@ -164,7 +164,7 @@ Partial Public Class frm_imprimiretiquetas
 					Exit For
 				End If
 			Next
-			Dim nombre As String = IIf(IsNothing(grid_seleccion.Rows(j).Cells(0).Value), "", grid_seleccion.Rows(j).Cells(0).Value) 'codigobarras
+			Dim codigobarras As String = IIf(IsNothing(grid_seleccion.Rows(j).Cells(0).Value), "", grid_seleccion.Rows(j).Cells(0).Value)
 			Dim nombre_etiqueta As String = IIf(IsNothing(grid_seleccion.Rows(j).Cells(1).Value), "", grid_seleccion.Rows(j).Cells(1).Value)
 			' The two-column layout keeps names to 17 characters so they fit half the paper width.
 			If nombre_etiqueta.Length > 17 Then
@@ -212,14 +212,14 @@ Partial Public Class frm_imprimiretiquetas
 			End If
 
 			If (etq.Codigobarras) Then
-				nombre = rellenar(nombre)
-				nombre = "(" & nombre & ")"
-				e.Graphics.DrawString(nombre, fuente_codigob, Brushes.Black, x, y)
-				y += e.Graphics.MeasureString(nombre, fuente_codigob).Height
+				codigobarras = rellenar(codigobarras)
+				codigobarras = "(" & codigobarras & ")"
+				e.Graphics.DrawString(codigobarras, fuente_codigob, Brushes.Black, x, y)
+				y += e.Graphics.MeasureString(codigobarras, fuente_codigob).Height
 				If i Mod 2 = 0 Then
-					separacion_y_derecha += e.Graphics.MeasureString(nombre, fuente_codigob).Height
+					separacion_y_derecha += e.Graphics.MeasureString(codigobarras, fuente_codigob).Height
 				Else
-					separacion_y_izquierda += e.Graphics.MeasureString(nombre, fuente_codigob).Height
+					separacion_y_izquierda += e.Graphics.MeasureString(codigobarras, fuente_codigob).Height
 				End If
 			End If
 			' The Talla flag draws the size text. When Color is also set, the colour text shares
@@ -302,7 +302,7 @@ Partial Public Class frm_imprimiretiquetas
 					Exit For
 				End If
 			Next
-			Dim nombre As String = IIf(IsNothing(grid_seleccion.Rows(j).Cells(0).Value), "", grid_seleccion.Rows(j).Cells(0).Value) 'codigobarras
+			Dim codigobarras As String = IIf(IsNothing(grid_seleccion.Rows(j).Cells(0).Value), "", grid_seleccion.Rows(j).Cells(0).Value)
 			Dim nombre_etiqueta As String = IIf(IsNothing(grid_seleccion.Rows(j).Cells(1).Value), "", grid_seleccion.Rows(j).Cells(1).Value)
 			' The centred layout allows up to 35 characters because it uses the full width.
 			If nombre_etiqueta.Length > 35 Then
@@ -329,11 +329,11 @@ Partial Public Class frm_imprimiretiquetas
 			End If
 
 			If (etq.Codigobarras) Then
-				nombre = rellenar(nombre)
-				nombre = "(" & nombre & ")"
+				codigobarras = rellenar(codigobarras)
+				codigobarras = "(" & codigobarras & ")"
 				x = e.PageSettings.PrintableArea.Width / 2
-				e.Graphics.DrawString(nombre, fuente_codigob_bold, Brushes.Black, x + 30, y, centrar_format)
-				y += e.Graphics.MeasureString(nombre, fuente_codigob_bold).Height
+				e.Graphics.DrawString(codigobarras, fuente_codigob_bold, Brushes.Black, x + 30, y, centrar_format)
+				y += e.Graphics.MeasureString(codigobarras, fuente_codigob_bold).Height
 				x = 0
 			End If
 			If (etq.Talla) Then

@@ -408,8 +408,8 @@ salta:
             Dim pos_grid As Integer = pos
 
             ' Here column 0 feeds the barcode and column 1 is the text printed as name.
-            Dim nombre As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(0).Value), "", grid_seleccion.Rows(pos_grid).Cells(0).Value)
-            Dim referencia As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(1).Value), "", grid_seleccion.Rows(pos_grid).Cells(1).Value)
+            Dim codigobarras As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(0).Value), "", grid_seleccion.Rows(pos_grid).Cells(0).Value)
+            Dim nombre As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(1).Value), "", grid_seleccion.Rows(pos_grid).Cells(1).Value)
             Dim pvp As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(4).Value), "", grid_seleccion.Rows(pos_grid).Cells(4).Value)
             ' An empty price is replaced before formatting, because FormatNumber needs a number.
             If pvp.Length = 0 Then
@@ -421,7 +421,7 @@ salta:
             If ETQ.Nombre Then
                 ' ant_y keeps growing across all copies, so each label is drawn below the previous
                 ' one.
-                ant_y = DibujarNombre(e.Graphics, referencia, Is_Tamfuente, nom_left, ant_y, 35)
+                ant_y = DibujarNombre(e.Graphics, nombre, Is_Tamfuente, nom_left, ant_y, 35)
             End If
             If ETQ.Pvp Then
                 e.Graphics.DrawString(pvp, Is_Tamfuente_Pvp, Brushes.Black, nom_left + 70, ant_y) 'pvp
@@ -429,10 +429,10 @@ salta:
             End If
 
             If ETQ.Codigobarras Then
-                nombre = Transliterar(nombre)
-                nombre = "*" + nombre + "*"
-                e.Graphics.DrawString(nombre, Is_Tamfuente_Barras_mini, Brushes.Black, nom_left + 70, ant_y)
-                ant_y = ant_y + e.Graphics.MeasureString(nombre, Is_Tamfuente_Barras_mini).Height 'nombre
+                codigobarras = Transliterar(codigobarras)
+                codigobarras = "*" + codigobarras + "*"
+                e.Graphics.DrawString(codigobarras, Is_Tamfuente_Barras_mini, Brushes.Black, nom_left + 70, ant_y)
+                ant_y = ant_y + e.Graphics.MeasureString(codigobarras, Is_Tamfuente_Barras_mini).Height
             End If
 
 
@@ -491,8 +491,8 @@ salta:
             Next
             Dim pos_grid As Integer = pos
 
-            Dim nombre As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(0).Value), "", grid_seleccion.Rows(pos_grid).Cells(0).Value)
-            Dim referencia As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(1).Value), "", grid_seleccion.Rows(pos_grid).Cells(1).Value)
+            Dim codigobarras As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(0).Value), "", grid_seleccion.Rows(pos_grid).Cells(0).Value)
+            Dim nombre As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(1).Value), "", grid_seleccion.Rows(pos_grid).Cells(1).Value)
             Dim pvp As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(4).Value), "", grid_seleccion.Rows(pos_grid).Cells(4).Value)
             If pvp.Length = 0 Then
                 pvp = TextosOcultos.Obtener(3437)
@@ -501,7 +501,7 @@ salta:
             pvp = FormatNumber(pvp, 2) & " " & moneda
 
             If ETQ.Nombre Then
-                ant_y = DibujarNombre(e.Graphics, referencia, Is_Tamfuente, nom_left, ant_y, 37)
+                ant_y = DibujarNombre(e.Graphics, nombre, Is_Tamfuente, nom_left, ant_y, 37)
             End If
             If ETQ.Pvp Then
                 e.Graphics.DrawString(pvp, Is_Tamfuente_Pvp, Brushes.Black, nom_left + 70, ant_y) 'pvp
@@ -509,10 +509,10 @@ salta:
             End If
 
             If ETQ.Codigobarras Then
-                nombre = Transliterar(nombre)
-                nombre = "*" + nombre + "*"
-                e.Graphics.DrawString(nombre, Is_Tamfuente_Barras_mini, Brushes.Black, nom_left + 70, ant_y)
-                ant_y = ant_y + e.Graphics.MeasureString(nombre, Is_Tamfuente_Barras_mini).Height 'nombre
+                codigobarras = Transliterar(codigobarras)
+                codigobarras = "*" + codigobarras + "*"
+                e.Graphics.DrawString(codigobarras, Is_Tamfuente_Barras_mini, Brushes.Black, nom_left + 70, ant_y)
+                ant_y = ant_y + e.Graphics.MeasureString(codigobarras, Is_Tamfuente_Barras_mini).Height
             End If
 
 
