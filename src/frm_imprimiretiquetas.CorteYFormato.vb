@@ -94,8 +94,8 @@ Partial Public Class frm_imprimiretiquetas
         atras = True
 
         Dim y0_desplazado As Single
-        Dim v0 As Single = 10
-        Dim y_desplazado As Single = 25
+        Dim tamano_texto As Single = 10
+        Dim tamano_barras As Single = 25
         Dim deQue_Registro As Integer = 1
 
         deQue_Registro = Val(Me.txt_empezar.Text)
@@ -105,17 +105,17 @@ Partial Public Class frm_imprimiretiquetas
         ' Each setting is scaled by 3.78 and rounded to the nearest integer, e.g. 10 becomes 38.
         x_desplazado0 = Me.ETQ.D * 3.78
 
-        Dim Centrado_codigoBarras As Integer
-        Dim Centrado_Pvp As Integer
-        Dim Centrado_Color, Centrado_Talla As Integer
+        Dim margen_izquierdo As Integer
+        Dim margen_superior As Integer
+        Dim Centrado_Color, separacion_columnas As Integer
 
         Dim separacion As Integer
 
-        Centrado_codigoBarras = Me.ETQ.A * 3.78
-        Centrado_Pvp = Me.ETQ.C * 3.78
+        margen_izquierdo = Me.ETQ.A * 3.78
+        margen_superior = Me.ETQ.C * 3.78
 
         Centrado_Color = Me.ETQ.F * 3.78
-        Centrado_Talla = Me.ETQ.B * 3.78
+        separacion_columnas = Me.ETQ.B * 3.78
 
         separacion = Me.ETQ.E * 3.78
         Dim anchoPapel As Integer
@@ -137,36 +137,36 @@ Partial Public Class frm_imprimiretiquetas
         ' Usable width per label: paper width less both offsets and the gaps between columns,
         ' shared by the columns. Example: paper 210, A 5, D 5, B 3, 3 columns: (794 - 19 - 19 -
         ' 22) / 3 = 244.67. Columnas must be at least 1.
-        anchoB = (anchoPapel - Centrado_codigoBarras - x_desplazado0 - ((iEtiquetasorizonal - 1) * Centrado_Talla)) / iEtiquetasorizonal
+        anchoB = (anchoPapel - margen_izquierdo - x_desplazado0 - ((iEtiquetasorizonal - 1) * separacion_columnas)) / iEtiquetasorizonal
 
         ' Label width picks the font sizes. Below 150 gives text 9 and barcode 15. From 150 to 300
         ' gives text 10 and barcode 25. Above 300 gives text 13 and barcode 20. The 244.67 example
         ' gets 10 and 25.
         If anchoB >= 150 Then
-            y0_desplazado = (y0_desplazado + Centrado_Pvp)
-            v0 = "10"
+            y0_desplazado = (y0_desplazado + margen_superior)
+            tamano_texto = "10"
         ElseIf anchoB < 150 Then
-            y0_desplazado = (y0_desplazado + Centrado_Pvp)
-            v0 = "9"
-            y_desplazado = "15"
+            y0_desplazado = (y0_desplazado + margen_superior)
+            tamano_texto = "9"
+            tamano_barras = "15"
         End If
 
         If anchoB > 300 Then
-            y0_desplazado = (y0_desplazado + Centrado_Pvp)
-            v0 = "13"
-            y_desplazado = "20"
+            y0_desplazado = (y0_desplazado + margen_superior)
+            tamano_texto = "13"
+            tamano_barras = "20"
 
             margen_centrar = margen_centrar - 10
 
         End If
 
-        Dim miFuente0 As New System.Drawing.Font("Courier New", v0, FontStyle.Regular)
-        Dim miFuente1 As New System.Drawing.Font("Courier New", v0 - 2, FontStyle.Regular)
-        Dim miFuente3 As New System.Drawing.Font("Courier New", v0 - 2, FontStyle.Bold)
-        Dim miFuente2 As New System.Drawing.Font("Courier New", v0, FontStyle.Bold)
+        Dim miFuente0 As New System.Drawing.Font("Courier New", tamano_texto, FontStyle.Regular)
+        Dim miFuente1 As New System.Drawing.Font("Courier New", tamano_texto - 2, FontStyle.Regular)
+        Dim miFuente3 As New System.Drawing.Font("Courier New", tamano_texto - 2, FontStyle.Bold)
+        Dim miFuente2 As New System.Drawing.Font("Courier New", tamano_texto, FontStyle.Bold)
 
-        Dim miFuentetalla0 As New System.Drawing.Font("Courier New", y_desplazado, FontStyle.Regular)
-        Dim miFuentetalla As New System.Drawing.Font("Courier New", y_desplazado, FontStyle.Bold)
+        Dim miFuentetalla0 As New System.Drawing.Font("Courier New", tamano_barras, FontStyle.Regular)
+        Dim miFuentetalla As New System.Drawing.Font("Courier New", tamano_barras, FontStyle.Bold)
 
         ' The first row starts one text line below the top margin added above.
         y0_desplazado += miFuente0.GetHeight(e.Graphics)
@@ -213,7 +213,7 @@ Partial Public Class frm_imprimiretiquetas
             formatoNombre.LineAlignment = StringAlignment.Center
 
             'Primero la fila de nombres
-            x0_desplazado = 0 + Centrado_codigoBarras
+            x0_desplazado = 0 + margen_izquierdo
 
             ' Each field row walks the same labels again from posInicioFila, so name, barcode,
             ' price, and size/colour stack under each other in every column.
@@ -253,7 +253,7 @@ Partial Public Class frm_imprimiretiquetas
                                 e.Graphics.DrawString(nombreColocar, miFuente0, Brushes.Black, x0_desplazado, y0_desplazado)
                             End If
 
-                            x0_desplazado = x0_desplazado + anchoB + Centrado_Talla
+                            x0_desplazado = x0_desplazado + anchoB + separacion_columnas
 
                             iBarridoNombre = iBarridoNombre + 1
 
@@ -267,7 +267,7 @@ Partial Public Class frm_imprimiretiquetas
             posRegistro = posInicioFila
 
             y0_desplazado = y0_desplazado + 20
-            x0_desplazado = Centrado_codigoBarras
+            x0_desplazado = margen_izquierdo
 
             'Fila de codigos de barras
             If Me.ETQ.Codigobarras = True Then
@@ -305,7 +305,7 @@ Partial Public Class frm_imprimiretiquetas
                                 e.Graphics.DrawString(op, miFuentetalla0, Brushes.Black, x0_desplazado, y0_desplazado)
                             End If
 
-                            x0_desplazado = x0_desplazado + anchoB + Centrado_Talla
+                            x0_desplazado = x0_desplazado + anchoB + separacion_columnas
 
                             iBarraCodigos = iBarraCodigos + 1
 
@@ -321,14 +321,14 @@ Partial Public Class frm_imprimiretiquetas
 
             ' A barcode size of 15 marks the narrow layout, which leaves a 35 gap under the
             ' barcode instead of 40.
-            If y_desplazado = 15 Then
+            If tamano_barras = 15 Then
 
                 y0_desplazado = y0_desplazado + 35
-                x0_desplazado = 0 + Centrado_codigoBarras
+                x0_desplazado = 0 + margen_izquierdo
             Else
                 y0_desplazado = y0_desplazado + 40
 
-                x0_desplazado = 0 + Centrado_codigoBarras
+                x0_desplazado = 0 + margen_izquierdo
             End If
 
             If Me.ETQ.Pvp = True Then
@@ -370,7 +370,7 @@ Partial Public Class frm_imprimiretiquetas
                                 End If
                             End If
 
-                            x0_desplazado = x0_desplazado + anchoB + Centrado_Talla
+                            x0_desplazado = x0_desplazado + anchoB + separacion_columnas
 
                             Me.indice0_original = Me.indice0_original + 1
                         End If
@@ -387,7 +387,7 @@ Partial Public Class frm_imprimiretiquetas
             posRegistro = posInicioFila
 
             y0_desplazado = y0_desplazado + 15
-            x0_desplazado = 0 + Centrado_codigoBarras
+            x0_desplazado = 0 + margen_izquierdo
 
             'Sacamos del grid la información de Color y talla
             If Me.ETQ.Talla = True Or Me.ETQ.Color = True Then
@@ -438,7 +438,7 @@ Partial Public Class frm_imprimiretiquetas
                             Else
                                 e.Graphics.DrawString(TallaColor, miFuente1, Brushes.Black, x0_desplazado + 40, y0_desplazado)
                             End If
-                            x0_desplazado = x0_desplazado + anchoB + Centrado_Talla
+                            x0_desplazado = x0_desplazado + anchoB + separacion_columnas
                             ibarraTallaColor = ibarraTallaColor + 1
                         End If
                     End If
