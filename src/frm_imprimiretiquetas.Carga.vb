@@ -207,16 +207,13 @@ Partial Public Class frm_imprimiretiquetas
 
     Private Sub ClickBoton_Imp(sender As Object, obj As ObjetoPanel)
 
-        Dim obj_panel As New ObjetoPanel
-        obj_panel = obj
-
-        Dim id_imp As Integer = obj_panel.Valor
+        Dim id_imp As Integer = obj.Valor
 
         ' The printer id is kept here as text through implicit conversion.
         idImpresora = id_imp
 
         ' The label shows the button text built from the type and model, not imp_nombre.
-        lblNomEtiqueta.Text = obj_panel.TextoBoton
+        lblNomEtiqueta.Text = obj.TextoBoton
         cargaretiqueta(id_imp)
 
 
