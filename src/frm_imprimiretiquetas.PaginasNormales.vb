@@ -34,7 +34,7 @@ Partial Public Class frm_imprimiretiquetas
         Dim goEtiqueta As Boolean = True
         Dim sigPagin As Boolean = True
         Dim nom_left As Integer
-        Dim cod As Single
+        Dim pos_top As Single
 
         Dim Is_fuente_a As Single = 8
         Dim ant_y As Single = 17
@@ -79,14 +79,14 @@ Partial Public Class frm_imprimiretiquetas
 
         ' The base font size depends on whether a column is at least 150 units wide.
         If col_max >= 150 Then
-            cod = cod + derper
+            pos_top = pos_top + derper
             Is_fuente_a = TextosOcultos.Obtener(4410)
         ElseIf col_max < 150 Then
-            cod = cod + derper
+            pos_top = pos_top + derper
             Is_fuente_a = TextosOcultos.Obtener(4404)
         End If
         If col_max > 300 Then
-            cod = cod + derper
+            pos_top = pos_top + derper
             limite_r = limite_r - 10
         End If
 
@@ -97,9 +97,9 @@ Partial Public Class frm_imprimiretiquetas
         Dim Is_Tamfuente_P_n As New Font(TextosOcultos.Obtener(21090), Is_fuente_a, FontStyle.Bold)
         Dim Is_Tamfuente_Barras As New Font(TextosOcultos.Obtener(21105), ant_y, FontStyle.Regular)
         Dim Is_Tamfuente_Barrasb As New Font(TextosOcultos.Obtener(21105), ant_y, FontStyle.Bold)
-        ' cod is the running vertical position of the current band; the first band starts one
+        ' pos_top is the running vertical position of the current band; the first band starts one
         ' line height of the name font below the top margin added above.
-        cod += Is_Tamfuente.GetHeight(e.Graphics)
+        pos_top += Is_Tamfuente.GetHeight(e.Graphics)
 
         Dim nombre, pvp, codigo, talla_txt, color_txt As String
         nombre = "" : pvp = "" : codigo = "" : talla_txt = "" : color_txt = ""
@@ -165,9 +165,9 @@ Partial Public Class frm_imprimiretiquetas
                                 End If
                             End If
                             If ETQ.Nombre_negrita Then
-                                e.Graphics.DrawString(txt_small, Is_Tamfuente_P_n, Brushes.Black, pos_left, cod) 'nombre
+                                e.Graphics.DrawString(txt_small, Is_Tamfuente_P_n, Brushes.Black, pos_left, pos_top) 'nombre
                             Else
-                                e.Graphics.DrawString(txt_small, Is_Tamfuente, Brushes.Black, pos_left, cod) 'nombre
+                                e.Graphics.DrawString(txt_small, Is_Tamfuente, Brushes.Black, pos_left, pos_top) 'nombre
                             End If
                             pos_left = pos_left + col_max + altper
                             pvpstopes = pvpstopes + 1
@@ -180,7 +180,7 @@ Partial Public Class frm_imprimiretiquetas
             Next
             posi = cont_col
             '************************************  codigos
-            cod = cod + 10
+            pos_top = pos_top + 10
             pos_left = izqper
             If ETQ.Codigobarras Then
                 For index = 1 To tipo_p
@@ -209,9 +209,9 @@ Partial Public Class frm_imprimiretiquetas
 salta:
                         If topes < cont_total Then
                             If ETQ.Codigobarras_negrita Then
-                                e.Graphics.DrawString(tem2, Is_Tamfuente_Barrasb, Brushes.Black, pos_left, cod)
+                                e.Graphics.DrawString(tem2, Is_Tamfuente_Barrasb, Brushes.Black, pos_left, pos_top)
                             Else
-                                e.Graphics.DrawString(tem2, Is_Tamfuente_Barras, Brushes.Black, pos_left, cod)
+                                e.Graphics.DrawString(tem2, Is_Tamfuente_Barras, Brushes.Black, pos_left, pos_top)
                             End If
                             pos_left = pos_left + col_max + altper
                             topes = topes + 1
@@ -228,10 +228,10 @@ salta:
 
             '****************************** pvp
             If ant_y = 15 Then
-                cod = cod + 20
+                pos_top = pos_top + 20
                 pos_left = 0 + izqper
             Else
-                cod = cod + 25
+                pos_top = pos_top + 25
                 pos_left = 0 + izqper
             End If
 
@@ -256,15 +256,15 @@ salta:
                                 pvp = FormatNumber(pvp, 2) & " " & moneda
                                 If ETQ.Pvp_negrita Then
                                     If asi < 0 Then
-                                        e.Graphics.DrawString(pvp, Is_Tamfuente_P_n, Brushes.Black, pos_left + 30, cod)
+                                        e.Graphics.DrawString(pvp, Is_Tamfuente_P_n, Brushes.Black, pos_left + 30, pos_top)
                                     Else
-                                        e.Graphics.DrawString(pvp, Is_Tamfuente_P_n, Brushes.Black, pos_left + 30, cod)
+                                        e.Graphics.DrawString(pvp, Is_Tamfuente_P_n, Brushes.Black, pos_left + 30, pos_top)
                                     End If
                                 Else
                                     If asi < 0 Then
-                                        e.Graphics.DrawString(pvp, Is_Tamfuente_P_n, Brushes.Black, pos_left + 30, cod)
+                                        e.Graphics.DrawString(pvp, Is_Tamfuente_P_n, Brushes.Black, pos_left + 30, pos_top)
                                     Else
-                                        e.Graphics.DrawString(pvp, Is_Tamfuente, Brushes.Black, pos_left + 30, cod)
+                                        e.Graphics.DrawString(pvp, Is_Tamfuente, Brushes.Black, pos_left + 30, pos_top)
 
                                     End If
                                 End If
@@ -288,7 +288,7 @@ salta:
             posi = cont_col
 
             '************************************** tallas y colores
-            cod = cod + 10
+            pos_top = pos_top + 10
             pos_left = 0 + izqper
 
             If ETQ.Talla Or ETQ.Color Then
@@ -335,9 +335,9 @@ salta:
                         If tallastop < cont_total Then
                             ' One bold flag is enough to make the whole size/colour line bold.
                             If ETQ.Talla_negrita Or ETQ.Color_negrita Then
-                                e.Graphics.DrawString(tem, Is_Tamfuente_pequeb, Brushes.Black, pos_left + 30, cod)
+                                e.Graphics.DrawString(tem, Is_Tamfuente_pequeb, Brushes.Black, pos_left + 30, pos_top)
                             Else
-                                e.Graphics.DrawString(tem, Is_Tamfuente_peq, Brushes.Black, pos_left + 30, cod)
+                                e.Graphics.DrawString(tem, Is_Tamfuente_peq, Brushes.Black, pos_left + 30, pos_top)
                             End If
                             pos_left = pos_left + col_max + altper
                             tallastop = tallastop + 1
@@ -352,7 +352,7 @@ salta:
                 Next
             End If
 
-            cod = cod + 10
+            pos_top = pos_top + 10
             ' Move to the first slot of the next row.
             posi = cont_col + tipo_p
             index = 1
