@@ -34,7 +34,7 @@ Partial Public Class frm_imprimiretiquetas
         Dim goEtiqueta As Boolean = True
         Dim sigPagin As Boolean = True
         Dim nom_left As Integer
-        Dim cod As Single
+        Dim pos_top As Single
 
         Dim Is_fuente_a As Single = 8
         Dim ant_y As Single = 17
@@ -79,27 +79,27 @@ Partial Public Class frm_imprimiretiquetas
 
         ' The base font size depends on whether a column is at least 150 units wide.
         If col_max >= 150 Then
-            cod = cod + derper
-            Is_fuente_a = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4410)
+            pos_top = pos_top + derper
+            Is_fuente_a = TextosOcultos.Obtener(4410)
         ElseIf col_max < 150 Then
-            cod = cod + derper
-            Is_fuente_a = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(4404)
+            pos_top = pos_top + derper
+            Is_fuente_a = TextosOcultos.Obtener(4404)
         End If
         If col_max > 300 Then
-            cod = cod + derper
+            pos_top = pos_top + derper
             limite_r = limite_r - 10
         End If
 
 
-        Dim Is_Tamfuente As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), Is_fuente_a, FontStyle.Regular)
-        Dim Is_Tamfuente_peq As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), Is_fuente_a - 2, FontStyle.Regular)
-        Dim Is_Tamfuente_pequeb As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), Is_fuente_a - 2, FontStyle.Bold)
-        Dim Is_Tamfuente_P_n As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), Is_fuente_a, FontStyle.Bold)
-        Dim Is_Tamfuente_Barras As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), ant_y, FontStyle.Regular)
-        Dim Is_Tamfuente_Barrasb As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), ant_y, FontStyle.Bold)
-        ' cod is the running vertical position of the current band; the first band starts one
+        Dim Is_Tamfuente As New Font(TextosOcultos.Obtener(21090), Is_fuente_a, FontStyle.Regular)
+        Dim Is_Tamfuente_peq As New Font(TextosOcultos.Obtener(21090), Is_fuente_a - 2, FontStyle.Regular)
+        Dim Is_Tamfuente_pequeb As New Font(TextosOcultos.Obtener(21090), Is_fuente_a - 2, FontStyle.Bold)
+        Dim Is_Tamfuente_P_n As New Font(TextosOcultos.Obtener(21090), Is_fuente_a, FontStyle.Bold)
+        Dim Is_Tamfuente_Barras As New Font(TextosOcultos.Obtener(21105), ant_y, FontStyle.Regular)
+        Dim Is_Tamfuente_Barrasb As New Font(TextosOcultos.Obtener(21105), ant_y, FontStyle.Bold)
+        ' pos_top is the running vertical position of the current band; the first band starts one
         ' line height of the name font below the top margin added above.
-        cod += Is_Tamfuente.GetHeight(e.Graphics)
+        pos_top += Is_Tamfuente.GetHeight(e.Graphics)
 
         Dim nombre, pvp, codigo, talla_txt, color_txt As String
         nombre = "" : pvp = "" : codigo = "" : talla_txt = "" : color_txt = ""
@@ -112,7 +112,7 @@ Partial Public Class frm_imprimiretiquetas
         ' blank.
         For Each dr As DataGridViewRow In grid_seleccion.Rows
             Dim buscar As Integer
-            buscar = dr.Cells(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(31528)).Value
+            buscar = dr.Cells(TextosOcultos.Obtener(31528)).Value
             posrow = posrow + buscar
 
         Next
@@ -165,9 +165,9 @@ Partial Public Class frm_imprimiretiquetas
                                 End If
                             End If
                             If ETQ.Nombre_negrita Then
-                                e.Graphics.DrawString(txt_small, Is_Tamfuente_P_n, Brushes.Black, pos_left, cod) 'nombre
+                                e.Graphics.DrawString(txt_small, Is_Tamfuente_P_n, Brushes.Black, pos_left, pos_top) 'nombre
                             Else
-                                e.Graphics.DrawString(txt_small, Is_Tamfuente, Brushes.Black, pos_left, cod) 'nombre
+                                e.Graphics.DrawString(txt_small, Is_Tamfuente, Brushes.Black, pos_left, pos_top) 'nombre
                             End If
                             pos_left = pos_left + col_max + altper
                             pvpstopes = pvpstopes + 1
@@ -180,7 +180,7 @@ Partial Public Class frm_imprimiretiquetas
             Next
             posi = cont_col
             '************************************  codigos
-            cod = cod + 10
+            pos_top = pos_top + 10
             pos_left = izqper
             If ETQ.Codigobarras Then
                 For index = 1 To tipo_p
@@ -209,9 +209,9 @@ Partial Public Class frm_imprimiretiquetas
 salta:
                         If topes < cont_total Then
                             If ETQ.Codigobarras_negrita Then
-                                e.Graphics.DrawString(tem2, Is_Tamfuente_Barrasb, Brushes.Black, pos_left, cod)
+                                e.Graphics.DrawString(tem2, Is_Tamfuente_Barrasb, Brushes.Black, pos_left, pos_top)
                             Else
-                                e.Graphics.DrawString(tem2, Is_Tamfuente_Barras, Brushes.Black, pos_left, cod)
+                                e.Graphics.DrawString(tem2, Is_Tamfuente_Barras, Brushes.Black, pos_left, pos_top)
                             End If
                             pos_left = pos_left + col_max + altper
                             topes = topes + 1
@@ -228,10 +228,10 @@ salta:
 
             '****************************** pvp
             If ant_y = 15 Then
-                cod = cod + 20
+                pos_top = pos_top + 20
                 pos_left = 0 + izqper
             Else
-                cod = cod + 25
+                pos_top = pos_top + 25
                 pos_left = 0 + izqper
             End If
 
@@ -256,15 +256,15 @@ salta:
                                 pvp = FormatNumber(pvp, 2) & " " & moneda
                                 If ETQ.Pvp_negrita Then
                                     If asi < 0 Then
-                                        e.Graphics.DrawString(pvp, Is_Tamfuente_P_n, Brushes.Black, pos_left + 30, cod)
+                                        e.Graphics.DrawString(pvp, Is_Tamfuente_P_n, Brushes.Black, pos_left + 30, pos_top)
                                     Else
-                                        e.Graphics.DrawString(pvp, Is_Tamfuente_P_n, Brushes.Black, pos_left + 30, cod)
+                                        e.Graphics.DrawString(pvp, Is_Tamfuente_P_n, Brushes.Black, pos_left + 30, pos_top)
                                     End If
                                 Else
                                     If asi < 0 Then
-                                        e.Graphics.DrawString(pvp, Is_Tamfuente_P_n, Brushes.Black, pos_left + 30, cod)
+                                        e.Graphics.DrawString(pvp, Is_Tamfuente_P_n, Brushes.Black, pos_left + 30, pos_top)
                                     Else
-                                        e.Graphics.DrawString(pvp, Is_Tamfuente, Brushes.Black, pos_left + 30, cod)
+                                        e.Graphics.DrawString(pvp, Is_Tamfuente, Brushes.Black, pos_left + 30, pos_top)
 
                                     End If
                                 End If
@@ -288,7 +288,7 @@ salta:
             posi = cont_col
 
             '************************************** tallas y colores
-            cod = cod + 10
+            pos_top = pos_top + 10
             pos_left = 0 + izqper
 
             If ETQ.Talla Or ETQ.Color Then
@@ -324,7 +324,7 @@ salta:
                                 If color_txt.Length > 0 Then
                                     ' Colour is appended after the size with a separator. With
                                     ' size off or empty, the text starts with the separator.
-                                    tem = tem + A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(45000) + color_txt
+                                    tem = tem + TextosOcultos.Obtener(45000) + color_txt
                                 End If
                             End If
                         Else
@@ -335,9 +335,9 @@ salta:
                         If tallastop < cont_total Then
                             ' One bold flag is enough to make the whole size/colour line bold.
                             If ETQ.Talla_negrita Or ETQ.Color_negrita Then
-                                e.Graphics.DrawString(tem, Is_Tamfuente_pequeb, Brushes.Black, pos_left + 30, cod)
+                                e.Graphics.DrawString(tem, Is_Tamfuente_pequeb, Brushes.Black, pos_left + 30, pos_top)
                             Else
-                                e.Graphics.DrawString(tem, Is_Tamfuente_peq, Brushes.Black, pos_left + 30, cod)
+                                e.Graphics.DrawString(tem, Is_Tamfuente_peq, Brushes.Black, pos_left + 30, pos_top)
                             End If
                             pos_left = pos_left + col_max + altper
                             tallastop = tallastop + 1
@@ -352,7 +352,7 @@ salta:
                 Next
             End If
 
-            cod = cod + 10
+            pos_top = pos_top + 10
             ' Move to the first slot of the next row.
             posi = cont_col + tipo_p
             index = 1
@@ -373,14 +373,14 @@ salta:
     Private Sub PageNomrmalC(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
         Dim asi As Integer = 0
 
-        Dim Is_Tamfuente As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 10, FontStyle.Regular)
-        Dim Is_Tamfuente_Barras As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 20, FontStyle.Regular)
-        Dim Is_Tamfuente_Barrasb As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 20, FontStyle.Bold)
-        Dim Is_Tamfuente_Pvp As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 30, FontStyle.Bold)
-        Dim Is_Tamfuente_peq As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 10, FontStyle.Regular)
-        Dim Is_Tamfuente_pequeb As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 10, FontStyle.Bold)
-        Dim Is_Tamfuente_Barras_mini As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), 20, FontStyle.Regular)
-        Dim Is_Tamfuente_Barras_miniB As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), 20, FontStyle.Bold)
+        Dim Is_Tamfuente As New Font(TextosOcultos.Obtener(21090), 10, FontStyle.Regular)
+        Dim Is_Tamfuente_Barras As New Font(TextosOcultos.Obtener(21090), 20, FontStyle.Regular)
+        Dim Is_Tamfuente_Barrasb As New Font(TextosOcultos.Obtener(21090), 20, FontStyle.Bold)
+        Dim Is_Tamfuente_Pvp As New Font(TextosOcultos.Obtener(21090), 30, FontStyle.Bold)
+        Dim Is_Tamfuente_peq As New Font(TextosOcultos.Obtener(21090), 10, FontStyle.Regular)
+        Dim Is_Tamfuente_pequeb As New Font(TextosOcultos.Obtener(21090), 10, FontStyle.Bold)
+        Dim Is_Tamfuente_Barras_mini As New Font(TextosOcultos.Obtener(21105), 20, FontStyle.Regular)
+        Dim Is_Tamfuente_Barras_miniB As New Font(TextosOcultos.Obtener(21105), 20, FontStyle.Bold)
 
         Dim ant_y As Single = 5
         Dim nom_left As Single = 0
@@ -393,7 +393,7 @@ salta:
             Dim pos As Integer = 0
             For Each dr As DataGridViewRow In grid_seleccion.Rows
                 Dim buscar As Integer
-                buscar = dr.Cells(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(31528)).Value
+                buscar = dr.Cells(TextosOcultos.Obtener(31528)).Value
 
                 posrow = posrow + buscar
                 ' Example: with quantities 2 and 3, counter values 0 and 1 pick row 0 and values 2
@@ -408,12 +408,12 @@ salta:
             Dim pos_grid As Integer = pos
 
             ' Here column 0 feeds the barcode and column 1 is the text printed as name.
-            Dim nombre As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(0).Value), "", grid_seleccion.Rows(pos_grid).Cells(0).Value)
-            Dim referencia As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(1).Value), "", grid_seleccion.Rows(pos_grid).Cells(1).Value)
+            Dim codigobarras As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(0).Value), "", grid_seleccion.Rows(pos_grid).Cells(0).Value)
+            Dim nombre As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(1).Value), "", grid_seleccion.Rows(pos_grid).Cells(1).Value)
             Dim pvp As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(4).Value), "", grid_seleccion.Rows(pos_grid).Cells(4).Value)
             ' An empty price is replaced before formatting, because FormatNumber needs a number.
             If pvp.Length = 0 Then
-                pvp = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(3437)
+                pvp = TextosOcultos.Obtener(3437)
             End If
 
             pvp = FormatNumber(pvp, 2) & " " & moneda
@@ -421,7 +421,7 @@ salta:
             If ETQ.Nombre Then
                 ' ant_y keeps growing across all copies, so each label is drawn below the previous
                 ' one.
-                ant_y = Prueba_nombre(e.Graphics, referencia, Is_Tamfuente, nom_left, ant_y, 35)
+                ant_y = DibujarNombre(e.Graphics, nombre, Is_Tamfuente, nom_left, ant_y, 35)
             End If
             If ETQ.Pvp Then
                 e.Graphics.DrawString(pvp, Is_Tamfuente_Pvp, Brushes.Black, nom_left + 70, ant_y) 'pvp
@@ -429,15 +429,15 @@ salta:
             End If
 
             If ETQ.Codigobarras Then
-                nombre = Transliterar(nombre)
-                nombre = "*" + nombre + "*"
-                e.Graphics.DrawString(nombre, Is_Tamfuente_Barras_mini, Brushes.Black, nom_left + 70, ant_y)
-                ant_y = ant_y + e.Graphics.MeasureString(nombre, Is_Tamfuente_Barras_mini).Height 'nombre
+                codigobarras = Transliterar(codigobarras)
+                codigobarras = "*" + codigobarras + "*"
+                e.Graphics.DrawString(codigobarras, Is_Tamfuente_Barras_mini, Brushes.Black, nom_left + 70, ant_y)
+                ant_y = ant_y + e.Graphics.MeasureString(codigobarras, Is_Tamfuente_Barras_mini).Height
             End If
 
 
             If ETQ.Nombre = False And ETQ.Pvp = False And ETQ.Codigobarras Then
-                Dim txt As String = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29634)
+                Dim txt As String = TextosOcultos.Obtener(29634)
                 e.Graphics.DrawString(txt, Is_Tamfuente, Brushes.Black, 0, ant_y)
                 ant_y = ant_y + e.Graphics.MeasureString(txt, Is_Tamfuente).Height
             End If
@@ -451,7 +451,7 @@ salta:
 
 
         ' HasMorePages is never set in this method, so the print job ends after this page.
-        e.Graphics.DrawString(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(6152), Is_Tamfuente_Barras_mini, Brushes.Black, 0, ant_y + 60)
+        e.Graphics.DrawString(TextosOcultos.Obtener(6152), Is_Tamfuente_Barras_mini, Brushes.Black, 0, ant_y + 60)
 
     End Sub
     ''' <summary>
@@ -459,14 +459,14 @@ salta:
     ''' </summary>
     Private Sub PageNomrmalD(sender As Object, e As System.Drawing.Printing.PrintPageEventArgs)
         Dim asi As Integer = 0
-        Dim Is_Tamfuente As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 10, FontStyle.Regular)
-        Dim Is_Tamfuente_Barras As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 15, FontStyle.Regular)
-        Dim Is_Tamfuente_Barrasb As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 15, FontStyle.Bold)
-        Dim Is_Tamfuente_Pvp As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 30, FontStyle.Bold)
-        Dim Is_Tamfuente_peq As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 10, FontStyle.Regular)
-        Dim Is_Tamfuente_pequeb As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21090), 10, FontStyle.Bold)
-        Dim Is_Tamfuente_Barras_mini As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), 20, FontStyle.Regular)
-        Dim Is_Tamfuente_Barras_miniB As New Font(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(21105), 20, FontStyle.Bold)
+        Dim Is_Tamfuente As New Font(TextosOcultos.Obtener(21090), 10, FontStyle.Regular)
+        Dim Is_Tamfuente_Barras As New Font(TextosOcultos.Obtener(21090), 15, FontStyle.Regular)
+        Dim Is_Tamfuente_Barrasb As New Font(TextosOcultos.Obtener(21090), 15, FontStyle.Bold)
+        Dim Is_Tamfuente_Pvp As New Font(TextosOcultos.Obtener(21090), 30, FontStyle.Bold)
+        Dim Is_Tamfuente_peq As New Font(TextosOcultos.Obtener(21090), 10, FontStyle.Regular)
+        Dim Is_Tamfuente_pequeb As New Font(TextosOcultos.Obtener(21090), 10, FontStyle.Bold)
+        Dim Is_Tamfuente_Barras_mini As New Font(TextosOcultos.Obtener(21105), 20, FontStyle.Regular)
+        Dim Is_Tamfuente_Barras_miniB As New Font(TextosOcultos.Obtener(21105), 20, FontStyle.Bold)
 
         Dim ant_y As Single = 5
         Dim nom_left As Single = 0
@@ -479,7 +479,7 @@ salta:
             Dim pos As Integer = 0
             For Each dr As DataGridViewRow In grid_seleccion.Rows
                 Dim buscar As Integer
-                buscar = dr.Cells(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(31528)).Value
+                buscar = dr.Cells(TextosOcultos.Obtener(31528)).Value
 
                 posrow = posrow + buscar
                 If posrow > contador_etiquetas Then
@@ -491,17 +491,17 @@ salta:
             Next
             Dim pos_grid As Integer = pos
 
-            Dim nombre As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(0).Value), "", grid_seleccion.Rows(pos_grid).Cells(0).Value)
-            Dim referencia As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(1).Value), "", grid_seleccion.Rows(pos_grid).Cells(1).Value)
+            Dim codigobarras As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(0).Value), "", grid_seleccion.Rows(pos_grid).Cells(0).Value)
+            Dim nombre As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(1).Value), "", grid_seleccion.Rows(pos_grid).Cells(1).Value)
             Dim pvp As String = IIf(IsNothing(grid_seleccion.Rows(pos_grid).Cells(4).Value), "", grid_seleccion.Rows(pos_grid).Cells(4).Value)
             If pvp.Length = 0 Then
-                pvp = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(3437)
+                pvp = TextosOcultos.Obtener(3437)
             End If
 
             pvp = FormatNumber(pvp, 2) & " " & moneda
 
             If ETQ.Nombre Then
-                ant_y = Prueba_nombre(e.Graphics, referencia, Is_Tamfuente, nom_left, ant_y, 37)
+                ant_y = DibujarNombre(e.Graphics, nombre, Is_Tamfuente, nom_left, ant_y, 37)
             End If
             If ETQ.Pvp Then
                 e.Graphics.DrawString(pvp, Is_Tamfuente_Pvp, Brushes.Black, nom_left + 70, ant_y) 'pvp
@@ -509,15 +509,15 @@ salta:
             End If
 
             If ETQ.Codigobarras Then
-                nombre = Transliterar(nombre)
-                nombre = "*" + nombre + "*"
-                e.Graphics.DrawString(nombre, Is_Tamfuente_Barras_mini, Brushes.Black, nom_left + 70, ant_y)
-                ant_y = ant_y + e.Graphics.MeasureString(nombre, Is_Tamfuente_Barras_mini).Height 'nombre
+                codigobarras = Transliterar(codigobarras)
+                codigobarras = "*" + codigobarras + "*"
+                e.Graphics.DrawString(codigobarras, Is_Tamfuente_Barras_mini, Brushes.Black, nom_left + 70, ant_y)
+                ant_y = ant_y + e.Graphics.MeasureString(codigobarras, Is_Tamfuente_Barras_mini).Height
             End If
 
 
             If ETQ.Nombre = False And ETQ.Pvp = False And ETQ.Codigobarras Then
-                Dim txt As String = A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(29634)
+                Dim txt As String = TextosOcultos.Obtener(29634)
                 e.Graphics.DrawString(txt, Is_Tamfuente, Brushes.Black, 0, ant_y)
                 ant_y = ant_y + e.Graphics.MeasureString(txt, Is_Tamfuente).Height
             End If
@@ -530,7 +530,7 @@ salta:
         End While
 
 
-        e.Graphics.DrawString(A.c3197ab54b7bfe1e86420a0d10b49d78c.c45d298c34e0b3f0b46fd4acbfe65949c(6152), Is_Tamfuente_Barras_mini, Brushes.Black, 0, ant_y + 60)
+        e.Graphics.DrawString(TextosOcultos.Obtener(6152), Is_Tamfuente_Barras_mini, Brushes.Black, 0, ant_y + 60)
 
     End Sub
 
@@ -538,7 +538,7 @@ salta:
     ''' Word-wraps texto to at most limite_caracteres per line and draws only the first two lines.
     ''' It returns the y just below the last drawn line.
     ''' </summary>
-    Private Function Prueba_nombre(ByVal gra As Graphics, ByVal texto As String, ByVal FuenteN As Font, ByVal posX As Single, ByVal posY As Single, ByVal limite_caracteres As Integer) As Single
+    Private Function DibujarNombre(ByVal gra As Graphics, ByVal texto As String, ByVal FuenteN As Font, ByVal posX As Single, ByVal posY As Single, ByVal limite_caracteres As Integer) As Single
         ' VB accepts typographic quotes as string delimiters, so this splits on a single space.
         ' Consecutive spaces produce empty words.
         Dim palabras() As String = texto.Split(” ”)
