@@ -2,7 +2,7 @@ Partial Public Class frmDiseñoFolio
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Never set; the save clears the window's slot Instancia (dise_oFolio.vb).
+    ''' Never set; the save clears the window's slot Instancia (frmDiseñoFolio.vb).
     ''' </summary>
     Shared _form As frmDiseñoFolio
 
