@@ -131,7 +131,7 @@ Partial Public Class frmDiseñoFolio
     Dim Reglamentada As Boolean
     Dim Formulariobusquedapadre As Form
     ' The printer column of the design's row, handed to each printer tile.
-    Dim ContCarac As String
+    Dim ImpresoraEtiqueta As String
     Dim IDProgramadorImpresoraLibre As String
     Dim SelControl As String
     Dim objDiseño As Object

@@ -18,11 +18,11 @@ Partial Public Class frmDiseñoFolio
     Public Sub CargarDatosIniciales()
         Dim TblEtiq As DataTableReader
         TblEtiq = ConexionBDAux.ConsultaBD_DataTableReader(My.Resources.Msg_LoadinTblEtiqXNumEtiq & gNumEtiqTexto & My.Resources.Msg_Tabla_tblEtiquetas)
-        ' With no matching row, gEtiqcodigo and ContCarac keep their previous values. A null code
-        ' becomes -1, and a null in the printer column gives ContCarac 1.
+        ' With no matching row, gEtiqcodigo and ImpresoraEtiqueta keep their previous values. A null
+        ' code becomes -1, and a null in the printer column gives ImpresoraEtiqueta 1.
         If TblEtiq.Read Then
             gEtiqcodigo = IIf(IsDBNull(TblEtiq.Item(My.Resources.Msg_etiqcodigo)), -1, TblEtiq.Item(My.Resources.Msg_etiqcodigo))
-            ContCarac = IIf(IsDBNull(TblEtiq.Item(My.Resources.Msg_etiqimpresora)), 1, TblEtiq.Item(My.Resources.Msg_etiqimpresora))
+            ImpresoraEtiqueta = IIf(IsDBNull(TblEtiq.Item(My.Resources.Msg_etiqimpresora)), 1, TblEtiq.Item(My.Resources.Msg_etiqimpresora))
         End If
         ' The reader is closed before the branches below open further queries.
         TblEtiq.Close()
@@ -312,9 +312,9 @@ Partial Public Class frmDiseñoFolio
             objpanel_Imp.MostrarImagen = False
             objpanel_Imp.VisibleLabel = False
 
-            ' Every printer panel carries its name together with the current ContCarac. ContCarac
-            ' must therefore be loaded before this list is built.
-            Dim objNombre As New Objpanel_nombreImpresora(ContCarac, NombreImpresora.ToString)
+            ' Every printer panel carries its name together with the current ImpresoraEtiqueta.
+            ' ImpresoraEtiqueta must therefore be loaded before this list is built.
+            Dim objNombre As New Objpanel_nombreImpresora(ImpresoraEtiqueta, NombreImpresora.ToString)
             objpanel_Imp.Valor = objNombre
 
             ' A handler is attached to each newly created panel, once per load of the list.

@@ -506,7 +506,7 @@ Partial Public Class frmDiseñoFolio
     Private Class Objpanel_nombreImpresora
         Public ReadOnly Property NombreImpresora As String
 
-        Public Sub New(ByVal ContCarac As String, ByVal NombreImpresora As String)
+        Public Sub New(ByVal ImpresoraEtiqueta As String, ByVal NombreImpresora As String)
             Me.NombreImpresora = NombreImpresora
         End Sub
     End Class
