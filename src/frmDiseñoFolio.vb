@@ -11,11 +11,11 @@ Partial Public Class frmDiseñoFolio
     Dim [Redim] As Redimensionar
     Dim ColorearForm As Colorear
     Dim discoEmpresa, procesadorEmpresa As String
-    Dim w_Factor_Redimension_W, w_Factor_Redimension_H As Double
-    Dim fuentetexto As String
+    Dim AnchoFormulario, AltoFormulario As Double
+    Dim idioma As String
     Dim discoProcesador As String
     Dim BDInformes As String
-    Dim usuario As Idiomas
+    Dim c_idioma As Idiomas
 
     Dim IdModulo As Long
 
@@ -72,7 +72,7 @@ Partial Public Class frmDiseñoFolio
         discoEmpresa = disco
         procesadorEmpresa = proc
         Me.Redim = tamaño
-        Me.fuentetexto = idiomaTrad
+        Me.idioma = idiomaTrad
         gNumEtiq = codigolista
         gNumEtiqTexto = CStr(codigolista)
         ' Joined with no separator added, e.g. "D:\" and "P1" give "D:\P1".
@@ -153,8 +153,8 @@ Partial Public Class frmDiseñoFolio
         [Redim].CambiarTamaño(Me, Me.Width, Me.Height, Screen.PrimaryScreen.WorkingArea.Width, Screen.PrimaryScreen.WorkingArea.Height, True)
 
         ' Read after scaling, so these hold the resized size, not the base layout size.
-        w_Factor_Redimension_W = Me.Width
-        w_Factor_Redimension_H = Me.Height
+        AnchoFormulario = Me.Width
+        AltoFormulario = Me.Height
 
         ' Replaces the initial True with the stored restriction for this form name on every
         ' launch.
@@ -164,13 +164,13 @@ Partial Public Class frmDiseñoFolio
 
 
     Private Sub Traducir()
-        ' The parameterless constructor never sets fuentetexto, and Nothing compares unequal to
+        ' The parameterless constructor never sets idioma, and Nothing compares unequal to
         ' "Español_Es", so that form is always translated.
-        If fuentetexto <> "Español_Es" Then
+        If idioma <> "Español_Es" Then
             resdimensionar = False
 
-            usuario = New Idiomas()
-            usuario.TraducirFormulario(conectadoExterno, Me)
+            c_idioma = New Idiomas()
+            c_idioma.TraducirFormulario(conectadoExterno, Me)
             resdimensionar = True
 
         End If
