@@ -90,14 +90,14 @@ Partial Public Class frmDiseñoFolio
         Dim columna_de_impres As Integer = etiquetas_impresas
         Dim columna_de_impres_talla As Integer = etiquetas_impresas
         Dim columna_de_impres_color As Integer = 0
-        Dim mi_codigo_barras As String
+        Dim texto_talla_color As String
         Dim etiq_por_fila As Integer = Val(txt_etiqxfila.Text)
         Dim pos_fila_print As Single = 0.0F
         Dim lineas_talla = bt_on_talla.Valor
         Dim lineas_color = bt_on_color.Valor
         Dim fuente_total As Single
-        Dim desplazamiento As Single = 10
-        Dim desplazamiento2 As Single = 25
+        Dim tamaño_fuente As Single = 10
+        Dim tamaño_fuente_codigo As Single = 25
 
 
         ' Each field is multiplied by 3.78 and stored in an Integer, so VB rounds it: 5 gives
@@ -122,28 +122,28 @@ Partial Public Class frmDiseñoFolio
         'comparamos y vemos que fuentes vamos a usar
         If anchoEtiq >= 150 Then
             fuente_total = fuente_total + pos_columna
-            desplazamiento = "8"
-            desplazamiento2 = "15"
+            tamaño_fuente = "8"
+            tamaño_fuente_codigo = "15"
         Else
             If anchoEtiq < 150 Then
                 fuente_total = fuente_total + pos_columna
-                desplazamiento = "7"
-                desplazamiento2 = "16"
+                tamaño_fuente = "7"
+                tamaño_fuente_codigo = "16"
 
             End If
         End If
         If anchoEtiq > 300 Then
             fuente_total = fuente_total + pos_columna
-            desplazamiento = "12"
-            desplazamiento2 = "19"
+            tamaño_fuente = "12"
+            tamaño_fuente_codigo = "19"
         End If
 
 
             'asignamos el tipo de fuente
-            Dim f As New Font("Arial", desplazamiento, FontStyle.Regular)
-            Dim fb As New Font("Arial", desplazamiento, FontStyle.Bold)
-            Dim f2 As New Font("Andale Mono (Bodoni MT)", desplazamiento2, FontStyle.Regular)
-            Dim f2b As New Font("Andale Mono (Bodoni MT)", desplazamiento2, FontStyle.Bold)
+            Dim f As New Font("Arial", tamaño_fuente, FontStyle.Regular)
+            Dim fb As New Font("Arial", tamaño_fuente, FontStyle.Bold)
+            Dim f2 As New Font("Andale Mono (Bodoni MT)", tamaño_fuente_codigo, FontStyle.Regular)
+            Dim f2b As New Font("Andale Mono (Bodoni MT)", tamaño_fuente_codigo, FontStyle.Bold)
             ' The first row starts one text-line height down; anything added to this value above
             ' is replaced here.
             fuente_total = f.GetHeight(e.Graphics)
@@ -206,7 +206,7 @@ Partial Public Class frmDiseñoFolio
             End If
             ' Only the 150 to 300 width band has a barcode size of 15, so only that band gets the
             ' shorter 35 gap below the barcode; the others get 50.
-            If desplazamiento2 = 15 Then
+            If tamaño_fuente_codigo = 15 Then
                 fuente_total = fuente_total + 35
                 pos_fila_print = 0 + ancho_posicion
 
@@ -237,14 +237,14 @@ Partial Public Class frmDiseñoFolio
 
             If lineas_talla = True Or lineas_color = True Then
                 If lineas_talla = True Then
-                    mi_codigo_barras = "TALLA: xxx"
+                    texto_talla_color = "TALLA: xxx"
                 Else
-                    mi_codigo_barras = ""
+                    texto_talla_color = ""
                 End If
                 If lineas_color = True Then
-                    mi_codigo_barras = mi_codigo_barras & "COLOR: xxx"
+                    texto_talla_color = texto_talla_color & "COLOR: xxx"
                 Else
-                    mi_codigo_barras = mi_codigo_barras
+                    texto_talla_color = texto_talla_color
                 End If
 
                 For i = 1 To Etiq_X_fila
@@ -253,10 +253,10 @@ Partial Public Class frmDiseñoFolio
                         ' is ticked.
                         If check_talla_neg.Checked Or check_color_neg.Checked Then
 
-                            e.Graphics.DrawString(mi_codigo_barras, fb, Brushes.Black, pos_fila_print, fuente_total)
+                            e.Graphics.DrawString(texto_talla_color, fb, Brushes.Black, pos_fila_print, fuente_total)
 
                         Else
-                            e.Graphics.DrawString(mi_codigo_barras, f, Brushes.Black, pos_fila_print, fuente_total)
+                            e.Graphics.DrawString(texto_talla_color, f, Brushes.Black, pos_fila_print, fuente_total)
 
                         End If
 
