@@ -171,18 +171,18 @@ Public Class frmDiseñoGondola
     End Sub
     Public Function obtenerNombreBD() As String
         'Obtengo el nombre de la BD con la que se estan cargando los datos
-        Dim nomibreBD As String = ""
+        Dim nombreBD As String = ""
         ' The name is the part of the file name before the first dot, upper-cased. For example,
         ' "C:\App\Datos.mdb" gives "DATOS".
         Dim matrizBD() As String = Split(IO.Path.GetFileName(ConexionBDPrincipal.DataSource), ".")
-        nomibreBD = matrizBD(0)
+        nombreBD = matrizBD(0)
 
         'Si el proveedor no es de acces pillamos la database
         If LCase(ConexionBDPrincipal.ConnectionString).Contains("northwind") Or LCase(ConexionBDPrincipal.ConnectionString).Contains("tpvdatos") Then
             ' For these connections the file name is replaced by the Database property.
-            nomibreBD = ConexionBDPrincipal.Database
+            nombreBD = ConexionBDPrincipal.Database
         End If
-        Return UCase(nomibreBD)
+        Return UCase(nombreBD)
     End Function
 #End Region
 
@@ -209,7 +209,7 @@ Public Class frmDiseñoGondola
     ''' <summary>
     ''' Only ever 1 in this form, and written as NUMEROCOPIAS on both insert and update.
     ''' </summary>
-    Dim NumeorCopias As Integer = 1 'Por instancia se cargan 1 copia
+    Dim NumeroCopias As Integer = 1 'Por instancia se cargan 1 copia
 #Enable Warning IDE1006 ' Estilos de nombres
 
     Friend WithEvents objpanel_Imp As ObjetoPanel
@@ -238,9 +238,9 @@ Public Class frmDiseñoGondola
                 txt_e.Visible = False
                 lb_distanciaetiquetas.Visible = False
             End If
-            NumeorCopias = 1
+            NumeroCopias = 1
             txt_e.Text = 0
-            CargarComboImpresoras()
+            CargarPanelImpresoras()
             Group_datos.Visible = False
             Group_impresora.Visible = False
             panelImpresoras.Visible = False
@@ -251,7 +251,7 @@ Public Class frmDiseñoGondola
         Else
             Group_impresora.Visible = True
             panelImpresoras.Visible = True
-            CargarComboImpresoras()
+            CargarPanelImpresoras()
             CargarDatosDiseñoGondola()
             cmd_modificar.Visible = True
             cmdGuardarDiseño.Visible = False
@@ -465,7 +465,7 @@ Public Class frmDiseñoGondola
         End If
     End Sub
 
-    Private Sub Check_NombreEtiqueta_neg_Click(sender As System.Object, e As System.EventArgs) Handles check_nombre_neg.CheckedChanged
+    Private Sub check_nombre_neg_Click(sender As System.Object, e As System.EventArgs) Handles check_nombre_neg.CheckedChanged
         If check_nombre_neg.Checked Then
             ' New Font(font, style) replaces the whole style, so Bold and Regular switch cleanly
             ' without adding other styles.
@@ -485,7 +485,7 @@ Public Class frmDiseñoGondola
 
     End Sub
 
-    Private Sub Check_NombreEtiqueta_neg_Click2(sender As System.Object, e As System.EventArgs) Handles check_pvp_neg.CheckedChanged
+    Private Sub check_pvp_neg_Click(sender As System.Object, e As System.EventArgs) Handles check_pvp_neg.CheckedChanged
         If check_pvp_neg.Checked Then
             txtLinea_pvp.Font = New Font(txtLinea_pvp.Font, System.Drawing.FontStyle.Bold)
         Else
@@ -493,7 +493,7 @@ Public Class frmDiseñoGondola
         End If
     End Sub
 
-    Private Sub Check_NombreEtiqueta_neg_Click3(sender As System.Object, e As System.EventArgs) Handles check_codigo_neg.CheckedChanged
+    Private Sub check_codigo_neg_Click(sender As System.Object, e As System.EventArgs) Handles check_codigo_neg.CheckedChanged
         If check_codigo_neg.Checked Then
             ' The barcode text keeps its barcode font family. Only the style changes.
             txtCodBarras.Font = New Font(txtCodBarras.Font, System.Drawing.FontStyle.Bold)
@@ -726,7 +726,7 @@ Public Class frmDiseñoGondola
             ' These fixed values are also written by the modify branch. Keep both branches in
             ' step.
             fila.Item("CODIGOETIQUETAALIADO") = "1"
-            fila.Item("NUMEROCOPIAS") = NumeorCopias
+            fila.Item("NUMEROCOPIAS") = NumeroCopias
             fila.Item("ALTURAL") = "1451"
             fila.Item("ALTURAN") = "1410"
             fila.Item("ALTURAL2") = "1451"
@@ -841,7 +841,7 @@ Public Class frmDiseñoGondola
             sCadena = sCadena & " DispositivoPorDefecto=" & dispositivoPorDefecto & ";"
             sCadena = sCadena & " POSICIONCOD=" & posicionCod & ";"
             sCadena = sCadena & " NumeridasXLinea=" & numeridasXLinea & ";"
-            sCadena = sCadena & " NUMEROCOPIAS=" & NumeorCopias & ";"
+            sCadena = sCadena & " NUMEROCOPIAS=" & NumeroCopias & ";"
             sCadena = sCadena & " ALTURAL=" & altural & ";"
             sCadena = sCadena & " ALTURAN=" & alturan & ";"
             sCadena = sCadena & " ALTURAL2=" & altural2 & ";"
@@ -863,7 +863,7 @@ Public Class frmDiseñoGondola
     End Sub
 
 
-    Private Sub CargarComboImpresoras()
+    Private Sub CargarPanelImpresoras()
         Dim numero As Integer = 0
         Dim objetosImpresoras As New List(Of Object)
 
@@ -898,7 +898,7 @@ Public Class frmDiseñoGondola
     Private Sub objpanel_Imp_ClickBoton(ByVal sender As System.Object, ByVal data As System.Object)
         Dim objPanel As New ObjetoPanel
         ' data is the ObjetoPanel that was pressed. Its Valor was set to a clImpresora in
-        ' CargarComboImpresoras.
+        ' CargarPanelImpresoras.
         objPanel = data
 
         Dim impresoraSeleccionada As clImpresora = objPanel.Valor
