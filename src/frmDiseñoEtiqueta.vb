@@ -530,7 +530,7 @@ Public Class frmDiseñoEtiqueta
         End If
     End Sub
 
-    Private Sub cmd_Editar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd_modificar.Click
+    Private Sub cmd_modificar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd_modificar.Click
         Boton_Si_Modificar()
         cmd_modificar.Visible = False
         cmdGuardarDiseño.Visible = True
@@ -541,13 +541,13 @@ Public Class frmDiseñoEtiqueta
             cmdGuardarDiseño.Visible = True
         End If
     End Sub
-    Private Sub cmd_guardar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdGuardarDiseño.Click
+    Private Sub cmdGuardarDiseño_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdGuardarDiseño.Click
         If txt_nombreetiqueta.Text.Length = 0 Then
             Dim CR As MsgBoxResult = MsgBox(Diccionario.Traducir(19808), MsgBoxStyle.OkOnly)
             txt_nombreetiqueta.Focus()
         Else
             Me.DialogResult = Windows.Forms.DialogResult.OK
-            cmdGuardar()
+            GuardarDiseño()
             cmd_modificar.Visible = True
             txt_nombreetiqueta.Text = ""
         End If
@@ -557,7 +557,7 @@ Public Class frmDiseñoEtiqueta
     'Guardamos el diseño de la etiqueta en la BD
     'si es nueva la insertamos, si no la modificamos
     '-----------------------------------------------------------
-    Private Sub cmdGuardar()
+    Private Sub GuardarDiseño()
         Dim cabeceraImprimir As String = ""
         Dim ultimoIdImagen As Integer
         Dim consulta As String
@@ -592,7 +592,7 @@ Public Class frmDiseñoEtiqueta
         Else
             ultimoIdImagen = 0
         End If
-        Dim ul As String = ultimoIdImagen + 1
+        Dim idNuevo As String = ultimoIdImagen + 1
 
         If modoEditar = Diccionario.Traducir(19995) Then 'nuevo
             'Añadimos los valores de condicion para guardar
@@ -607,7 +607,7 @@ Public Class frmDiseñoEtiqueta
             Dim j As Integer = 0
 
             'Dices el campo que quieres hacer insert
-            NewFila.Item(Diccionario.Traducir(20057)) = ul
+            NewFila.Item(Diccionario.Traducir(20057)) = idNuevo
             If txt_nombreetiqueta.Text = "" Then
                 Dim a1 As MsgBoxResult = MsgBox(Diccionario.Traducir(19808), MsgBoxStyle.OkOnly) 'introducir un nombre de diseño
             Else
@@ -720,7 +720,7 @@ Public Class frmDiseñoEtiqueta
             objcmdbuilAlbaran.Dispose()
             DA.Dispose()
             _BD.GrabacionBD(Diccionario.Traducir(20393))
-            lb_codigoetiqueta.Text = ul 'la plantilla nueva se modifica por su codigo
+            lb_codigoetiqueta.Text = idNuevo 'la plantilla nueva se modifica por su codigo
             cmdGuardarDiseño.Visible = False
         ElseIf modoEditar = Diccionario.Traducir(19378) Then 'modificar
             If bt_on_nombre.Valor = CBool(Diccionario.Traducir(5360)) Then
