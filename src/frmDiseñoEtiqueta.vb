@@ -69,9 +69,6 @@ Public Class frmDiseñoEtiqueta
         'Let me open the conexion sql server
         _BD = ConexionBD.AbrirConexion
         _ConexionGlobal = _BD._Conexion
-        _ConexionGlobal = _BD._Conexion
-        _ConexionGlobal = _BD._Conexion
-        _ConexionGlobal = _BD._Conexion
         _Master = obtenerNombreBD()
         _Redimensionar = New Redimensionar(_ConexionGlobal, _Disco, _Procesador)
         lanzarPrincipal()

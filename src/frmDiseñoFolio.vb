@@ -103,9 +103,6 @@ Partial Public Class frmDiseñoFolio
 
         ConexionBDAux = ConexionBD.AbrirConexion()
         Me.conectadoExterno = ConexionBDAux._conexion
-        Me.conectadoExterno = ConexionBDAux._conexion
-        Me.conectadoExterno = ConexionBDAux._conexion
-        Me.conectadoExterno = ConexionBDAux._conexion
         BDInformes = obtenerNombreBD()
         ' Needs the external connection set just above and the disk and processor read at the
         ' start.

@@ -73,9 +73,6 @@ Public Class frmDiseñoGondola
         AbroConexionInformes()
         ConexionBD_Detalle = ConexionBD.AbrirConexion()
         ConexionBDPrincipal = ConexionBD_Detalle._conexion
-        ConexionBDPrincipal = ConexionBD_Detalle._conexion
-        ConexionBDPrincipal = ConexionBD_Detalle._conexion
-        ConexionBDPrincipal = ConexionBD_Detalle._conexion
         BD_Informes = obtenerNombreBD()
 
         oRedimensionar = New Redimensionar(ConexionBDPrincipal, discoPrini, procesadorPrini)
