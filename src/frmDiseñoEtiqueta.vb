@@ -540,7 +540,7 @@ Public Class frmDiseñoEtiqueta
     End Sub
     Private Sub cmdGuardarDiseño_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdGuardarDiseño.Click
         If txt_nombreetiqueta.Text.Length = 0 Then
-            Dim CR As MsgBoxResult = MsgBox(Diccionario.Traducir(19808), MsgBoxStyle.OkOnly)
+            MsgBox(Diccionario.Traducir(19808), MsgBoxStyle.OkOnly)
             txt_nombreetiqueta.Focus()
         Else
             Me.DialogResult = Windows.Forms.DialogResult.OK
@@ -606,7 +606,7 @@ Public Class frmDiseñoEtiqueta
             'Dices el campo que quieres hacer insert
             NewFila.Item(Diccionario.Traducir(20057)) = idNuevo
             If txt_nombreetiqueta.Text = "" Then
-                Dim a1 As MsgBoxResult = MsgBox(Diccionario.Traducir(19808), MsgBoxStyle.OkOnly) 'introducir un nombre de diseño
+                MsgBox(Diccionario.Traducir(19808), MsgBoxStyle.OkOnly) 'introducir un nombre de diseño
             Else
                 NewFila.Item(Diccionario.Traducir(19474)) = IIf(IsDBNull(txt_nombreetiqueta.Text), txt_nombreetiqueta.Text, txt_nombreetiqueta.Text)
             End If
@@ -712,7 +712,7 @@ Public Class frmDiseñoEtiqueta
             NewFila.Item(Diccionario.Traducir(20355)) = Today.ToShortDateString
             NewFila.Item(Diccionario.Traducir(20366)) = Diccionario.Traducir(4383)
             DS.Rows.Add(NewFila)
-            Dim intNumFilas As Integer = DA.Update(DS)
+            DA.Update(DS)
             DS.Dispose()
             objcmdbuilAlbaran.Dispose()
             DA.Dispose()
@@ -841,7 +841,7 @@ Public Class frmDiseñoEtiqueta
         panelImpresoras.MostrarLista(variosArticulos)
     End Sub
     Private Sub BotonSeleccionado_Click(ByVal sender As System.Object, ByVal elemento As Object)
-        Dim objpanelSeleccionado As New ObjetoPanel
+        Dim objpanelSeleccionado As ObjetoPanel
         'leer el objeto cargado en el objetopanel creado anteriormente
         objpanelSeleccionado = CType(elemento, ObjetoPanel) 'Convertir el objeto a ObjetoPanel
         Dim impresora_seleccionada As ImpresorasSelecionadas = objpanelSeleccionado.Valor 'leemos el valor cargado en el objeto

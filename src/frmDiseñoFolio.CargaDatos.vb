@@ -334,7 +334,7 @@ Partial Public Class frmDiseñoFolio
     ''' label-count groups.
     ''' </summary>
     Private Sub Seleccionar_Impresora(ByVal sender As System.Object, ByVal e As System.Object)
-        Dim CPanel As New ObjetoPanel
+        Dim CPanel As ObjetoPanel
         CPanel = CType(e, ObjetoPanel)
         Dim objNombreImpresora As Objpanel_nombreImpresora = CType(CPanel.Valor, Objpanel_nombreImpresora)
         lb_impresora.Text = My.Resources.Msg_Printer + objNombreImpresora.NombreImpresora

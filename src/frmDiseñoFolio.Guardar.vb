@@ -53,17 +53,15 @@ Partial Public Class frmDiseñoFolio
             da_e.InsertCommand = cb_e.GetInsertCommand(True)
             ' Rows loaded by Fill are marked Unchanged, so the later Update only inserts the row
             ' added here.
-            Dim filas_ae As Integer = da_e.Fill(ds_e)
+            da_e.Fill(ds_e)
 
             Dim nueva_fila_ae As DataRow = ds_e.NewRow()
-            Dim existe_nueva_fila_ae As Boolean = False
-            Dim i As Integer = 0
 
             nueva_fila_ae("col_n_id_posicion_etiqueta") = id_posicion_nueva
             ' An empty name only shows the message. The row is still added and saved with
             ' col_s_nombre left unset.
             If txt_nombreetiqueta.Text = "" Then
-                Dim m As MsgBoxResult = MsgBox(sNombreEtiqueta)
+                MsgBox(sNombreEtiqueta)
             Else
                 nueva_fila_ae("col_s_nombre") = IIf(IsDBNull(txt_nombreetiqueta.Text), sNulabtest, txt_nombreetiqueta.Text)
             End If
@@ -182,7 +180,7 @@ Partial Public Class frmDiseñoFolio
             ' The row must be in the table before Update, or it is not sent to the database.
             ds_e.Rows.Add(nueva_fila_ae)  'añadimos la fila con los datos
             ' la actualizacionde los datos
-            Dim cant_altatercerosActualiazada As Integer = da_e.Update(ds_e)
+            da_e.Update(ds_e)
             ' The table, builder and adapter are disposed only on this path. An exception thrown
             ' by Update skips these calls.
             ds_e.Dispose()
@@ -195,7 +193,7 @@ Partial Public Class frmDiseñoFolio
             cmd_cb.Parameters.AddWithValue("NOMBRE_CODIGO_BARRAS", txt_nombreetiqueta.Text)
             cmd_cb.Parameters.AddWithValue("FECHA_CREACION_ETIQUETA", Now)
             cmd_cb.Parameters.AddWithValue("tipo_etiqueta_HIJO", "4")
-            Dim cant_GRABAPosicion_Articulo As Integer = cmd_cb.ExecuteNonQuery()
+            cmd_cb.ExecuteNonQuery()
             cmdGuardarDiseño.Visible = False
 
         Else

@@ -893,7 +893,7 @@ Public Class frmDiseñoGondola
     End Sub
 
     Private Sub objpanel_Imp_ClickBoton(ByVal sender As System.Object, ByVal data As System.Object)
-        Dim objPanel As New ObjetoPanel
+        Dim objPanel As ObjetoPanel
         ' data is the ObjetoPanel that was pressed. Its Valor was set to a clImpresora in
         ' CargarPanelImpresoras.
         objPanel = data
