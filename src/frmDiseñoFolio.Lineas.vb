@@ -244,7 +244,7 @@ Partial Public Class frmDiseñoFolio
     Private Sub cmdGuardarDiseño_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdGuardarDiseño.Click
         ' Only an empty name is refused. A name made only of spaces passes this check.
         If txt_nombreetiqueta.Text.Length = 0 Then
-            MsgBox("Falta introducir nombre de la etiqueta")
+            MsgBox(sNombreEtiqueta)
             ' Focus goes back to the name box so the user can type the missing name straight away.
             txt_nombreetiqueta.Focus()
             Exit Sub
