@@ -183,7 +183,7 @@ Public Class frmDiseñoEtiqueta
 
         Dim dr As DataTableReader = _BD.ConsultaBD_DataTableReader(Diccionario.Traducir(19397) & _CodigoEtiqueta)
 
-        Dim existeImp, columnaVerCodG, columnaVerNombreG, columnaVerCorte As String
+        Dim columnaNegrita, columnaVerCodG, columnaVerNombreG, columnaVerCorte As String
         lb_codigoetiqueta.Text = _CodigoEtiqueta
         Do While dr.Read
             txt_nombreetiqueta.Text = dr.Item(Diccionario.Traducir(19474))
@@ -195,9 +195,9 @@ Public Class frmDiseñoEtiqueta
             Else
                 bt_on_nombre.Valor = False
             End If
-            existeImp = dr.Item(Diccionario.Traducir(19516))
+            columnaNegrita = dr.Item(Diccionario.Traducir(19516))
             'nombre negrita
-            If existeImp = 1 Then
+            If columnaNegrita = 1 Then
                 check_nombre_neg.Checked = True
             Else
                 check_nombre_neg.Checked = False
@@ -223,9 +223,9 @@ Public Class frmDiseñoEtiqueta
                 txt_e.Text = dr.Item(Diccionario.Traducir(19567))
             End If
 
-            existeImp = dr.Item(Diccionario.Traducir(19570))
+            columnaNegrita = dr.Item(Diccionario.Traducir(19570))
             'talla negrita
-            If existeImp = 1 Then
+            If columnaNegrita = 1 Then
                 check_talla_neg.Checked = True
             Else
                 check_talla_neg.Checked = False
@@ -239,9 +239,9 @@ Public Class frmDiseñoEtiqueta
                 bt_on_color.Valor = False
             End If
 
-            existeImp = dr.Item(Diccionario.Traducir(19608))
+            columnaNegrita = dr.Item(Diccionario.Traducir(19608))
             'color negrita
-            If existeImp = 1 Then
+            If columnaNegrita = 1 Then
                 check_color_neg.Checked = True
             Else
                 check_color_neg.Checked = False
@@ -254,9 +254,9 @@ Public Class frmDiseñoEtiqueta
             Else
                 bt_on_pvp.Valor = False
             End If
-            existeImp = dr.Item(Diccionario.Traducir(19642))
+            columnaNegrita = dr.Item(Diccionario.Traducir(19642))
             'pvp negrita
-            If existeImp = 1 Then
+            If columnaNegrita = 1 Then
                 check_pvp_neg.Checked = True
             Else
                 check_pvp_neg.Checked = False
@@ -269,9 +269,9 @@ Public Class frmDiseñoEtiqueta
             Else
                 bt_on_codigobarras.Valor = False
             End If
-            existeImp = dr.Item(Diccionario.Traducir(19690))
+            columnaNegrita = dr.Item(Diccionario.Traducir(19690))
             'codigo negrita
-            If existeImp = 1 Then
+            If columnaNegrita = 1 Then
                 check_codigo_neg.Checked = True
             Else
                 check_codigo_neg.Checked = False
