@@ -600,8 +600,6 @@ Public Class frmDiseñoEtiqueta
             DA.InsertCommand = objcmdbuilAlbaran.GetInsertCommand(True)
             DA.Fill(DS)
             Dim NewFila As DataRow = DS.NewRow
-            Dim esta As Boolean = False
-            Dim j As Integer = 0
 
             'Dices el campo que quieres hacer insert
             NewFila.Item(Diccionario.Traducir(20057)) = idNuevo

@@ -613,7 +613,6 @@ Public Class frmDiseñoGondola
         Dim daCodigoEtiquetas As OleDbDataAdapter
         Dim dcbCodigoEtiquetas As OleDbCommandBuilder
         Dim fila As DataRow
-        Dim registrosAfectados As Integer
 
         ' vModificar only changes from "NUEVO" to "MODIFICAR" in cmd_modificar_Click and is never
         ' set back. After Modificar has been pressed once, every later save on this form updates
@@ -625,12 +624,9 @@ Public Class frmDiseñoGondola
             daCodigoEtiquetas = New OleDbDataAdapter("SELECT * FROM CODIGOS_ETIQUETAS", ConexionBD_Detalle._conexion)
             dcbCodigoEtiquetas = New OleDbCommandBuilder(daCodigoEtiquetas)
             daCodigoEtiquetas.InsertCommand = dcbCodigoEtiquetas.GetInsertCommand(True)
-            registrosAfectados = daCodigoEtiquetas.Fill(dtbCodigoEtiquetas)
+            daCodigoEtiquetas.Fill(dtbCodigoEtiquetas)
 
             fila = dtbCodigoEtiquetas.NewRow
-
-            Dim bNoGuardarDatos As Boolean = False
-            Dim Iteracion As Integer = 0
 
             fila.Item("IDETIQUETA") = orden
 
@@ -736,13 +732,13 @@ Public Class frmDiseñoGondola
             dtbCodigoEtiquetas.Rows.Add(fila)
             ' Rows loaded by Fill stay Unchanged. Only the row added just above is in the Added
             ' state, so the adapter sends a single INSERT.
-            registrosAfectados = daCodigoEtiquetas.Update(dtbCodigoEtiquetas)
+            daCodigoEtiquetas.Update(dtbCodigoEtiquetas)
 
             dtbCodigoEtiquetas.Dispose()
             dcbCodigoEtiquetas.Dispose()
             daCodigoEtiquetas.Dispose()
 
-            registrosAfectados = ConexionBD_Detalle.GrabacionBD("SET DATEFORMAT DMY  ")
+            ConexionBD_Detalle.GrabacionBD("SET DATEFORMAT DMY  ")
 
             ' The main window lists the design from codigos_barras; "2" and "3" open this editor.
             Dim cmdLista As New OleDbCommand(sGrabaNuevaImpEtiqueta, ConexionBD_Detalle._conexion)
