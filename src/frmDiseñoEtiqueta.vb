@@ -595,9 +595,9 @@ Public Class frmDiseñoEtiqueta
             'Añadimos los valores de condicion para guardar
             Dim DS As New DataTable
             Dim DA As New OleDb.OleDbDataAdapter(Diccionario.Traducir(20010), _BD._Conexion)
-            Dim objcmdbuilAlbaran As New OleDb.OleDbCommandBuilder(DA)
+            Dim objcmdbuilEtiqueta As New OleDb.OleDbCommandBuilder(DA)
 
-            DA.InsertCommand = objcmdbuilAlbaran.GetInsertCommand(True)
+            DA.InsertCommand = objcmdbuilEtiqueta.GetInsertCommand(True)
             DA.Fill(DS)
             Dim NewFila As DataRow = DS.NewRow
 
@@ -712,7 +712,7 @@ Public Class frmDiseñoEtiqueta
             DS.Rows.Add(NewFila)
             DA.Update(DS)
             DS.Dispose()
-            objcmdbuilAlbaran.Dispose()
+            objcmdbuilEtiqueta.Dispose()
             DA.Dispose()
             _BD.GrabacionBD(Diccionario.Traducir(20393))
             lb_codigoetiqueta.Text = idNuevo 'la plantilla nueva se modifica por su codigo
