@@ -95,7 +95,7 @@ Partial Public Class frmDiseñoFolio
         Dim pos_fila_print As Single = 0.0F
         Dim lineas_talla = bt_on_talla.Valor
         Dim lineas_color = bt_on_color.Valor
-        Dim fuente_total As Single
+        Dim pos_vertical As Single
         Dim tamaño_fuente As Single = 10
         Dim tamaño_fuente_codigo As Single = 25
 
@@ -121,19 +121,19 @@ Partial Public Class frmDiseñoFolio
 
         'comparamos y vemos que fuentes vamos a usar
         If anchoEtiq >= 150 Then
-            fuente_total = fuente_total + pos_columna
+            pos_vertical = pos_vertical + pos_columna
             tamaño_fuente = "8"
             tamaño_fuente_codigo = "15"
         Else
             If anchoEtiq < 150 Then
-                fuente_total = fuente_total + pos_columna
+                pos_vertical = pos_vertical + pos_columna
                 tamaño_fuente = "7"
                 tamaño_fuente_codigo = "16"
 
             End If
         End If
         If anchoEtiq > 300 Then
-            fuente_total = fuente_total + pos_columna
+            pos_vertical = pos_vertical + pos_columna
             tamaño_fuente = "12"
             tamaño_fuente_codigo = "19"
         End If
@@ -146,7 +146,7 @@ Partial Public Class frmDiseñoFolio
             Dim f2b As New Font("Andale Mono (Bodoni MT)", tamaño_fuente_codigo, FontStyle.Bold)
             ' The first row starts one text-line height down; anything added to this value above
             ' is replaced here.
-            fuente_total = f.GetHeight(e.Graphics)
+            pos_vertical = f.GetHeight(e.Graphics)
 
 
         ' Each pass draws one row of up to Etiq_X_fila labels, stepping down through the name,
@@ -155,7 +155,7 @@ Partial Public Class frmDiseñoFolio
         ' labels and 2 across this takes 5 passes.
         While columna_de_impres < etiq_por_fila And Etiq_X_fila > 0
 
-            Dim inicio_fila As Single = fuente_total
+            Dim inicio_fila As Single = pos_vertical
             pos_fila_print = 0 + ancho_posicion
             For i = 1 To Etiq_X_fila
                 If contador < etiq_por_fila Then
@@ -165,10 +165,10 @@ Partial Public Class frmDiseñoFolio
 
                         If check_nombre_neg.Checked Then
 
-                            e.Graphics.DrawString("nombre_etiqueta", fb, Brushes.Black, pos_fila_print, fuente_total)
+                            e.Graphics.DrawString("nombre_etiqueta", fb, Brushes.Black, pos_fila_print, pos_vertical)
 
                         Else
-                            e.Graphics.DrawString("nombre_etiqueta", f, Brushes.Black, pos_fila_print, fuente_total)
+                            e.Graphics.DrawString("nombre_etiqueta", f, Brushes.Black, pos_fila_print, pos_vertical)
                         End If
                         ' The horizontal step is the label width plus 10 plus the b gap: 368.5 +
                         ' 10 + 19 = 397.5 in the example above.
@@ -179,7 +179,7 @@ Partial Public Class frmDiseñoFolio
 
             Next
 
-            fuente_total = fuente_total + 20
+            pos_vertical = pos_vertical + 20
             pos_fila_print = 0 + ancho_posicion
 
             If bt_on_codigobarras.Valor = True Then
@@ -190,10 +190,10 @@ Partial Public Class frmDiseñoFolio
                     If fila_de_impresion < etiq_por_fila Then
 
                         If check_codigo_neg.Checked Then
-                            e.Graphics.DrawString("cod_producto", f2b, Brushes.Black, pos_fila_print, fuente_total)
+                            e.Graphics.DrawString("cod_producto", f2b, Brushes.Black, pos_fila_print, pos_vertical)
 
                         Else
-                            e.Graphics.DrawString("cod_producto", f2, Brushes.Black, pos_fila_print, fuente_total)
+                            e.Graphics.DrawString("cod_producto", f2, Brushes.Black, pos_fila_print, pos_vertical)
 
                         End If
 
@@ -207,11 +207,11 @@ Partial Public Class frmDiseñoFolio
             ' Only the 150 to 300 width band has a barcode size of 15, so only that band gets the
             ' shorter 35 gap below the barcode; the others get 50.
             If tamaño_fuente_codigo = 15 Then
-                fuente_total = fuente_total + 35
+                pos_vertical = pos_vertical + 35
                 pos_fila_print = 0 + ancho_posicion
 
             Else
-                fuente_total = fuente_total + 50
+                pos_vertical = pos_vertical + 50
                 pos_fila_print = 0 + ancho_posicion
 
             End If
@@ -222,9 +222,9 @@ Partial Public Class frmDiseñoFolio
                 If columna_de_impres < etiq_por_fila Then
                     If bt_on_pvp.Valor = True Then
                         If check_pvp_neg.Checked Then
-                            e.Graphics.DrawString("PVP: 00 €", fb, Brushes.Black, pos_fila_print, fuente_total)
+                            e.Graphics.DrawString("PVP: 00 €", fb, Brushes.Black, pos_fila_print, pos_vertical)
                         Else
-                            e.Graphics.DrawString("PVP: 00 €", f, Brushes.Black, pos_fila_print, fuente_total)
+                            e.Graphics.DrawString("PVP: 00 €", f, Brushes.Black, pos_fila_print, pos_vertical)
                         End If
                     End If
                     pos_fila_print = pos_fila_print + anchoEtiq + 10 + (pos_fila)
@@ -232,7 +232,7 @@ Partial Public Class frmDiseñoFolio
 
                 End If
             Next
-            fuente_total = fuente_total + 20
+            pos_vertical = pos_vertical + 20
             pos_fila_print = 0 + ancho_posicion
 
             If lineas_talla = True Or lineas_color = True Then
@@ -253,10 +253,10 @@ Partial Public Class frmDiseñoFolio
                         ' is ticked.
                         If check_talla_neg.Checked Or check_color_neg.Checked Then
 
-                            e.Graphics.DrawString(texto_talla_color, fb, Brushes.Black, pos_fila_print, fuente_total)
+                            e.Graphics.DrawString(texto_talla_color, fb, Brushes.Black, pos_fila_print, pos_vertical)
 
                         Else
-                            e.Graphics.DrawString(texto_talla_color, f, Brushes.Black, pos_fila_print, fuente_total)
+                            e.Graphics.DrawString(texto_talla_color, f, Brushes.Black, pos_fila_print, pos_vertical)
 
                         End If
 
@@ -266,11 +266,11 @@ Partial Public Class frmDiseñoFolio
                     End If
 
                 Next
-                fuente_total = fuente_total + 20 + desp_row_linea
+                pos_vertical = pos_vertical + 20 + desp_row_linea
             End If
 
             ' A next row as tall as this one that would pass the bottom margin starts a new page.
-            If columna_de_impres < etiq_por_fila And fuente_total + (fuente_total - inicio_fila) > e.MarginBounds.Bottom Then
+            If columna_de_impres < etiq_por_fila And pos_vertical + (pos_vertical - inicio_fila) > e.MarginBounds.Bottom Then
                 etiquetas_impresas = columna_de_impres
                 e.HasMorePages = True
                 Exit Sub
