@@ -2,7 +2,7 @@ Partial Public Class frmDiseñoFolio
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Never set; the save clears the window's slot Instancia (dise_oFolio.vb).
+    ''' Never set; the save clears the window's slot Instancia (frmDiseñoFolio.vb).
     ''' </summary>
     Shared _form As frmDiseñoFolio
 
@@ -244,8 +244,7 @@ Partial Public Class frmDiseñoFolio
     Private Sub cmdGuardarDiseño_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdGuardarDiseño.Click
         ' Only an empty name is refused. A name made only of spaces passes this check.
         If txt_nombreetiqueta.Text.Length = 0 Then
-            Dim boton As MsgBoxResult
-            boton = MsgBox("Falta introducir nombre de la etiqueta")
+            MsgBox(sNombreEtiqueta)
             ' Focus goes back to the name box so the user can type the missing name straight away.
             txt_nombreetiqueta.Focus()
             Exit Sub

@@ -73,9 +73,6 @@ Public Class frmDiseñoGondola
         AbroConexionInformes()
         ConexionBD_Detalle = ConexionBD.AbrirConexion()
         ConexionBDPrincipal = ConexionBD_Detalle._conexion
-        ConexionBDPrincipal = ConexionBD_Detalle._conexion
-        ConexionBDPrincipal = ConexionBD_Detalle._conexion
-        ConexionBDPrincipal = ConexionBD_Detalle._conexion
         BD_Informes = obtenerNombreBD()
 
         oRedimensionar = New Redimensionar(ConexionBDPrincipal, discoPrini, procesadorPrini)
@@ -171,18 +168,18 @@ Public Class frmDiseñoGondola
     End Sub
     Public Function obtenerNombreBD() As String
         'Obtengo el nombre de la BD con la que se estan cargando los datos
-        Dim nomibreBD As String = ""
+        Dim nombreBD As String = ""
         ' The name is the part of the file name before the first dot, upper-cased. For example,
         ' "C:\App\Datos.mdb" gives "DATOS".
         Dim matrizBD() As String = Split(IO.Path.GetFileName(ConexionBDPrincipal.DataSource), ".")
-        nomibreBD = matrizBD(0)
+        nombreBD = matrizBD(0)
 
         'Si el proveedor no es de acces pillamos la database
         If LCase(ConexionBDPrincipal.ConnectionString).Contains("northwind") Or LCase(ConexionBDPrincipal.ConnectionString).Contains("tpvdatos") Then
             ' For these connections the file name is replaced by the Database property.
-            nomibreBD = ConexionBDPrincipal.Database
+            nombreBD = ConexionBDPrincipal.Database
         End If
-        Return UCase(nomibreBD)
+        Return UCase(nombreBD)
     End Function
 #End Region
 
@@ -209,7 +206,7 @@ Public Class frmDiseñoGondola
     ''' <summary>
     ''' Only ever 1 in this form, and written as NUMEROCOPIAS on both insert and update.
     ''' </summary>
-    Dim NumeorCopias As Integer = 1 'Por instancia se cargan 1 copia
+    Dim NumeroCopias As Integer = 1 'Por instancia se cargan 1 copia
 #Enable Warning IDE1006 ' Estilos de nombres
 
     Friend WithEvents objpanel_Imp As ObjetoPanel
@@ -238,9 +235,9 @@ Public Class frmDiseñoGondola
                 txt_e.Visible = False
                 lb_distanciaetiquetas.Visible = False
             End If
-            NumeorCopias = 1
+            NumeroCopias = 1
             txt_e.Text = 0
-            CargarComboImpresoras()
+            CargarPanelImpresoras()
             Group_datos.Visible = False
             Group_impresora.Visible = False
             panelImpresoras.Visible = False
@@ -251,7 +248,7 @@ Public Class frmDiseñoGondola
         Else
             Group_impresora.Visible = True
             panelImpresoras.Visible = True
-            CargarComboImpresoras()
+            CargarPanelImpresoras()
             CargarDatosDiseñoGondola()
             cmd_modificar.Visible = True
             cmdGuardarDiseño.Visible = False
@@ -465,7 +462,7 @@ Public Class frmDiseñoGondola
         End If
     End Sub
 
-    Private Sub Check_NombreEtiqueta_neg_Click(sender As System.Object, e As System.EventArgs) Handles check_nombre_neg.CheckedChanged
+    Private Sub check_nombre_neg_Click(sender As System.Object, e As System.EventArgs) Handles check_nombre_neg.CheckedChanged
         If check_nombre_neg.Checked Then
             ' New Font(font, style) replaces the whole style, so Bold and Regular switch cleanly
             ' without adding other styles.
@@ -485,7 +482,7 @@ Public Class frmDiseñoGondola
 
     End Sub
 
-    Private Sub Check_NombreEtiqueta_neg_Click2(sender As System.Object, e As System.EventArgs) Handles check_pvp_neg.CheckedChanged
+    Private Sub check_pvp_neg_Click(sender As System.Object, e As System.EventArgs) Handles check_pvp_neg.CheckedChanged
         If check_pvp_neg.Checked Then
             txtLinea_pvp.Font = New Font(txtLinea_pvp.Font, System.Drawing.FontStyle.Bold)
         Else
@@ -493,7 +490,7 @@ Public Class frmDiseñoGondola
         End If
     End Sub
 
-    Private Sub Check_NombreEtiqueta_neg_Click3(sender As System.Object, e As System.EventArgs) Handles check_codigo_neg.CheckedChanged
+    Private Sub check_codigo_neg_Click(sender As System.Object, e As System.EventArgs) Handles check_codigo_neg.CheckedChanged
         If check_codigo_neg.Checked Then
             ' The barcode text keeps its barcode font family. Only the style changes.
             txtCodBarras.Font = New Font(txtCodBarras.Font, System.Drawing.FontStyle.Bold)
@@ -616,7 +613,6 @@ Public Class frmDiseñoGondola
         Dim daCodigoEtiquetas As OleDbDataAdapter
         Dim dcbCodigoEtiquetas As OleDbCommandBuilder
         Dim fila As DataRow
-        Dim registrosAfectados As Integer
 
         ' vModificar only changes from "NUEVO" to "MODIFICAR" in cmd_modificar_Click and is never
         ' set back. After Modificar has been pressed once, every later save on this form updates
@@ -628,12 +624,9 @@ Public Class frmDiseñoGondola
             daCodigoEtiquetas = New OleDbDataAdapter("SELECT * FROM CODIGOS_ETIQUETAS", ConexionBD_Detalle._conexion)
             dcbCodigoEtiquetas = New OleDbCommandBuilder(daCodigoEtiquetas)
             daCodigoEtiquetas.InsertCommand = dcbCodigoEtiquetas.GetInsertCommand(True)
-            registrosAfectados = daCodigoEtiquetas.Fill(dtbCodigoEtiquetas)
+            daCodigoEtiquetas.Fill(dtbCodigoEtiquetas)
 
             fila = dtbCodigoEtiquetas.NewRow
-
-            Dim bNoGuardarDatos As Boolean = False
-            Dim Iteracion As Integer = 0
 
             fila.Item("IDETIQUETA") = orden
 
@@ -726,7 +719,7 @@ Public Class frmDiseñoGondola
             ' These fixed values are also written by the modify branch. Keep both branches in
             ' step.
             fila.Item("CODIGOETIQUETAALIADO") = "1"
-            fila.Item("NUMEROCOPIAS") = NumeorCopias
+            fila.Item("NUMEROCOPIAS") = NumeroCopias
             fila.Item("ALTURAL") = "1451"
             fila.Item("ALTURAN") = "1410"
             fila.Item("ALTURAL2") = "1451"
@@ -739,13 +732,13 @@ Public Class frmDiseñoGondola
             dtbCodigoEtiquetas.Rows.Add(fila)
             ' Rows loaded by Fill stay Unchanged. Only the row added just above is in the Added
             ' state, so the adapter sends a single INSERT.
-            registrosAfectados = daCodigoEtiquetas.Update(dtbCodigoEtiquetas)
+            daCodigoEtiquetas.Update(dtbCodigoEtiquetas)
 
             dtbCodigoEtiquetas.Dispose()
             dcbCodigoEtiquetas.Dispose()
             daCodigoEtiquetas.Dispose()
 
-            registrosAfectados = ConexionBD_Detalle.GrabacionBD("SET DATEFORMAT DMY  ")
+            ConexionBD_Detalle.GrabacionBD("SET DATEFORMAT DMY  ")
 
             ' The main window lists the design from codigos_barras; "2" and "3" open this editor.
             Dim cmdLista As New OleDbCommand(sGrabaNuevaImpEtiqueta, ConexionBD_Detalle._conexion)
@@ -841,7 +834,7 @@ Public Class frmDiseñoGondola
             sCadena = sCadena & " DispositivoPorDefecto=" & dispositivoPorDefecto & ";"
             sCadena = sCadena & " POSICIONCOD=" & posicionCod & ";"
             sCadena = sCadena & " NumeridasXLinea=" & numeridasXLinea & ";"
-            sCadena = sCadena & " NUMEROCOPIAS=" & NumeorCopias & ";"
+            sCadena = sCadena & " NUMEROCOPIAS=" & NumeroCopias & ";"
             sCadena = sCadena & " ALTURAL=" & altural & ";"
             sCadena = sCadena & " ALTURAN=" & alturan & ";"
             sCadena = sCadena & " ALTURAL2=" & altural2 & ";"
@@ -863,7 +856,7 @@ Public Class frmDiseñoGondola
     End Sub
 
 
-    Private Sub CargarComboImpresoras()
+    Private Sub CargarPanelImpresoras()
         Dim numero As Integer = 0
         Dim objetosImpresoras As New List(Of Object)
 
@@ -896,9 +889,9 @@ Public Class frmDiseñoGondola
     End Sub
 
     Private Sub objpanel_Imp_ClickBoton(ByVal sender As System.Object, ByVal data As System.Object)
-        Dim objPanel As New ObjetoPanel
+        Dim objPanel As ObjetoPanel
         ' data is the ObjetoPanel that was pressed. Its Valor was set to a clImpresora in
-        ' CargarComboImpresoras.
+        ' CargarPanelImpresoras.
         objPanel = data
 
         Dim impresoraSeleccionada As clImpresora = objPanel.Valor

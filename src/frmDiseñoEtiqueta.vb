@@ -69,9 +69,6 @@ Public Class frmDiseñoEtiqueta
         'Let me open the conexion sql server
         _BD = ConexionBD.AbrirConexion
         _ConexionGlobal = _BD._Conexion
-        _ConexionGlobal = _BD._Conexion
-        _ConexionGlobal = _BD._Conexion
-        _ConexionGlobal = _BD._Conexion
         _Master = obtenerNombreBD()
         _Redimensionar = New Redimensionar(_ConexionGlobal, _Disco, _Procesador)
         lanzarPrincipal()
@@ -186,7 +183,7 @@ Public Class frmDiseñoEtiqueta
 
         Dim dr As DataTableReader = _BD.ConsultaBD_DataTableReader(Diccionario.Traducir(19397) & _CodigoEtiqueta)
 
-        Dim existeImp, columnaVerCodG, columnaVerNombreG, columnaVerCorte As String
+        Dim columnaNegrita, columnaVerCodG, columnaVerNombreG, columnaVerCorte As String
         lb_codigoetiqueta.Text = _CodigoEtiqueta
         Do While dr.Read
             txt_nombreetiqueta.Text = dr.Item(Diccionario.Traducir(19474))
@@ -198,9 +195,9 @@ Public Class frmDiseñoEtiqueta
             Else
                 bt_on_nombre.Valor = False
             End If
-            existeImp = dr.Item(Diccionario.Traducir(19516))
+            columnaNegrita = dr.Item(Diccionario.Traducir(19516))
             'nombre negrita
-            If existeImp = 1 Then
+            If columnaNegrita = 1 Then
                 check_nombre_neg.Checked = True
             Else
                 check_nombre_neg.Checked = False
@@ -226,9 +223,9 @@ Public Class frmDiseñoEtiqueta
                 txt_e.Text = dr.Item(Diccionario.Traducir(19567))
             End If
 
-            existeImp = dr.Item(Diccionario.Traducir(19570))
+            columnaNegrita = dr.Item(Diccionario.Traducir(19570))
             'talla negrita
-            If existeImp = 1 Then
+            If columnaNegrita = 1 Then
                 check_talla_neg.Checked = True
             Else
                 check_talla_neg.Checked = False
@@ -242,9 +239,9 @@ Public Class frmDiseñoEtiqueta
                 bt_on_color.Valor = False
             End If
 
-            existeImp = dr.Item(Diccionario.Traducir(19608))
+            columnaNegrita = dr.Item(Diccionario.Traducir(19608))
             'color negrita
-            If existeImp = 1 Then
+            If columnaNegrita = 1 Then
                 check_color_neg.Checked = True
             Else
                 check_color_neg.Checked = False
@@ -257,9 +254,9 @@ Public Class frmDiseñoEtiqueta
             Else
                 bt_on_pvp.Valor = False
             End If
-            existeImp = dr.Item(Diccionario.Traducir(19642))
+            columnaNegrita = dr.Item(Diccionario.Traducir(19642))
             'pvp negrita
-            If existeImp = 1 Then
+            If columnaNegrita = 1 Then
                 check_pvp_neg.Checked = True
             Else
                 check_pvp_neg.Checked = False
@@ -272,9 +269,9 @@ Public Class frmDiseñoEtiqueta
             Else
                 bt_on_codigobarras.Valor = False
             End If
-            existeImp = dr.Item(Diccionario.Traducir(19690))
+            columnaNegrita = dr.Item(Diccionario.Traducir(19690))
             'codigo negrita
-            If existeImp = 1 Then
+            If columnaNegrita = 1 Then
                 check_codigo_neg.Checked = True
             Else
                 check_codigo_neg.Checked = False
@@ -530,7 +527,7 @@ Public Class frmDiseñoEtiqueta
         End If
     End Sub
 
-    Private Sub cmd_Editar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd_modificar.Click
+    Private Sub cmd_modificar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmd_modificar.Click
         Boton_Si_Modificar()
         cmd_modificar.Visible = False
         cmdGuardarDiseño.Visible = True
@@ -541,13 +538,13 @@ Public Class frmDiseñoEtiqueta
             cmdGuardarDiseño.Visible = True
         End If
     End Sub
-    Private Sub cmd_guardar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdGuardarDiseño.Click
+    Private Sub cmdGuardarDiseño_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdGuardarDiseño.Click
         If txt_nombreetiqueta.Text.Length = 0 Then
-            Dim CR As MsgBoxResult = MsgBox(Diccionario.Traducir(19808), MsgBoxStyle.OkOnly)
+            MsgBox(Diccionario.Traducir(19808), MsgBoxStyle.OkOnly)
             txt_nombreetiqueta.Focus()
         Else
             Me.DialogResult = Windows.Forms.DialogResult.OK
-            cmdGuardar()
+            GuardarDiseño()
             cmd_modificar.Visible = True
             txt_nombreetiqueta.Text = ""
         End If
@@ -557,7 +554,7 @@ Public Class frmDiseñoEtiqueta
     'Guardamos el diseño de la etiqueta en la BD
     'si es nueva la insertamos, si no la modificamos
     '-----------------------------------------------------------
-    Private Sub cmdGuardar()
+    Private Sub GuardarDiseño()
         Dim cabeceraImprimir As String = ""
         Dim ultimoIdImagen As Integer
         Dim consulta As String
@@ -592,24 +589,22 @@ Public Class frmDiseñoEtiqueta
         Else
             ultimoIdImagen = 0
         End If
-        Dim ul As String = ultimoIdImagen + 1
+        Dim idNuevo As String = ultimoIdImagen + 1
 
         If modoEditar = Diccionario.Traducir(19995) Then 'nuevo
             'Añadimos los valores de condicion para guardar
             Dim DS As New DataTable
             Dim DA As New OleDb.OleDbDataAdapter(Diccionario.Traducir(20010), _BD._Conexion)
-            Dim objcmdbuilAlbaran As New OleDb.OleDbCommandBuilder(DA)
+            Dim objcmdbuilEtiqueta As New OleDb.OleDbCommandBuilder(DA)
 
-            DA.InsertCommand = objcmdbuilAlbaran.GetInsertCommand(True)
+            DA.InsertCommand = objcmdbuilEtiqueta.GetInsertCommand(True)
             DA.Fill(DS)
             Dim NewFila As DataRow = DS.NewRow
-            Dim esta As Boolean = False
-            Dim j As Integer = 0
 
             'Dices el campo que quieres hacer insert
-            NewFila.Item(Diccionario.Traducir(20057)) = ul
+            NewFila.Item(Diccionario.Traducir(20057)) = idNuevo
             If txt_nombreetiqueta.Text = "" Then
-                Dim a1 As MsgBoxResult = MsgBox(Diccionario.Traducir(19808), MsgBoxStyle.OkOnly) 'introducir un nombre de diseño
+                MsgBox(Diccionario.Traducir(19808), MsgBoxStyle.OkOnly) 'introducir un nombre de diseño
             Else
                 NewFila.Item(Diccionario.Traducir(19474)) = IIf(IsDBNull(txt_nombreetiqueta.Text), txt_nombreetiqueta.Text, txt_nombreetiqueta.Text)
             End If
@@ -715,12 +710,12 @@ Public Class frmDiseñoEtiqueta
             NewFila.Item(Diccionario.Traducir(20355)) = Today.ToShortDateString
             NewFila.Item(Diccionario.Traducir(20366)) = Diccionario.Traducir(4383)
             DS.Rows.Add(NewFila)
-            Dim intNumFilas As Integer = DA.Update(DS)
+            DA.Update(DS)
             DS.Dispose()
-            objcmdbuilAlbaran.Dispose()
+            objcmdbuilEtiqueta.Dispose()
             DA.Dispose()
             _BD.GrabacionBD(Diccionario.Traducir(20393))
-            lb_codigoetiqueta.Text = ul 'la plantilla nueva se modifica por su codigo
+            lb_codigoetiqueta.Text = idNuevo 'la plantilla nueva se modifica por su codigo
             cmdGuardarDiseño.Visible = False
         ElseIf modoEditar = Diccionario.Traducir(19378) Then 'modificar
             If bt_on_nombre.Valor = CBool(Diccionario.Traducir(5360)) Then
@@ -844,7 +839,7 @@ Public Class frmDiseñoEtiqueta
         panelImpresoras.MostrarLista(variosArticulos)
     End Sub
     Private Sub BotonSeleccionado_Click(ByVal sender As System.Object, ByVal elemento As Object)
-        Dim objpanelSeleccionado As New ObjetoPanel
+        Dim objpanelSeleccionado As ObjetoPanel
         'leer el objeto cargado en el objetopanel creado anteriormente
         objpanelSeleccionado = CType(elemento, ObjetoPanel) 'Convertir el objeto a ObjetoPanel
         Dim impresora_seleccionada As ImpresorasSelecionadas = objpanelSeleccionado.Valor 'leemos el valor cargado en el objeto
