@@ -233,7 +233,7 @@ Public Class frmImprimirProductos
     ''' The final Top and Height are saved first. The form is then collapsed to height 0 and moved
     ''' down by its full height, so that tmrAbrir can grow it upward back to the saved position.
     ''' </summary>
-    Private Sub frmProductos_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmImprimirProductos_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         alturapanelinicial = Me.Top
         alturaTotal = Me.Height
         Me.Height = 0
