@@ -270,13 +270,13 @@ Public Class frmImprimirProductos
             sConsulta = UnesDesencriptar(108) & codproducto
         End If
 
-        Dim dtrEtiqueas As DataTableReader = instanciaConexionBD.ConsultaBD_DataTableReader(sConsulta)
-        If dtrEtiqueas.Read() Then
+        Dim dtrProducto As DataTableReader = instanciaConexionBD.ConsultaBD_DataTableReader(sConsulta)
+        If dtrProducto.Read() Then
 
-            nombreproducto = dtrEtiqueas(UnesDesencriptar(113))
+            nombreproducto = dtrProducto(UnesDesencriptar(113))
 
-            ocultarcodpro = IIf(IsDBNull(dtrEtiqueas(UnesDesencriptar(114))), "", dtrEtiqueas(UnesDesencriptar(114)))
-            nuevoprecio = dtrEtiqueas(UnesDesencriptar(110))
+            ocultarcodpro = IIf(IsDBNull(dtrProducto(UnesDesencriptar(114))), "", dtrProducto(UnesDesencriptar(114)))
+            nuevoprecio = dtrProducto(UnesDesencriptar(110))
 
         End If
     End Sub
