@@ -319,7 +319,7 @@ Public Class frmImprimirProductos
             Dim Texto As String = row("NombreEtiqueta").ToString()
             Dim id As Integer = Convert.ToInt32(row("CodigoEtiqueta"))
 
-            Dim itemAdd As Integer = cmbEtiquetas.Items.Add(New ComboBoxItem(Texto, id))
+            cmbEtiquetas.Items.Add(New ComboBoxItem(Texto, id))
         Next
     End Sub
     ''' <summary>
@@ -565,15 +565,15 @@ Public Class frmImprimirProductos
                     End If
 
                 Else
-                    Dim miRespuestaTarifa = MsgBox(UnesDesencriptar(163), MsgBoxStyle.Information, UnesDesencriptar(164))
+                    MsgBox(UnesDesencriptar(163), MsgBoxStyle.Information, UnesDesencriptar(164))
                 End If
 
             Else
-                Dim miRespuestaTarifa = MsgBox(UnesDesencriptar(165), MsgBoxStyle.Information, UnesDesencriptar(164))
+                MsgBox(UnesDesencriptar(165), MsgBoxStyle.Information, UnesDesencriptar(164))
             End If
 
         Else
-            Dim miRespuestaTarifa = MsgBox(UnesDesencriptar(166), MsgBoxStyle.Information, UnesDesencriptar(164))
+            MsgBox(UnesDesencriptar(166), MsgBoxStyle.Information, UnesDesencriptar(164))
             txt_cantidadetiquetas.Focus()
         End If
 
