@@ -687,7 +687,7 @@ Public Class frmImprimirProductos
     ''' For example, with a limit of 10, "ab cde fghij" becomes "ab cde" and "fghij". The method
     ''' returns the Y just below the last line drawn.
     ''' </summary>
-    Private Function DibujarCuadro(ByVal gDestino As Graphics, ByVal sTexto As String, ByVal fDibujar As Font, ByVal posXL As Single, ByVal posYLinea1 As Single, lineaAlto As Integer) As Single
+    Private Function DibujarCuadro(ByVal gDestino As Graphics, ByVal sTexto As String, ByVal fDibujar As Font, ByVal posXL As Single, ByVal posYLinea1 As Single, maxCaracteres As Integer) As Single
         ' ##########################################################
         ' # FUNCION: DibujarCuadro()
         ' # Dibuja y divide un String en varias lineas 
@@ -706,7 +706,7 @@ Public Class frmImprimirProductos
         Dim vListaLineas As New List(Of String)
         For Each sPalabra As String In sListaPalabras
             ' A word longer than the limit is never split. It goes on a line of its own.
-            If (sLineaActual + " " + sPalabra).Trim().Length <= lineaAlto Then
+            If (sLineaActual + " " + sPalabra).Trim().Length <= maxCaracteres Then
                 ' si entra la añadimos
                 sLineaActual = sLineaActual + " " + sPalabra
             Else
