@@ -233,7 +233,7 @@ Public Class frmImprimirProductos
     ''' The final Top and Height are saved first. The form is then collapsed to height 0 and moved
     ''' down by its full height, so that tmrAbrir can grow it upward back to the saved position.
     ''' </summary>
-    Private Sub frmProductos_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub frmImprimirProductos_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         alturapanelinicial = Me.Top
         alturaTotal = Me.Height
         Me.Height = 0
@@ -270,13 +270,13 @@ Public Class frmImprimirProductos
             sConsulta = UnesDesencriptar(108) & codproducto
         End If
 
-        Dim dtrEtiqueas As DataTableReader = instanciaConexionBD.ConsultaBD_DataTableReader(sConsulta)
-        If dtrEtiqueas.Read() Then
+        Dim dtrProducto As DataTableReader = instanciaConexionBD.ConsultaBD_DataTableReader(sConsulta)
+        If dtrProducto.Read() Then
 
-            nombreproducto = dtrEtiqueas(UnesDesencriptar(113))
+            nombreproducto = dtrProducto(UnesDesencriptar(113))
 
-            ocultarcodpro = IIf(IsDBNull(dtrEtiqueas(UnesDesencriptar(114))), "", dtrEtiqueas(UnesDesencriptar(114)))
-            nuevoprecio = dtrEtiqueas(UnesDesencriptar(110))
+            ocultarcodpro = IIf(IsDBNull(dtrProducto(UnesDesencriptar(114))), "", dtrProducto(UnesDesencriptar(114)))
+            nuevoprecio = dtrProducto(UnesDesencriptar(110))
 
         End If
     End Sub
@@ -319,7 +319,7 @@ Public Class frmImprimirProductos
             Dim Texto As String = row("NombreEtiqueta").ToString()
             Dim id As Integer = Convert.ToInt32(row("CodigoEtiqueta"))
 
-            Dim itemAdd As Integer = cmbEtiquetas.Items.Add(New ComboBoxItem(Texto, id))
+            cmbEtiquetas.Items.Add(New ComboBoxItem(Texto, id))
         Next
     End Sub
     ''' <summary>
@@ -565,15 +565,15 @@ Public Class frmImprimirProductos
                     End If
 
                 Else
-                    Dim miRespuestaTarifa = MsgBox(UnesDesencriptar(163), MsgBoxStyle.Information, UnesDesencriptar(164))
+                    MsgBox(UnesDesencriptar(163), MsgBoxStyle.Information, UnesDesencriptar(164))
                 End If
 
             Else
-                Dim miRespuestaTarifa = MsgBox(UnesDesencriptar(165), MsgBoxStyle.Information, UnesDesencriptar(164))
+                MsgBox(UnesDesencriptar(165), MsgBoxStyle.Information, UnesDesencriptar(164))
             End If
 
         Else
-            Dim miRespuestaTarifa = MsgBox(UnesDesencriptar(166), MsgBoxStyle.Information, UnesDesencriptar(164))
+            MsgBox(UnesDesencriptar(166), MsgBoxStyle.Information, UnesDesencriptar(164))
             txt_cantidadetiquetas.Focus()
         End If
 
@@ -687,7 +687,7 @@ Public Class frmImprimirProductos
     ''' For example, with a limit of 10, "ab cde fghij" becomes "ab cde" and "fghij". The method
     ''' returns the Y just below the last line drawn.
     ''' </summary>
-    Private Function DibujarCuadro(ByVal gDestino As Graphics, ByVal sTexto As String, ByVal fDibujar As Font, ByVal posXL As Single, ByVal posYLinea1 As Single, lineaAlto As Integer) As Single
+    Private Function DibujarCuadro(ByVal gDestino As Graphics, ByVal sTexto As String, ByVal fDibujar As Font, ByVal posXL As Single, ByVal posYLinea1 As Single, maxCaracteres As Integer) As Single
         ' ##########################################################
         ' # FUNCION: DibujarCuadro()
         ' # Dibuja y divide un String en varias lineas 
@@ -706,7 +706,7 @@ Public Class frmImprimirProductos
         Dim vListaLineas As New List(Of String)
         For Each sPalabra As String In sListaPalabras
             ' A word longer than the limit is never split. It goes on a line of its own.
-            If (sLineaActual + " " + sPalabra).Trim().Length <= lineaAlto Then
+            If (sLineaActual + " " + sPalabra).Trim().Length <= maxCaracteres Then
                 ' si entra la añadimos
                 sLineaActual = sLineaActual + " " + sPalabra
             Else
