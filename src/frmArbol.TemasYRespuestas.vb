@@ -9,8 +9,8 @@ Partial Public Class frmArbol
     Dim Idioma As Integer
     Dim TextoDescripcion As String
     Dim TextoTablesTextos As String
-    Dim Variable As String
-    Dim AnchoControleTextos As Integer
+    Dim PrefijoRespuestas As String
+    Dim NivelBusquedaMaximo As Integer
     Dim Profundidad As Integer
     Dim TextoLectura As String
     Dim FraseActual As Integer
@@ -32,19 +32,19 @@ Partial Public Class frmArbol
         ' NivelBusqueda up to 3, "ALGUNA" up to 2, and anything else only 1. The match is
         ' Contains, so text holding both words gets 3.
         If ConsultaBuscar.ToUpper.Contains("TODAS") Then
-            AnchoControleTextos = 3
+            NivelBusquedaMaximo = 3
         Else
             If ConsultaBuscar.ToUpper.Contains("ALGUNA") Then
-                AnchoControleTextos = 2
+                NivelBusquedaMaximo = 2
             Else
-                AnchoControleTextos = 1
+                NivelBusquedaMaximo = 1
             End If
         End If
 
         Select Case Idioma
             Case 1
                 TextoDescripcion = "TextoDesCA"
-                Variable = "TextoAyudaCA"
+                PrefijoRespuestas = "TextoAyudaCA"
                 TextoTablesTextos = "tablaCATextos"
                 ' Only Idioma 1 sets Profundidad here, and only when the whole query equals one of
                 ' the listed phrases. In every other case Profundidad keeps the value it already
@@ -59,19 +59,19 @@ Partial Public Class frmArbol
                 End Select
             Case 2
                 TextoDescripcion = "textoDesES"
-                Variable = "textoAyudaES"
+                PrefijoRespuestas = "textoAyudaES"
                 TextoTablesTextos = "tablaESTextos"
             Case 3
                 TextoDescripcion = "textoDesEN"
-                Variable = "textoAyudaEN"
+                PrefijoRespuestas = "textoAyudaEN"
                 TextoTablesTextos = "tablaENTextos"
             Case 4
                 TextoDescripcion = "textoDesPO"
-                Variable = "textoAyudaPO"
+                PrefijoRespuestas = "textoAyudaPO"
                 TextoTablesTextos = "tablaPOTextos"
             Case 5
                 TextoDescripcion = "textoDesFR"
-                Variable = "textoAyudaFR"
+                PrefijoRespuestas = "textoAyudaFR"
                 TextoTablesTextos = "tablaFRTextos"
         End Select
 
@@ -79,11 +79,11 @@ Partial Public Class frmArbol
         conexiondatasets = Nothing
 
         If AbrirConexionNuevo(conexiondatasets) Then
-            ' Profundidad and AnchoControleTextos decide which rows can ever appear in the tree.
+            ' Profundidad and NivelBusquedaMaximo decide which rows can ever appear in the tree.
             ' ORDER BY IDTEXTO fixes the order of sibling nodes.
-            Dim SQLSlectTemas As String = "SELECT idVariable," & TextoDescripcion & " AS TEXTODES, IDTEMA, VARIABLE, VARIABLEQ, IDTEXTO, IDIDIOMA, CPROFUNDIDAD FROM tablaArbol WHERE CPROFUNDIDAD<=" & Profundidad & " AND NivelBusqueda<=" & AnchoControleTextos & " ORDER BY IDTEXTO"
+            Dim SQLSelectTemas As String = "SELECT idVariable," & TextoDescripcion & " AS TEXTODES, IDTEMA, VARIABLE, VARIABLEQ, IDTEXTO, IDIDIOMA, CPROFUNDIDAD FROM tablaArbol WHERE CPROFUNDIDAD<=" & Profundidad & " AND NivelBusqueda<=" & NivelBusquedaMaximo & " ORDER BY IDTEXTO"
 
-            Dim dataAdapterTEMA As New OleDbDataAdapter(SQLSlectTemas, conexiondatasets)
+            Dim dataAdapterTEMA As New OleDbDataAdapter(SQLSelectTemas, conexiondatasets)
 
             DataSetTemas = New DataSet("ARBOL")
 
@@ -107,11 +107,11 @@ Partial Public Class frmArbol
 
         For Each Renglon As DataRowView In dvNiveles
 
-            Dim PadreId As Integer = -1
+            Dim RespuestaId As Integer = -1
             Dim ResultadoId As Integer = -1
 
             ' A null VARIABLE or VARIABLEQ is stored as -1.
-            If Not IsDBNull(Renglon("VARIABLE")) Then PadreId = Integer.Parse(Renglon("VARIABLE").ToString())
+            If Not IsDBNull(Renglon("VARIABLE")) Then RespuestaId = Integer.Parse(Renglon("VARIABLE").ToString())
             If Not IsDBNull(Renglon("VARIABLEQ")) Then ResultadoId = Integer.Parse(Renglon("VARIABLEQ").ToString())
 
             Dim NodoTemporal As TreeNode = New TreeNode
@@ -123,7 +123,7 @@ Partial Public Class frmArbol
             NodoTemporal.Tag = New Categoria(Integer.Parse(Renglon("IDTEXTO").ToString), Integer.Parse(
                                                  Renglon("IDTEMA").ToString), Renglon("TEXTODES").ToString.Trim,
                                              Integer.Parse(Renglon("IDIDIOMA").ToString),
-                                             PadreId, Integer.Parse(Renglon("CPROFUNDIDAD").ToString), ResultadoId)
+                                             RespuestaId, Integer.Parse(Renglon("CPROFUNDIDAD").ToString), ResultadoId)
 
             If NodoPadre Is Nothing Then
                 trvEnlaces.Nodes.Add(NodoTemporal)
@@ -210,19 +210,19 @@ Partial Public Class frmArbol
 
         If AbrirConexionNuevo(conexion) Then
             Dim sql As String
-            ' Table and column names are built from Variable, so ArmarConsultas must have run with
+            ' Table and column names are built from PrefijoRespuestas, so ArmarConsultas must have run with
             ' a known Idioma first. For example, "textoAyudaES" reads the table
             ' "textoAyudaESRespuestas".
-            sql = "SELECT  " & Variable & "Texto AS TextoRes, " & Variable & "NIdRes FROM  " & Variable & "Respuestas WHERE " & Variable & "NIdRes=" & IdRespuestaTexto
-            sql = sql & " ORDER BY " & Variable & "NIdRes ASC"
+            sql = "SELECT  " & PrefijoRespuestas & "Texto AS TextoRes, " & PrefijoRespuestas & "NIdRes FROM  " & PrefijoRespuestas & "Respuestas WHERE " & PrefijoRespuestas & "NIdRes=" & IdRespuestaTexto
+            sql = sql & " ORDER BY " & PrefijoRespuestas & "NIdRes ASC"
 
             Dim Comando As OleDbDataAdapter
-            Dim dataSet As New DataTable
+            Dim tabla As New DataTable
             Comando = New OleDbDataAdapter(sql, conexion)
             Dim N As Integer
-            N = Comando.Fill(dataSet)
+            N = Comando.Fill(tabla)
             Dim dR As DataTableReader
-            dR = dataSet.CreateDataReader
+            dR = tabla.CreateDataReader
 
             ' Every matching row is joined with no separator. The result is empty when there are
             ' no rows or the connection fails.
@@ -254,12 +254,12 @@ Partial Public Class frmArbol
             sql = sql & " ORDER BY " & ColumnaFraseLee & "NIdRes ASC"
 
             Dim Comando As OleDbDataAdapter
-            Dim dataSet As New DataTable
+            Dim tabla As New DataTable
             Comando = New OleDbDataAdapter(sql, conexion)
             Dim N As Integer
-            N = Comando.Fill(dataSet)
+            N = Comando.Fill(tabla)
             Dim dR As DataTableReader
-            dR = dataSet.CreateDataReader
+            dR = tabla.CreateDataReader
 
             While dR.Read
                 Explicacion = Explicacion & dR("TextoRes")
@@ -308,10 +308,10 @@ Partial Public Class frmArbol
     Public Function QuitarArticulosYDeterminantes(ByVal cadena As String) As String
 
         Dim DelArtDet() As String = {"ESTE", "ESTA", "ESTOS", "ESTAS", "POR", "PARA", "ANTE", "BAJO", "CADA", "CONTRA", "DE", "DESDE", "ENTRE", "HACIA", "HASTA", "MEDIANTE", "SIN", "SEGUN", "SOBRE", "TRAS"}
-        Dim GiveOut() As String = cadena.Split(" "c)
+        Dim Palabras() As String = cadena.Split(" "c)
         Dim FinalString As String
         Dim StringList As New Generic.List(Of String)
-        For Each strPart As String In GiveOut
+        For Each strPart As String In Palabras
             ' Words of three letters or fewer are always dropped. Empty parts left by repeated
             ' spaces are dropped too. For example, "un codigo del producto" becomes "codigo
             ' producto".
