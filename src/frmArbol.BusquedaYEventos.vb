@@ -164,7 +164,7 @@ Partial Public Class frmArbol
             ds = New DataSet(uAPI_Cls("DatosTitle_EducacionInfantil"))
             ds.Reset()
 
-            Dim NumFilas As Integer = da.Fill(ds, uAPI_Cls("FromFamilias"))
+            da.Fill(ds, uAPI_Cls("FromFamilias"))
             ConnBD.Close()
 
         End If
@@ -364,7 +364,7 @@ Partial Public Class frmArbol
         If txtRespuestaCliente.Text.Length > 0 Then
             ' Process.Start hands the text to the shell, so it opens with whatever program is
             ' associated with it. With no association it throws.
-            Dim p As Process = System.Diagnostics.Process.Start(txtRespuestaCliente.Text)
+            System.Diagnostics.Process.Start(txtRespuestaCliente.Text)
 
         End If
 
@@ -384,7 +384,7 @@ Partial Public Class frmArbol
         Dim rutaAyuda As String = EnlacesWeb_Cls("ayudaArbol")
         rutaAyuda &= RutaArchivoAyuda()
 
-        Dim p As Process = System.Diagnostics.Process.Start(rutaAyuda)
+        System.Diagnostics.Process.Start(rutaAyuda)
 
     End Sub
 
@@ -404,7 +404,7 @@ Partial Public Class frmArbol
     ''' </summary>
     Private Sub frmArbol_Activated(sender As Object, e As EventArgs) Handles Me.Activated
         'Ponemos el foco en el cuadro de texto
-        Dim valor As Boolean = Me.txtBuscar.Focus()
+        Me.txtBuscar.Focus()
     End Sub
 
     Private Sub tmrBarra_Tick(sender As Object, e As EventArgs) Handles tmrBarra.Tick
@@ -608,7 +608,7 @@ Partial Public Class frmArbol
         startInfo = New ProcessStartInfo(processPath, myHtmlDocument)
 
         startInfo.WindowStyle = ProcessWindowStyle.Normal
-        Dim webBrowser = Process.Start(startInfo)
+        Process.Start(startInfo)
     End Sub
 
     Private Sub Button6_Click(sender As Object, e As EventArgs) Handles Button6.Click

@@ -31,8 +31,7 @@ Partial Public Class frmArbol
 
     Public Sub lanzarPrincipal()
         InitializeComponent()
-        Dim f As Form = Me
-        _objColor.ColorearFormulario(f)
+        _objColor.ColorearFormulario(Me)
         _objRedimensionar.CambiarTamaño(Me, Me.Width, Me.Height, Screen.PrimaryScreen.WorkingArea.Width, Screen.PrimaryScreen.WorkingArea.Height, True)
     End Sub
 
@@ -57,7 +56,7 @@ Partial Public Class frmArbol
             End Using
         Catch ex As Exception
             ' Any failure opening or querying the database starts the setup program instead.
-            Dim foo As System.Diagnostics.Process = Process.Start(Application.StartupPath & "\GestionNueva.exe")
+            Process.Start(Application.StartupPath & "\GestionNueva.exe")
         End Try
     End Sub
 

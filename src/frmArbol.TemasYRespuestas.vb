@@ -89,8 +89,7 @@ Partial Public Class frmArbol
 
             DataSetTemas.Reset()
 
-            Dim N3 As Integer
-            N3 = dataAdapterTEMA.Fill(DataSetTemas, "TEMAS")
+            dataAdapterTEMA.Fill(DataSetTemas, "TEMAS")
             conexiondatasets.Close()
         End If
 
@@ -140,7 +139,6 @@ Partial Public Class frmArbol
 
     Function AbrirConexionNuevo _
    (ByRef conexion As OleDbConnection) As Boolean
-        Dim objComandoN As OleDbDataAdapter = Nothing
         Dim cadenaConn As String
         ' Datos.accdb has no folder, so it is found relative to the process's current directory.
         cadenaConn = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=Datos.accdb"
@@ -219,8 +217,7 @@ Partial Public Class frmArbol
             Dim Comando As OleDbDataAdapter
             Dim tabla As New DataTable
             Comando = New OleDbDataAdapter(sql, conexion)
-            Dim N As Integer
-            N = Comando.Fill(tabla)
+            Comando.Fill(tabla)
             Dim dR As DataTableReader
             dR = tabla.CreateDataReader
 
@@ -256,8 +253,7 @@ Partial Public Class frmArbol
             Dim Comando As OleDbDataAdapter
             Dim tabla As New DataTable
             Comando = New OleDbDataAdapter(sql, conexion)
-            Dim N As Integer
-            N = Comando.Fill(tabla)
+            Comando.Fill(tabla)
             Dim dR As DataTableReader
             dR = tabla.CreateDataReader
 
