@@ -10,7 +10,7 @@ Public Class frmAsistente
     Dim miConexion As ConexionBD
     Dim disc As String
     Dim proc As String
-    Dim red As Redimensionar
+    Dim redimensionado As Redimensionar
     Dim nombre_BD As String = ""
     Dim TB_nombre As String = ""
     Dim TC_nombre As String = ""
@@ -26,7 +26,7 @@ Public Class frmAsistente
         Me.conectar_SQL = conexion
         Me.disc = disco
         Me.proc = proc
-        Me.red = tamaño
+        Me.redimensionado = tamaño
         idiomaTraductor = idiomaTrad
         discoProcesador = disc + proc
         ' miConexion, nombre_BD and Coloreo all read conectar_SQL, so it must be assigned before
@@ -51,7 +51,7 @@ Public Class frmAsistente
         conectar_SQL = miConexion._conexion
         'CONEXIÓN GLOBAL
         'CLASE DIMENSIONES
-        red = New Redimensionar(conectar_SQL, disc, proc)
+        redimensionado = New Redimensionar(conectar_SQL, disc, proc)
         'CLASE DIMENSIONES
         'CLASE PARA COLOREAR
         Coloreo = New Colorear(conectar_SQL, disc, proc, System.Reflection.Assembly.GetExecutingAssembly().GetName().Name & clsCentralizaMensajes.MensajesError(Mensajes.otros, 1) & Me.GetType.ToString)
@@ -88,7 +88,7 @@ Public Class frmAsistente
 
         ' The designed width and height are passed together with the primary screen's working area
         ' so the form can be scaled to it.
-        red.CambiarTamaño(Me,
+        redimensionado.CambiarTamaño(Me,
                          Me.Width, Me.Height,
                          Screen.PrimaryScreen.WorkingArea.Width, Screen.PrimaryScreen.WorkingArea.Height, True)
     End Sub
