@@ -10,11 +10,11 @@ Public Class frmMenuAyuda
     Dim NombreBD As String = ""
     Dim ambito As String = ""
     Dim offline As String = ""
-    Dim lblmenuAColorear As String
+    Dim discoProcesador As String
     Dim colorado As Colorear
     Dim ancho As Double
     Dim alto As Double
-    Dim idiomaTrad As Idiomas
+    Dim objIdiomas As Idiomas
     Dim idiomaTraduccion As String
     Shared _formulario As frmMenuAyuda
     ''' <summary>
@@ -27,7 +27,7 @@ Public Class frmMenuAyuda
         _procesador = proc
         redimensionado = tamaño
         idiomaTraduccion = idiomaTrad
-        lblmenuAColorear = _disco + _procesador
+        discoProcesador = _disco + _procesador
         _conexionBD = New ConexionBD(conexionMSAccess)
         NombreBD = obtenerNombreBD()
         ' The Colorear key is the assembly name, a colon, and this form's type name.
@@ -118,8 +118,8 @@ Public Class frmMenuAyuda
         ' Spanish ("esp") is the designed language and needs no translation. Any other value
         ' translates the form through the same connection.
         If idiomaTraduccion <> "esp" Then
-            idiomaTrad = New Idiomas
-            idiomaTrad.TraducirFormulario(conexionMSAccess, Me)
+            objIdiomas = New Idiomas
+            objIdiomas.TraducirFormulario(conexionMSAccess, Me)
         End If
     End Sub
 
@@ -282,9 +282,9 @@ Public Class frmMenuAyuda
 
         ' Each click creates a new Redimensionar for the tree form instead of reusing this form's
         ' one.
-        Dim alternativaAcceso = New Redimensionar(conexionMSAccess, _disco, _procesador)
-        Dim listado As frmArbol = frmArbol.Instance(conexionMSAccess, _disco, _procesador, alternativaAcceso, idiomaTraduccion)
-        listado.Show()
+        Dim tamañoArbol = New Redimensionar(conexionMSAccess, _disco, _procesador)
+        Dim arbol As frmArbol = frmArbol.Instance(conexionMSAccess, _disco, _procesador, tamañoArbol, idiomaTraduccion)
+        arbol.Show()
 
     End Sub
 
