@@ -224,7 +224,7 @@ Public Class frmAsistente
 
  
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
-        Dim proce As Process = System.Diagnostics.Process.Start(Application.StartupPath + "\Resources\Conexion_no_establecida.exe")
+        System.Diagnostics.Process.Start(Application.StartupPath + "\Resources\Conexion_no_establecida.exe")
     End Sub
 
     Private Async Function EnviarPreguntaAsistente(textoPregunta As String) As Task(Of String)

@@ -292,7 +292,7 @@ Public Class frmMenuAyuda
     Private Sub cmdOnline_Click(sender As Object, e As EventArgs) Handles cmdOnline.Click
         Dim webpage As String = "https://www.trazaweb.example/trazadm/admin/search/place/"
         webpage += obtenerTextoOnlineEnBaseALaWeb()
-        Dim proceso As Process = Process.Start(webpage)
+        Process.Start(webpage)
 
     End Sub
 
@@ -336,7 +336,7 @@ Public Class frmMenuAyuda
         ' message go into the URL as they are.
         mensaje = mensaje.Replace(vbCrLf, "%0A")
 
-        Dim proceso As Process = Process.Start("https://api.whatsapp.com/send?phone=+" + phoneNum + "&text=" + mensaje)
+        Process.Start("https://api.whatsapp.com/send?phone=+" + phoneNum + "&text=" + mensaje)
         ' The help form closes after the chat opens. Through FormClosing, this also clears the
         ' shared instance.
         Me.Close()
