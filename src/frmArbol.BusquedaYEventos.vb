@@ -13,7 +13,7 @@ Partial Public Class frmArbol
         If AbrirConexionNuevo(ConnBD) Then
 
             Conexion = New ConexionBD(ConnBD)
-            Dim ExisteTabla As Integer = Conexion.GrabacionBD(uAPI_Cls("ExisteTablaArbol"))
+            Conexion.GrabacionBD(uAPI_Cls("ExisteTablaArbol"))
 
             Dim sel As String = uAPI_Cls("SeleccionarTablaArbol") & acronimo & uAPI_Cls("CondicionIdInstituto") & idInstituto & uAPI_Cls("IrAPaso3_EducacionInfantil") & idCurso & uAPI_Cls("CondicionBuscarTablaArbol")
 

@@ -305,7 +305,6 @@ Partial Public Class frmArbol
 
         Dim DelArtDet() As String = {"ESTE", "ESTA", "ESTOS", "ESTAS", "POR", "PARA", "ANTE", "BAJO", "CADA", "CONTRA", "DE", "DESDE", "ENTRE", "HACIA", "HASTA", "MEDIANTE", "SIN", "SEGUN", "SOBRE", "TRAS"}
         Dim Palabras() As String = cadena.Split(" "c)
-        Dim FinalString As String
         Dim StringList As New Generic.List(Of String)
         For Each strPart As String In Palabras
             ' Words of three letters or fewer are always dropped. Empty parts left by repeated
@@ -316,8 +315,7 @@ Partial Public Class frmArbol
             End If
         Next
 
-        FinalString = String.Join(" ", StringList)
-        Return FinalString
+        Return String.Join(" ", StringList)
     End Function
 
 End Class
